@@ -1,0 +1,299 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmExport
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmExport))
+        Me.Panel1 = New System.Windows.Forms.Panel()
+        Me.ExpGrid = New FarPoint.Win.Spread.FpSpread()
+        Me.ExpGrid_Sheet1 = New FarPoint.Win.Spread.SheetView()
+        Me.NewExpGrid = New FarPoint.Win.Spread.FpSpread()
+        Me.NewExpGrid_Sheet1 = New FarPoint.Win.Spread.SheetView()
+        Me.Panel3 = New System.Windows.Forms.Panel()
+        Me.btnExport = New System.Windows.Forms.Button()
+        Me.btnCancel = New System.Windows.Forms.Button()
+        Me.Panel2 = New System.Windows.Forms.Panel()
+        Me.lblExpDet = New System.Windows.Forms.Label()
+        Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
+        Me.Panel1.SuspendLayout()
+        CType(Me.ExpGrid, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.ExpGrid_Sheet1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.NewExpGrid, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.NewExpGrid_Sheet1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.Panel3.SuspendLayout()
+        Me.Panel2.SuspendLayout()
+        Me.TableLayoutPanel1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'Panel1
+        '
+        Me.Panel1.Controls.Add(Me.ExpGrid)
+        Me.Panel1.Controls.Add(Me.NewExpGrid)
+        Me.Panel1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Panel1.Location = New System.Drawing.Point(3, 39)
+        Me.Panel1.Name = "Panel1"
+        Me.Panel1.Size = New System.Drawing.Size(607, 225)
+        Me.Panel1.TabIndex = 5
+        '
+        'ExpGrid
+        '
+        Me.ExpGrid.AccessibleDescription = "ExpGrid"
+        Me.ExpGrid.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.ExpGrid.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ExpGrid.Location = New System.Drawing.Point(0, 0)
+        Me.ExpGrid.Name = "ExpGrid"
+        Me.ExpGrid.Sheets.AddRange(New FarPoint.Win.Spread.SheetView() {Me.ExpGrid_Sheet1})
+        Me.ExpGrid.Size = New System.Drawing.Size(562, 225)
+        Me.ExpGrid.TabIndex = 4
+        '
+        'ExpGrid_Sheet1
+        '
+        Me.ExpGrid_Sheet1.Reset()
+        Me.ExpGrid_Sheet1.SheetName = "Sheet1"
+        'Formulas and custom names must be loaded with R1C1 reference style
+        Me.ExpGrid_Sheet1.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.R1C1
+        Me.ExpGrid_Sheet1.RowHeader.ColumnCount = 0
+        Me.ExpGrid_Sheet1.ActiveSkin = New FarPoint.Win.Spread.SheetSkin("AlmevikGridSkin", System.Drawing.SystemColors.Control, System.Drawing.Color.White, System.Drawing.Color.Empty, System.Drawing.Color.Silver, FarPoint.Win.Spread.GridLines.Vertical, System.Drawing.Color.Silver, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.CornflowerBlue, System.Drawing.Color.Empty, System.Drawing.Color.White, System.Drawing.Color.FromArgb(240, 240, 240), True, False, True, True, False, True, False, True, "HeaderDefault", "HeaderDefault", "HeaderDefault", "DataAreaDefault", "HeaderDefault")
+        Me.ExpGrid_Sheet1.ColumnFooter.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.Auto
+        Me.ExpGrid_Sheet1.ColumnFooter.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.ExpGrid_Sheet1.ColumnFooter.DefaultStyle.Parent = "HeaderDefault"
+        Me.ExpGrid_Sheet1.ColumnFooter.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.Auto
+        Me.ExpGrid_Sheet1.ColumnFooterSheetCornerStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.ExpGrid_Sheet1.ColumnFooterSheetCornerStyle.Parent = "HeaderDefault"
+        Me.ExpGrid_Sheet1.ColumnHeader.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.ExpGrid_Sheet1.ColumnHeader.DefaultStyle.BackColor = System.Drawing.Color.Silver
+        Me.ExpGrid_Sheet1.ColumnHeader.DefaultStyle.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.ExpGrid_Sheet1.ColumnHeader.DefaultStyle.Locked = False
+        Me.ExpGrid_Sheet1.ColumnHeader.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.ExpGrid_Sheet1.ColumnHeader.DefaultStyle.Parent = "HeaderDefault"
+        Me.ExpGrid_Sheet1.ColumnHeader.DefaultStyle.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.ExpGrid_Sheet1.ColumnHeader.HorizontalGridLine = New FarPoint.Win.Spread.GridLine(CType(3, FarPoint.Win.Spread.GridLineType), System.Drawing.Color.Silver)
+        Me.ExpGrid_Sheet1.ColumnHeader.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.ExpGrid_Sheet1.ColumnHeader.VerticalGridLine = New FarPoint.Win.Spread.GridLine(CType(3, FarPoint.Win.Spread.GridLineType), System.Drawing.Color.Silver)
+        Me.ExpGrid_Sheet1.DefaultStyle.BackColor = System.Drawing.Color.White
+        Me.ExpGrid_Sheet1.DefaultStyle.Locked = False
+        Me.ExpGrid_Sheet1.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.ExpGrid_Sheet1.DefaultStyle.Parent = "DataAreaDefault"
+        Me.ExpGrid_Sheet1.RowHeader.AutoText = FarPoint.Win.Spread.HeaderAutoText.Blank
+        Me.ExpGrid_Sheet1.RowHeader.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.ExpGrid_Sheet1.RowHeader.DefaultStyle.BackColor = System.Drawing.Color.Silver
+        Me.ExpGrid_Sheet1.RowHeader.DefaultStyle.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.ExpGrid_Sheet1.RowHeader.DefaultStyle.Locked = False
+        Me.ExpGrid_Sheet1.RowHeader.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.ExpGrid_Sheet1.RowHeader.DefaultStyle.Parent = "HeaderDefault"
+        Me.ExpGrid_Sheet1.RowHeader.DefaultStyle.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.ExpGrid_Sheet1.RowHeader.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.ExpGrid_Sheet1.SelectionUnit = FarPoint.Win.Spread.Model.SelectionUnit.Row
+        Me.ExpGrid_Sheet1.SheetCornerStyle.BackColor = System.Drawing.Color.Silver
+        Me.ExpGrid_Sheet1.SheetCornerStyle.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.ExpGrid_Sheet1.SheetCornerStyle.Locked = False
+        Me.ExpGrid_Sheet1.SheetCornerStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.ExpGrid_Sheet1.SheetCornerStyle.Parent = "HeaderDefault"
+        Me.ExpGrid_Sheet1.SheetCornerStyle.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.ExpGrid_Sheet1.SheetCornerVerticalGridLine = New FarPoint.Win.Spread.GridLine(CType(3, FarPoint.Win.Spread.GridLineType), System.Drawing.Color.Silver)
+        Me.ExpGrid_Sheet1.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.A1
+        '
+        'NewExpGrid
+        '
+        Me.NewExpGrid.AccessibleDescription = "NewExpGrid"
+        Me.NewExpGrid.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.NewExpGrid.Dock = System.Windows.Forms.DockStyle.Right
+        Me.NewExpGrid.Location = New System.Drawing.Point(562, 0)
+        Me.NewExpGrid.Name = "NewExpGrid"
+        Me.NewExpGrid.Sheets.AddRange(New FarPoint.Win.Spread.SheetView() {Me.NewExpGrid_Sheet1})
+        Me.NewExpGrid.Size = New System.Drawing.Size(45, 225)
+        Me.NewExpGrid.TabIndex = 5
+        Me.NewExpGrid.Visible = False
+        '
+        'NewExpGrid_Sheet1
+        '
+        Me.NewExpGrid_Sheet1.Reset()
+        Me.NewExpGrid_Sheet1.SheetName = "Sheet1"
+        'Formulas and custom names must be loaded with R1C1 reference style
+        Me.NewExpGrid_Sheet1.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.R1C1
+        Me.NewExpGrid_Sheet1.RowHeader.ColumnCount = 0
+        Me.NewExpGrid_Sheet1.ActiveSkin = New FarPoint.Win.Spread.SheetSkin("AlmevikGridSkin", System.Drawing.SystemColors.Control, System.Drawing.Color.White, System.Drawing.Color.Empty, System.Drawing.Color.Silver, FarPoint.Win.Spread.GridLines.Vertical, System.Drawing.Color.Silver, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.CornflowerBlue, System.Drawing.Color.Empty, System.Drawing.Color.White, System.Drawing.Color.FromArgb(240, 240, 240), True, False, True, True, False, True, False, True, "HeaderDefault", "HeaderDefault", "HeaderDefault", "DataAreaDefault", "HeaderDefault")
+        Me.NewExpGrid_Sheet1.ColumnFooter.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.Auto
+        Me.NewExpGrid_Sheet1.ColumnFooter.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.NewExpGrid_Sheet1.ColumnFooter.DefaultStyle.Parent = "HeaderDefault"
+        Me.NewExpGrid_Sheet1.ColumnFooter.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.Auto
+        Me.NewExpGrid_Sheet1.ColumnFooterSheetCornerStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.NewExpGrid_Sheet1.ColumnFooterSheetCornerStyle.Parent = "HeaderDefault"
+        Me.NewExpGrid_Sheet1.ColumnHeader.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.NewExpGrid_Sheet1.ColumnHeader.DefaultStyle.BackColor = System.Drawing.Color.Silver
+        Me.NewExpGrid_Sheet1.ColumnHeader.DefaultStyle.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.NewExpGrid_Sheet1.ColumnHeader.DefaultStyle.Locked = False
+        Me.NewExpGrid_Sheet1.ColumnHeader.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.NewExpGrid_Sheet1.ColumnHeader.DefaultStyle.Parent = "HeaderDefault"
+        Me.NewExpGrid_Sheet1.ColumnHeader.DefaultStyle.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.NewExpGrid_Sheet1.ColumnHeader.HorizontalGridLine = New FarPoint.Win.Spread.GridLine(CType(3, FarPoint.Win.Spread.GridLineType), System.Drawing.Color.Silver)
+        Me.NewExpGrid_Sheet1.ColumnHeader.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.NewExpGrid_Sheet1.ColumnHeader.VerticalGridLine = New FarPoint.Win.Spread.GridLine(CType(3, FarPoint.Win.Spread.GridLineType), System.Drawing.Color.Silver)
+        Me.NewExpGrid_Sheet1.DefaultStyle.BackColor = System.Drawing.Color.White
+        Me.NewExpGrid_Sheet1.DefaultStyle.Locked = False
+        Me.NewExpGrid_Sheet1.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.NewExpGrid_Sheet1.DefaultStyle.Parent = "DataAreaDefault"
+        Me.NewExpGrid_Sheet1.Protect = False
+        Me.NewExpGrid_Sheet1.RowHeader.AutoText = FarPoint.Win.Spread.HeaderAutoText.Blank
+        Me.NewExpGrid_Sheet1.RowHeader.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.NewExpGrid_Sheet1.RowHeader.DefaultStyle.BackColor = System.Drawing.Color.Silver
+        Me.NewExpGrid_Sheet1.RowHeader.DefaultStyle.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.NewExpGrid_Sheet1.RowHeader.DefaultStyle.Locked = False
+        Me.NewExpGrid_Sheet1.RowHeader.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.NewExpGrid_Sheet1.RowHeader.DefaultStyle.Parent = "HeaderDefault"
+        Me.NewExpGrid_Sheet1.RowHeader.DefaultStyle.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.NewExpGrid_Sheet1.RowHeader.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.NewExpGrid_Sheet1.RowHeader.Visible = False
+        Me.NewExpGrid_Sheet1.SelectionUnit = FarPoint.Win.Spread.Model.SelectionUnit.Row
+        Me.NewExpGrid_Sheet1.SheetCornerStyle.BackColor = System.Drawing.Color.Silver
+        Me.NewExpGrid_Sheet1.SheetCornerStyle.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.NewExpGrid_Sheet1.SheetCornerStyle.Locked = False
+        Me.NewExpGrid_Sheet1.SheetCornerStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.NewExpGrid_Sheet1.SheetCornerStyle.Parent = "HeaderDefault"
+        Me.NewExpGrid_Sheet1.SheetCornerStyle.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.NewExpGrid_Sheet1.SheetCornerVerticalGridLine = New FarPoint.Win.Spread.GridLine(CType(3, FarPoint.Win.Spread.GridLineType), System.Drawing.Color.Silver)
+        Me.NewExpGrid_Sheet1.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.A1
+        '
+        'Panel3
+        '
+        Me.Panel3.BackColor = System.Drawing.Color.LightSlateGray
+        Me.Panel3.Controls.Add(Me.btnExport)
+        Me.Panel3.Controls.Add(Me.btnCancel)
+        Me.Panel3.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Panel3.Location = New System.Drawing.Point(3, 270)
+        Me.Panel3.Name = "Panel3"
+        Me.Panel3.Size = New System.Drawing.Size(607, 38)
+        Me.Panel3.TabIndex = 2
+        '
+        'btnExport
+        '
+        Me.btnExport.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnExport.FlatAppearance.BorderColor = System.Drawing.Color.SlateGray
+        Me.btnExport.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Silver
+        Me.btnExport.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnExport.Font = New System.Drawing.Font("Arial", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnExport.ForeColor = System.Drawing.Color.WhiteSmoke
+        Me.btnExport.Image = CType(resources.GetObject("btnExport.Image"), System.Drawing.Image)
+        Me.btnExport.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnExport.Location = New System.Drawing.Point(438, 6)
+        Me.btnExport.Name = "btnExport"
+        Me.btnExport.Size = New System.Drawing.Size(80, 26)
+        Me.btnExport.TabIndex = 1
+        Me.btnExport.Text = "&Export"
+        Me.btnExport.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnExport.UseVisualStyleBackColor = True
+        '
+        'btnCancel
+        '
+        Me.btnCancel.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnCancel.FlatAppearance.BorderColor = System.Drawing.Color.SlateGray
+        Me.btnCancel.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Silver
+        Me.btnCancel.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnCancel.Font = New System.Drawing.Font("Arial", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnCancel.ForeColor = System.Drawing.Color.WhiteSmoke
+        Me.btnCancel.Image = CType(resources.GetObject("btnCancel.Image"), System.Drawing.Image)
+        Me.btnCancel.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnCancel.Location = New System.Drawing.Point(524, 6)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.Size = New System.Drawing.Size(80, 26)
+        Me.btnCancel.TabIndex = 0
+        Me.btnCancel.Text = "&Cancel"
+        Me.btnCancel.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnCancel.UseVisualStyleBackColor = True
+        '
+        'Panel2
+        '
+        Me.Panel2.BackColor = System.Drawing.Color.SteelBlue
+        Me.Panel2.Controls.Add(Me.lblExpDet)
+        Me.Panel2.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Panel2.Location = New System.Drawing.Point(3, 3)
+        Me.Panel2.Name = "Panel2"
+        Me.Panel2.Size = New System.Drawing.Size(607, 30)
+        Me.Panel2.TabIndex = 1
+        '
+        'lblExpDet
+        '
+        Me.lblExpDet.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.lblExpDet.Font = New System.Drawing.Font("Arial", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblExpDet.ForeColor = System.Drawing.Color.WhiteSmoke
+        Me.lblExpDet.Location = New System.Drawing.Point(0, 0)
+        Me.lblExpDet.Name = "lblExpDet"
+        Me.lblExpDet.Size = New System.Drawing.Size(607, 30)
+        Me.lblExpDet.TabIndex = 17
+        Me.lblExpDet.Text = "You have chosen  to export Clientwise Margin in XML format......."
+        Me.lblExpDet.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'TableLayoutPanel1
+        '
+        Me.TableLayoutPanel1.ColumnCount = 1
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel1.Controls.Add(Me.Panel2, 0, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.Panel3, 0, 2)
+        Me.TableLayoutPanel1.Controls.Add(Me.Panel1, 0, 1)
+        Me.TableLayoutPanel1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel1.Location = New System.Drawing.Point(0, 0)
+        Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
+        Me.TableLayoutPanel1.RowCount = 3
+        Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 36.0!))
+        Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 44.0!))
+        Me.TableLayoutPanel1.Size = New System.Drawing.Size(613, 311)
+        Me.TableLayoutPanel1.TabIndex = 0
+        '
+        'frmExport
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.CancelButton = Me.btnCancel
+        Me.ClientSize = New System.Drawing.Size(613, 311)
+        Me.Controls.Add(Me.TableLayoutPanel1)
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.KeyPreview = True
+        Me.MaximizeBox = False
+        Me.Name = "frmExport"
+        Me.ShowInTaskbar = False
+        Me.Text = "Export Parameters"
+        Me.Panel1.ResumeLayout(False)
+        CType(Me.ExpGrid, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.ExpGrid_Sheet1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.NewExpGrid, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.NewExpGrid_Sheet1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.Panel3.ResumeLayout(False)
+        Me.Panel2.ResumeLayout(False)
+        Me.TableLayoutPanel1.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents FpSpread1 As FarPoint.Win.Spread.FpSpread
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents NewExpGrid As FarPoint.Win.Spread.FpSpread
+    Friend WithEvents NewExpGrid_Sheet1 As FarPoint.Win.Spread.SheetView
+    Friend WithEvents ExpGrid As FarPoint.Win.Spread.FpSpread
+    Friend WithEvents ExpGrid_Sheet1 As FarPoint.Win.Spread.SheetView
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents btnExport As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents lblExpDet As System.Windows.Forms.Label
+    Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
+
+End Class
