@@ -46,6 +46,9 @@ Public Class SettingsTests
         Dim Allocator As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         Allocator.Start()
         Init.ServerType = Init.eCurrEvnt.PRODUCTION_SERVER
+        Dim Settings As New SELDAREX.Utility.DefaultSettings
+        Settings.GetElementByName("HOST1").DefVal_ProdServer = ""
+        Settings.WriteSettings()
         Init.IXTAVEL_Central_Trading_Server_URL = "cts.invalid"
         Init.IXTAVEL_Central_Trading_Server_IP = ""
         Init.Port_Allocator_Port_No = CType(Allocator.LocalEndpoint, Net.IPEndPoint).Port
