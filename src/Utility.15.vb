@@ -65,13 +65,9 @@ Partial Module Utility
     ''' of every packet added up, as GetDLRows does for RepPacketSize packets.
     ''' </summary>
     Public Function GetDLRows_New(ByRef ByteArr() As Byte, ByVal CountPos As Integer) As Integer
-        Dim TotNoOfLoops As Integer
-        GetDLRows_New = 0
-        Dim tmploop As Integer
-        TotNoOfLoops = ByteArr.Length / Init.RepPacketSize_New
-        For tmploop = 1 To TotNoOfLoops
-            GetDLRows_New = GetDLRows_New + GetNumber(ByteArr, (tmploop - 1) * Init.RepPacketSize_New + CountPos, 2)
-        Next tmploop
+        For PacketNo As Integer = 0 To CInt(ByteArr.Length / Init.RepPacketSize_New) - 1
+            GetDLRows_New += GetNumber(ByteArr, PacketNo * Init.RepPacketSize_New + CountPos, 2)
+        Next
     End Function
 
     ''' <summary>

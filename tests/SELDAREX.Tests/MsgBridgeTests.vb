@@ -115,7 +115,8 @@ Public Class MsgBridgeTests
         Dim Received As Byte() = Nothing
         Dim Port As Integer = StartServer(Sub(Stream)
                                               Received = ReadMsg(Stream)
-                                              WriteMsg(Stream, Msg(Init.RepPacketSize_New, 2501))
+                                              ' The first reply starts with its own length.
+                                              WriteMsg(Stream, Msg(72, 68, 2501))
                                               WriteMsg(Stream, Msg(Init.RepPacketSize_New, 2501))
                                           End Sub)
         Dim Bridge As MsgBridge = Connect(Port)
@@ -132,6 +133,7 @@ Public Class MsgBridgeTests
         Dim SendArr As Byte() = Utility.GetSendArr_New(2001)
         Bridge.DispatchMsg(SendArr, 2001, 2501, Window, True, True)
         WaitFor(Function() Window.Tag.GetType().IsArray And LateCount = 1)
+        Assert.Equal(72, CType(Window.Tag, Byte()).Length)
         Utility.DecryptSendArr(SendArr)
         Init.TheKey = 0
 
@@ -198,6 +200,11 @@ Public Class MsgBridgeTests
         Array.Reverse(LongArr)
         Assert.Equal(-5000000000L, Utility.GetNumberLongBoth(LongArr, 0, 8))
         Assert.True(Utility.AreAll255(Utility.SetAll255(4), 0, 4))
+        ' Row counts of a reply in two RepPacketSize_New packets, 2 bytes at 230 of each.
+        Dim NewReply(2 * Init.RepPacketSize_New - 1) As Byte
+        NewReply(231) = 3
+        NewReply(Init.RepPacketSize_New + 231) = 1
+        Assert.Equal(4, Utility.GetDLRows_New(NewReply, 230))
     End Sub
 
     <Fact>
