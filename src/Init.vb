@@ -61,43 +61,6 @@ Partial Public Module Init
         DYNAMIC_VAL
     End Enum
 
-    ''' <summary>
-    ''' Market-watch columns in MWColArr order (Utility.MakeMWColArr).
-    ''' </summary>
-    Public Enum eMWColumn
-        ContractType
-        ContractCode
-        ContractId
-        ProductCode
-        BuySpread
-        BuyPrice
-        BuyQty
-        SellSpread
-        SellPrice
-        SellQty
-        LastTrdPrice
-        ClosePrice
-        DeviationPerc
-        HighPrice
-        LowPrice
-        CostOfCarry
-        MarketLot
-        ProductType
-        Maturity
-        UnderlyingCode
-        UnderlyingValue
-        ContractName
-        PrevOpenInt
-        OpenInt
-        ChangeInOpenInt
-        PQF
-        TradingUnit
-        Multiplier
-        VolTraded
-        ValTraded
-        AvgTrdPrice
-    End Enum
-
 #End Region
 
 #Region "Array element types"
@@ -287,7 +250,11 @@ Partial Public Module Init
         Public ContArr5() As Decimal
     End Structure
 
-    Public Structure MWColDet
+    ''' <summary>
+    ''' One market-watch column; the market-watch windows keep copies of MWColArr and MWDCColArr
+    ''' in arrays of this type.
+    ''' </summary>
+    Public Structure eMWColumn
         Public ColId As Integer
         Public ColName As String
         Public ColDesc As String
@@ -449,8 +416,8 @@ Partial Public Module Init
     Public AlertSetArr() As AlertSetDet = {}
     Public MWArr() As MWDet
     Public MWDCArr() As MWDet
-    Public MWColArr(30) As MWColDet
-    Public MWDCColArr(19) As MWColDet
+    Public MWColArr(30) As eMWColumn
+    Public MWDCColArr(20) As eMWColumn
     Public INIFileFldArr(43) As INIFileFldDet
 
 #End Region
