@@ -1,8 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.Data.OleDb
-
 ''' <summary>
 ''' Session state, connection settings, master arrays and the market-watch look shared by every
 ''' window. The protocol half of the module is in Init.2.vb.
@@ -448,7 +446,7 @@ Partial Public Module Init
     ''' The local store; {0} takes the full path of the data file.
     ''' </summary>
     Public ConnStr As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source={0};"
-    Public Cn As New OleDbConnection
+    Public Cn As New OleDb.OleDbConnection
 
 #End Region
 

@@ -1,8 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.IO
-
 Partial Module Utility
 
 #Region "Text"
@@ -53,8 +51,8 @@ Partial Module Utility
     ''' </summary>
     Private Function ReadMasterRows(ByVal FileName As String) As String()
         Dim Rows As New List(Of String)
-        If File.Exists(PathStr & "\" & FileName) Then
-            For Each Line As String In File.ReadAllLines(PathStr & "\" & FileName).Skip(1)
+        If IO.File.Exists(PathStr & "\" & FileName) Then
+            For Each Line As String In IO.File.ReadAllLines(PathStr & "\" & FileName).Skip(1)
                 If Line.StartsWith("#") Then Exit For
                 Rows.Add(Line)
             Next
@@ -134,7 +132,7 @@ Partial Module Utility
         Dim Lines() As String = {}
         Dim Fld() As String
 
-        If File.Exists(PathStr & "\inst.mas") Then Lines = File.ReadAllLines(PathStr & "\inst.mas")
+        If IO.File.Exists(PathStr & "\inst.mas") Then Lines = IO.File.ReadAllLines(PathStr & "\inst.mas")
         ReDim InstClientArr(Lines.Length - 1)
         For Cnt As Integer = 0 To Lines.Length - 1
             Fld = (Lines(Cnt) & "||||").Split("|")
@@ -153,7 +151,7 @@ Partial Module Utility
         Dim Lines() As String = {}
         Dim Fld() As String
 
-        If File.Exists(PathStr & "\SPOTPRICE.TXT") Then Lines = File.ReadAllLines(PathStr & "\SPOTPRICE.TXT")
+        If IO.File.Exists(PathStr & "\SPOTPRICE.TXT") Then Lines = IO.File.ReadAllLines(PathStr & "\SPOTPRICE.TXT")
         ReDim SpotPriceArr(Lines.Length - 1)
         For Cnt As Integer = 0 To Lines.Length - 1
             Fld = Lines(Cnt).Split("|")

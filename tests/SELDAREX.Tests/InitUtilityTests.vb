@@ -1,6 +1,3 @@
-Imports SELDAREX
-Imports SELDAREX.Init
-
 ''' <summary>
 ''' The shared state and Utility members the download, the market watch, the alerts and the
 ''' printed slips rest on. Each test works in a folder of its own, set as PathStr.
