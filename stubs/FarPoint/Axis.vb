@@ -3,8 +3,6 @@
 ' sheet is bound, the DataRow it shows. Rows(a, b) and Columns(a, b) stand for a block: what is
 ' set on them is set on each.
 
-Imports FarPoint.Win.Spread.CellType
-
 Namespace FarPoint.Win.Spread
 
     Public MustInherit Class AxisBase

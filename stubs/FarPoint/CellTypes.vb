@@ -2,9 +2,6 @@
 ' check box, combo box, button): each one turns a cell's value into the text shown and parses
 ' text typed or set into a value of its kind.
 
-Imports System.Globalization
-Imports FarPoint.Win
-
 Namespace FarPoint.Win.Spread.CellType
 
     ''' <summary>What a column, row, cell or style can be given as its cell type.</summary>

@@ -2,8 +2,6 @@
 ' A cell's value lives in its row (or, when the sheet is bound, in the bound DataRow); its text
 ' is that value formatted by the cell type in force, and text set on it is parsed back into a value.
 
-Imports FarPoint.Win.Spread.CellType
-
 Namespace FarPoint.Win.Spread
 
     ''' <summary>What one cell holds beyond what its row and column give it.</summary>

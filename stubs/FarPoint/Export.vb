@@ -2,11 +2,6 @@
 ' delimited text, HTML and XML files of a sheet's cells, and printing a sheet (to a printer or
 ' preview through System.Drawing.Printing, or to a PDF file) with the PrintInfo it holds.
 
-Imports System.IO
-Imports System.Text
-Imports System.Drawing.Printing
-Imports FarPoint.Win.Spread.Model
-
 Namespace FarPoint.Excel
 
     ''' <summary>Reads workbooks into a grid; the program only imports the name.</summary>
@@ -132,7 +127,8 @@ Namespace FarPoint.Win.Spread
                 End Function
             If includeHeaders <> IncludeHeaders.None Then
                 For r As Integer = 0 To ColumnHeader.RowCount - 1
-                    sb.Append(String.Join(columnDelimiter, cols.Select(Function(c) quote(ColumnHeader.Area.GetText(r, c))))).Append(rowDelimiter)
+                    Dim hr As Integer = r
+                    sb.Append(String.Join(columnDelimiter, cols.Select(Function(c) quote(ColumnHeader.Area.GetText(hr, c))))).Append(rowDelimiter)
                 Next
             End If
             For Each r As Integer In ExportRows(False)

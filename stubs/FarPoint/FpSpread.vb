@@ -2,9 +2,6 @@
 ' and cells, scrolls, selects cells or rows, edits a cell with its cell type, maps keys through
 ' its input maps and raises the grid's events.
 
-Imports FarPoint.Win.Spread.CellType
-Imports FarPoint.Win.Spread.Model
-
 Namespace FarPoint.Win.Spread
 
     Public Class SheetViewCollection
@@ -668,6 +665,7 @@ Namespace FarPoint.Win.Spread
                 fore = DirectCast(ct, ButtonCellType).TextColor
             End If
             Dim text As String = area.GetText(row, column)
+            If _editor IsNot Nothing AndAlso s Is _editSheet AndAlso row = _editRow AndAlso column = _editCol Then Return
             If text <> "" Then
                 Using b As New SolidBrush(fore), f As StringFormat = TextFormat(h, st.VerticalAlignment)
                     g.DrawString(text, ScaledFont(CellFont(st)), b, inner, f)
@@ -1062,6 +1060,7 @@ Namespace FarPoint.Win.Spread
             _editor.BackColor = If(st.BackColor.IsEmpty, SystemColors.Window, st.BackColor)
             _editor.ForeColor = If(st.ForeColor.IsEmpty, SystemColors.WindowText, st.ForeColor)
             _editor.Bounds = Rectangle.Inflate(rect, -1, -1)
+            If _editor.Height < rect.Height - 2 Then _editor.Top = rect.Top + (rect.Height - _editor.Height) \ 2
             AddHandler _editor.KeyDown, AddressOf Editor_KeyDown
             AddHandler _editor.KeyPress, AddressOf Editor_KeyPress
             AddHandler _editor.Leave, AddressOf Editor_Leave

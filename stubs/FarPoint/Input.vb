@@ -2,8 +2,6 @@
 ' borders: text boxes that take only what their kind allows and hold a typed Value kept within
 ' MinValue..MaxValue and shown with the given decimals.
 
-Imports System.Globalization
-
 Namespace FarPoint.Win.Input
 
     ''' <summary>A box's border: none (EmptyBorder) or a line of a colour (LineBorder).</summary>

@@ -2,9 +2,6 @@
 ' header cells, styles, the active cell and selections, sorting, row filters, and binding to a
 ' DataTable or DataView whose changes the sheet follows.
 
-Imports FarPoint.Win.Spread.CellType
-Imports FarPoint.Win.Spread.Model
-
 Namespace FarPoint.Win.Spread
 
     ''' <summary>The column header (or footer) rows above (below) the cells.</summary>
@@ -647,10 +644,11 @@ Namespace FarPoint.Win.Spread
                 Try
                     If _columnsDirty Then BuildColumns()
                     Dim existing As New Dictionary(Of DataRow, Row)
-                    Dim unbound As New List(Of Row)
-                    For Each r As Row In RowList.Items
+                    Dim unbound As New List(Of KeyValuePair(Of Integer, Row))
+                    For i As Integer = 0 To RowList.Items.Count - 1
+                        Dim r As Row = RowList.Items(i)
                         If r.DataRow Is Nothing Then
-                            unbound.Add(r)
+                            unbound.Add(New KeyValuePair(Of Integer, Row)(i, r))
                         ElseIf Not existing.ContainsKey(r.DataRow) Then
                             existing(r.DataRow) = r
                         End If
@@ -666,7 +664,10 @@ Namespace FarPoint.Win.Spread
                         End If
                         list.Add(r)
                     Next
-                    list.AddRange(unbound)
+                    ' Rows added to the sheet itself keep their places among the bound ones.
+                    For Each kv As KeyValuePair(Of Integer, Row) In unbound
+                        list.Insert(Math.Min(kv.Key, list.Count), kv.Value)
+                    Next
                     For Each r As Row In existing.Values
                         r.Owner = Nothing
                     Next

@@ -3,8 +3,6 @@
 ' text tip appearance. They keep what they are given; the grid draws with the colours, fonts,
 ' alignment, cell types and grid lines they hold.
 
-Imports FarPoint.Win.Spread.CellType
-
 Namespace FarPoint.Win
 
     ''' <summary>An image drawn in a cell, placed by its alignment.</summary>
