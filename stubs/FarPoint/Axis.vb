@@ -398,6 +398,19 @@ Namespace FarPoint.Win.Spread
         Friend Sub New(ByVal sheet As SheetView, ByVal isHeader As Boolean)
             MyBase.New(sheet, isHeader, If(isHeader, 40, 60))
         End Sub
+
+        ''' <summary>The column known by a name: its Tag, else its DataField, else its header text.</summary>
+        Default Public Overloads ReadOnly Property Item(ByVal name As String) As Column
+            Get
+                Sync()
+                For Each pick As Func(Of Column, String) In {Function(c As Column) TryCast(c._tag, String), Function(c As Column) c._dataField, Function(c As Column) c.Label}
+                    For Each c As Column In Items
+                        If String.Equals(pick(c), name, StringComparison.OrdinalIgnoreCase) Then Return c
+                    Next
+                Next
+                Return New Column
+            End Get
+        End Property
     End Class
 
 End Namespace

@@ -514,8 +514,7 @@ Namespace FarPoint.Win.Spread
             For Each rs As Slot In rows
                 For Each cs As Slot In cols
                     Dim rect As New Rectangle(cs.Pos, rs.Pos, cs.Size, rs.Size)
-                    Dim selected As Boolean = s.OperationMode <> OperationMode.ReadOnly AndAlso
-                        (s.IsSelected(rs.Index, cs.Index) OrElse (rowSelect AndAlso rs.Index = s.ActiveRowIndex)) AndAlso
+                    Dim selected As Boolean = (s.IsSelected(rs.Index, cs.Index) OrElse (rowSelect AndAlso rs.Index = s.ActiveRowIndex)) AndAlso
                         Not (s.OperationMode = OperationMode.Normal AndAlso rs.Index = s.ActiveRowIndex AndAlso cs.Index = s.ActiveColumnIndex)
                     PaintCell(g, s, s.DataArea, rs.Index, cs.Index, rect, selected)
                     If hLine IsNot Nothing AndAlso hLine.Visible Then
@@ -532,7 +531,7 @@ Namespace FarPoint.Win.Spread
             Next
             ' The selection renderer paints over whole selected blocks.
             If s.SelectionStyle = SelectionStyles.SelectionRenderer OrElse s.SelectionStyle = SelectionStyles.Both Then
-                If SelectionRenderer IsNot Nothing AndAlso s.OperationMode <> OperationMode.ReadOnly Then
+                If SelectionRenderer IsNot Nothing Then
                     For Each rs As Slot In rows
                         If cols.Count = 0 Then Exit For
                         Dim first As Integer = -1, last As Integer = -1
@@ -547,7 +546,7 @@ Namespace FarPoint.Win.Spread
                 End If
             End If
             ' Focus frame on the active cell.
-            If ContainsFocus AndAlso s.OperationMode <> OperationMode.ReadOnly Then
+            If ContainsFocus Then
                 Dim fr As DefaultFocusIndicatorRenderer = TryCast(FocusRenderer, DefaultFocusIndicatorRenderer)
                 For Each rs As Slot In rows
                     If rs.Index <> s.ActiveRowIndex Then Continue For
@@ -755,9 +754,9 @@ Namespace FarPoint.Win.Spread
                 Case AreaKind.ColumnHeader
                     If e.Button = MouseButtons.Left AndAlso row = s.ColumnHeader.RowCount - 1 Then
                         Dim c As Column = s.ColumnList.Items(col)
-                        Dim rect As Rectangle = CellRect(s, Math.Max(0, s.TopRow), col)
                         Dim v As Rectangle = ViewRect()
-                        If c._allowAutoFilter AndAlso rect.Width > 0 AndAlso e.X >= rect.Right - 18 Then
+                        Dim slot As Slot = ColumnSlots(s, v.Left + RowHeaderWidth(s), v.Right).First(Function(x) x.Index = col)
+                        If c._allowAutoFilter AndAlso e.X >= slot.Pos + slot.Size - 18 Then
                             ShowFilterMenu(s, col, New Point(e.X, e.Y))
                         ElseIf c._allowAutoSort Then
                             s.AutoSortColumn(col)
@@ -908,8 +907,8 @@ Namespace FarPoint.Win.Spread
         Private Function Lookup(ByVal keyData As Keys) As Object
             Dim k As New Keystroke(keyData And Keys.KeyCode, keyData And Keys.Modifiers)
             If _editor IsNot Nothing Then
-                Dim a As Object = _ancestorMap.Get(k)
-                If a IsNot Nothing AndAlso a IsNot SpreadActions.MoveToNextColumn AndAlso a IsNot SpreadActions.MoveToPreviousColumn Then Return a
+                ' While editing, the editor's keys apply, less those the window turned off.
+                If _ancestorMap.Get(k) Is SpreadActions.None Then Return SpreadActions.None
                 Return _editingMap.Get(k)
             End If
             Dim r As Object = _focusedMap.Get(k)
@@ -953,12 +952,8 @@ Namespace FarPoint.Win.Spread
             Dim r As Integer = s.ActiveRowIndex, c As Integer = s.ActiveColumnIndex
             Dim page As Integer = Math.Max(1, RowSlots(s, 0, ViewRect.Height - ColumnHeaderHeight(s)).Count - 1)
             Select Case CStr(action)
-                Case "StartEditing" : Return StartEditing(Nothing)
                 Case "StopEditing" : StopEditing(True) : Return True
                 Case "CancelEditing" : StopEditing(False) : Return True
-                Case "ClipboardCopy"
-                    If s.RowCount > 0 AndAlso s.ColumnCount > 0 Then Clipboard.SetText(s.GetText(r, c) & " ")
-                    Return True
                 Case "MoveToNextRow" : r = NextShown(s, r, 1)
                 Case "MoveToPreviousRow" : r = NextShown(s, r, -1)
                 Case "MoveToNextPageOfRows" : r = NextShown(s, r, page)

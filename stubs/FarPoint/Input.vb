@@ -142,6 +142,17 @@ Namespace FarPoint.Win.Input
             Return Math.Max(Lowest, Math.Min(Highest, d))
         End Function
 
+        Protected Function ToDouble(ByVal value As Object) As Double
+            Dim d As Double
+            If value Is Nothing OrElse IsDBNull(value) Then Return 0
+            If TypeOf value Is String Then Return If(Double.TryParse(DirectCast(value, String), NumberStyles.Any, Nfi, d), d, 0)
+            Try
+                Return Convert.ToDouble(value, CultureInfo.InvariantCulture)
+            Catch ex As InvalidCastException
+                Return 0
+            End Try
+        End Function
+
         Protected Sub ShowNumber(ByVal d As Double)
             d = Math.Max(Lowest, Math.Min(Highest, d))
             Dim fmt As String = "0"
@@ -169,12 +180,13 @@ Namespace FarPoint.Win.Input
         Public Property MinValue As Integer = Integer.MinValue
         Public Property MaxValue As Integer = Integer.MaxValue
 
-        Public Property Value As Integer
+        ''' <summary>The Integer shown; anything set that is not a number shows as 0.</summary>
+        Public Property Value As Object
             Get
                 Return CInt(Number)
             End Get
-            Set(ByVal value As Integer)
-                ShowNumber(value)
+            Set(ByVal value As Object)
+                ShowNumber(ToDouble(value))
             End Set
         End Property
 
@@ -204,12 +216,13 @@ Namespace FarPoint.Win.Input
         Public Property MinValue As Double = -99999999999999.0
         Public Property MaxValue As Double = 99999999999999.0
 
-        Public Property Value As Double
+        ''' <summary>The Double shown; anything set that is not a number shows as 0.</summary>
+        Public Property Value As Object
             Get
                 Return Math.Round(Number, Math.Max(0, Math.Min(15, DecimalPlaces)))
             End Get
-            Set(ByVal value As Double)
-                ShowNumber(value)
+            Set(ByVal value As Object)
+                ShowNumber(ToDouble(value))
             End Set
         End Property
 
@@ -239,12 +252,13 @@ Namespace FarPoint.Win.Input
         Public Property MinValue As Decimal = -99999999999999D
         Public Property MaxValue As Decimal = 99999999999999D
 
-        Public Property Value As Decimal
+        ''' <summary>The Decimal shown; anything set that is not a number shows as 0.</summary>
+        Public Property Value As Object
             Get
                 Return Math.Round(CDec(Number), Math.Max(0, Math.Min(15, DecimalPlaces)))
             End Get
-            Set(ByVal value As Decimal)
-                ShowNumber(CDbl(value))
+            Set(ByVal value As Object)
+                ShowNumber(ToDouble(value))
             End Set
         End Property
 

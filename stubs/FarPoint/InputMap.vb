@@ -44,10 +44,8 @@ Namespace FarPoint.Win.Spread
         Public Shared ReadOnly MoveToLastCell As Object = "MoveToLastCell"
         Public Shared ReadOnly MoveToNextColumnWrap As Object = "MoveToNextColumnWrap"
         Public Shared ReadOnly MoveToPreviousColumnWrap As Object = "MoveToPreviousColumnWrap"
-        Public Shared ReadOnly StartEditing As Object = "StartEditing"
         Public Shared ReadOnly StopEditing As Object = "StopEditing"
         Public Shared ReadOnly CancelEditing As Object = "CancelEditing"
-        Public Shared ReadOnly ClipboardCopy As Object = "ClipboardCopy"
 
         Private Sub New()
         End Sub
@@ -97,8 +95,6 @@ Namespace FarPoint.Win.Spread
             m.Put(New Keystroke(Keys.Tab, n), SpreadActions.MoveToNextColumnWrap)
             m.Put(New Keystroke(Keys.Tab, Keys.Shift), SpreadActions.MoveToPreviousColumnWrap)
             m.Put(New Keystroke(Keys.Enter, n), SpreadActions.MoveToNextRow)
-            m.Put(New Keystroke(Keys.F2, n), SpreadActions.StartEditing)
-            m.Put(New Keystroke(Keys.C, Keys.Control), SpreadActions.ClipboardCopy)
             Return m
         End Function
 
