@@ -130,13 +130,6 @@ Namespace FarPoint.Win.Spread
             End Set
         End Property
 
-        Public Sub ResetBackColor()
-            ForAll(Sub(a) a.Style.ResetBackColor())
-        End Sub
-
-        Public Sub ResetForeColor()
-            ForAll(Sub(a) a.Style.ResetForeColor())
-        End Sub
     End Class
 
     Public Class Row
@@ -159,24 +152,6 @@ Namespace FarPoint.Win.Spread
                 ForAll(Sub(a) a.Size = value)
             End Set
         End Property
-
-        Public Property Label As String
-            Get
-                Dim h As RowHeader = OwnerSheetHeader()
-                If h Is Nothing Then Return ""
-                Return h.Cells(Index, h.ColumnCount - 1).Text
-            End Get
-            Set(ByVal value As String)
-                Dim h As RowHeader = OwnerSheetHeader()
-                If h IsNot Nothing AndAlso h.ColumnCount > 0 Then h.Cells(Index, h.ColumnCount - 1).Value = value
-            End Set
-        End Property
-
-        Private Function OwnerSheetHeader() As RowHeader
-            Dim o As Rows = TryCast(Self.Owner, Rows)
-            If o Is Nothing OrElse o.IsHeader Then Return Nothing
-            Return o.Sheet.RowHeader
-        End Function
     End Class
 
     Public Class Column
@@ -233,17 +208,12 @@ Namespace FarPoint.Win.Spread
         End Property
 
         ''' <summary>The text of the column's header cell (its lowest header row).</summary>
-        Public Property Label As String
+        Friend ReadOnly Property Label As String
             Get
                 Dim o As Columns = TryCast(Self.Owner, Columns)
                 If o Is Nothing OrElse o.IsHeader OrElse o.Sheet.ColumnHeader.RowCount = 0 Then Return ""
                 Return o.Sheet.ColumnHeader.Cells(o.Sheet.ColumnHeader.RowCount - 1, Index).Text
             End Get
-            Set(ByVal value As String)
-                Dim o As Columns = TryCast(Self.Owner, Columns)
-                If o Is Nothing OrElse o.IsHeader OrElse o.Sheet.ColumnHeader.RowCount = 0 Then Return
-                o.Sheet.ColumnHeader.Cells(o.Sheet.ColumnHeader.RowCount - 1, Index).Value = value
-            End Set
         End Property
 
         ''' <summary>The width that shows the header and every cell of the column unclipped.</summary>
@@ -329,7 +299,7 @@ Namespace FarPoint.Win.Spread
             Return New T
         End Function
 
-        Public Function [Get](ByVal first As Integer, ByVal last As Integer) As T
+        Friend Function [Get](ByVal first As Integer, ByVal last As Integer) As T
             Sync()
             Dim block As New T
             block.Range = New List(Of AxisBase)

@@ -73,15 +73,6 @@ Namespace FarPoint.Win.Spread.CellType
 
         Public Property MaxLength As Integer = 255
         Public Property CharacterCasing As CharacterCasing = CharacterCasing.Normal
-        Public Property Multiline As Boolean
-        Public Property PasswordChar As Char
-
-        Friend Overrides Function Format(ByVal value As Object) As String
-            Dim s As String = MyBase.Format(value)
-            If PasswordChar <> Nothing Then Return New String(PasswordChar, s.Length)
-            Return s
-        End Function
-
         Friend Overrides Function Parse(ByVal text As String) As Object
             If text Is Nothing Then Return Nothing
             If MaxLength > 0 AndAlso text.Length > MaxLength Then text = text.Substring(0, MaxLength)
@@ -101,13 +92,11 @@ Namespace FarPoint.Win.Spread.CellType
         Inherits BaseCellType
 
         Public Property DecimalPlaces As Integer = 2
-        Public Property DecimalSeparator As String = "."
         Public Property Separator As String = ","
         Public Property ShowSeparator As Boolean
         Public Property FixedPoint As Boolean = True
         Public Property MaximumValue As Double = 99999999999999.0
-        Public Property MinimumValue As Double = -99999999999999.0
-        Public Property LeadingZero As Boolean = True
+        Private Const MinimumValue As Double = -99999999999999.0
 
         Friend Overrides ReadOnly Property DefaultAlignment As CellHorizontalAlignment
             Get
@@ -117,7 +106,6 @@ Namespace FarPoint.Win.Spread.CellType
 
         Protected Function NumberFormat() As NumberFormatInfo
             Dim nfi As NumberFormatInfo = DirectCast(CultureInfo.InvariantCulture.NumberFormat.Clone, NumberFormatInfo)
-            nfi.NumberDecimalSeparator = If(String.IsNullOrEmpty(DecimalSeparator), ".", DecimalSeparator)
             nfi.NumberGroupSeparator = If(Separator, ",")
             Return nfi
         End Function
@@ -145,7 +133,6 @@ Namespace FarPoint.Win.Spread.CellType
             Dim places As Integer = Math.Max(0, Math.Min(15, DecimalPlaces))
             Dim fmt As String = If(ShowSeparator, "#,##0", "0")
             If places > 0 Then fmt &= "." & New String(If(FixedPoint, "0"c, "#"c), places)
-            If Not LeadingZero Then fmt = fmt.Replace("0.", "#.")
             Return Decorate(d.ToString(fmt, NumberFormat))
         End Function
 
@@ -171,10 +158,9 @@ Namespace FarPoint.Win.Spread.CellType
         Inherits NumberCellType
 
         Public Property CurrencySymbol As String = CultureInfo.CurrentCulture.NumberFormat.CurrencySymbol
-        Public Property ShowCurrencySymbol As Boolean = True
 
         Protected Overrides Function Decorate(ByVal text As String) As String
-            If Not ShowCurrencySymbol OrElse String.IsNullOrEmpty(CurrencySymbol) Then Return text
+            If String.IsNullOrEmpty(CurrencySymbol) Then Return text
             If text.StartsWith("-") Then Return "-" & CurrencySymbol & text.Substring(1)
             Return CurrencySymbol & text
         End Function
@@ -235,9 +221,6 @@ Namespace FarPoint.Win.Spread.CellType
     Public Class CheckBoxCellType
         Inherits BaseCellType
 
-        Public Property Caption As String = ""
-        Public Property ThreeState As Boolean
-
         Friend Overrides ReadOnly Property Kind As EditKind
             Get
                 Return EditKind.CheckBox
@@ -270,14 +253,12 @@ Namespace FarPoint.Win.Spread.CellType
         End Function
     End Class
 
-    ''' <summary>A drop-down list of Items; with Editable, other text may be typed too.</summary>
+    ''' <summary>A drop-down list of Items; other text may be typed too, up to MaxLength.</summary>
     Public Class ComboBoxCellType
         Inherits BaseCellType
 
         Public Property Items As String() = New String() {}
-        Public Property ItemData As String()
         Public Property MaxLength As Integer
-        Public Property Editable As Boolean
 
         Friend Overrides ReadOnly Property Kind As EditKind
             Get
@@ -292,13 +273,11 @@ Namespace FarPoint.Win.Spread.CellType
         End Function
     End Class
 
-    ''' <summary>A push button showing Text (or the cell's value); a click raises ButtonClicked.</summary>
+    ''' <summary>A push button showing the cell's value; a click raises ButtonClicked.</summary>
     Public Class ButtonCellType
         Inherits BaseCellType
 
-        Public Property Text As String = ""
         Public Property ButtonColor As Color = SystemColors.Control
-        Public Property TextColor As Color = SystemColors.ControlText
 
         Friend Overrides ReadOnly Property Kind As EditKind
             Get
@@ -311,11 +290,6 @@ Namespace FarPoint.Win.Spread.CellType
                 Return CellHorizontalAlignment.Center
             End Get
         End Property
-
-        Friend Overrides Function Format(ByVal value As Object) As String
-            If Not String.IsNullOrEmpty(Text) Then Return Text
-            Return MyBase.Format(value)
-        End Function
     End Class
 
 End Namespace

@@ -173,18 +173,6 @@ Namespace FarPoint.Win.Spread
             _area = area : _row = row : _column = column : _row2 = row2 : _column2 = column2
         End Sub
 
-        Public ReadOnly Property Row As Integer
-            Get
-                Return _row
-            End Get
-        End Property
-
-        Public ReadOnly Property Column As Integer
-            Get
-                Return _column
-            End Get
-        End Property
-
         Private Sub ForAll(ByVal action As Action(Of Integer, Integer))
             For r As Integer = _row To _row2
                 For c As Integer = _column To _column2

@@ -50,7 +50,6 @@ Namespace FarPoint.Win.Spread
         Public Property RowStart As Integer = -1
         Public Property RowEnd As Integer = -1
         Public Property Header As String = ""
-        Public Property Footer As String = ""
         Public Property Orientation As PrintOrientation
         Public Property Margin As PrintMargin = New PrintMargin
         Public Property Preview As Boolean
@@ -171,7 +170,7 @@ Namespace FarPoint.Win.Spread
             If st.HorizontalAlignment <> CellHorizontalAlignment.General Then Return False
             Dim ct As CellType.BaseCellType = TryCast(st.CellType, CellType.BaseCellType)
             If ct IsNot Nothing Then Return ct.DefaultAlignment = CellHorizontalAlignment.Right
-            Dim v As Object = GetValue(r, c)
+            Dim v As Object = DataArea.GetValue(r, c)
             Return v IsNot Nothing AndAlso IsNumeric(v) AndAlso Not TypeOf v Is String
         End Function
     End Class
@@ -228,7 +227,7 @@ Namespace FarPoint.Win.Spread
                     For Each r As Integer In s.ExportRows(Not filtered)
                         w.WriteStartElement("Row", ss)
                         For Each c As Integer In cols
-                            Dim v As Object = s.GetValue(r, c)
+                            Dim v As Object = s.DataArea.GetValue(r, c)
                             Dim ct As CellType.BaseCellType = s.DataArea.GetCellType(r, c)
                             If TypeOf v Is DateTime AndAlso ct Is Nothing Then
                                 WriteExcelCell(w, ss, v, "date")
@@ -276,7 +275,7 @@ Namespace FarPoint.Win.Spread
         ''' Prints a sheet with its PrintInfo: to a PDF file when PrintToPdf is set, else to the
         ''' default printer, or to a print preview window when Preview is set.
         ''' </summary>
-        Public Sub PrintSheet(ByVal sheetIndex As Integer)
+        Friend Sub PrintSheet(ByVal sheetIndex As Integer)
             If sheetIndex < 0 OrElse sheetIndex >= _sheets.Count Then Return
             Dim s As SheetView = _sheets(sheetIndex)
             Dim pi As PrintInfo = If(s.PrintInfo, New PrintInfo)

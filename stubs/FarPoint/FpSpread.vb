@@ -450,7 +450,7 @@ Namespace FarPoint.Win.Spread
             Invalidate()
         End Sub
 
-        Public Sub ShowColumn(ByVal sheetIndex As Integer, ByVal column As Integer, ByVal position As HorizontalPosition)
+        Friend Sub ShowColumn(ByVal sheetIndex As Integer, ByVal column As Integer, ByVal position As HorizontalPosition)
             If sheetIndex < 0 OrElse sheetIndex >= _sheets.Count Then Return
             Dim s As SheetView = _sheets(sheetIndex)
             If column < s.FrozenColumnCount OrElse column >= s.ColumnCount Then Return
@@ -571,7 +571,7 @@ Namespace FarPoint.Win.Spread
                             Next
                         Next
                     End If
-                    PaintHeaderCell(g, s, hdr, hs.Index, cs.Index, rect, s.ColumnHeader.VerticalGridLine)
+                    PaintHeaderCell(g, s, hdr, hs.Index, cs.Index, rect, If(s.ColumnHeaderVerticalGridLine, s.ColumnHeader.VerticalGridLine))
                     If hs.Index = s.ColumnHeader.RowCount - 1 OrElse (d IsNot Nothing AndAlso hs.Index + d.RowSpan >= s.ColumnHeader.RowCount) Then
                         PaintHeaderMarks(g, s, cs.Index, rect)
                     End If
@@ -661,7 +661,7 @@ Namespace FarPoint.Win.Spread
                     g.FillRectangle(b, btn)
                 End Using
                 ControlPaint.DrawBorder3D(g, btn, Border3DStyle.Raised)
-                fore = DirectCast(ct, ButtonCellType).TextColor
+                fore = SystemColors.ControlText
             End If
             Dim text As String = area.GetText(row, column)
             If _editor IsNot Nothing AndAlso s Is _editSheet AndAlso row = _editRow AndAlso column = _editCol Then Return
@@ -683,10 +683,14 @@ Namespace FarPoint.Win.Spread
             Using b As New SolidBrush(back)
                 g.FillRectangle(b, rect)
             End Using
-            Using p As New Pen(If(line IsNot Nothing AndAlso line.Visible, line.Color, SystemColors.ControlDark))
+            Using p As New Pen(SystemColors.ControlDark)
                 g.DrawLine(p, rect.Left, rect.Bottom - 1, rect.Right - 1, rect.Bottom - 1)
-                g.DrawLine(p, rect.Right - 1, rect.Top, rect.Right - 1, rect.Bottom - 1)
             End Using
+            If line Is Nothing OrElse line.Visible Then
+                Using p As New Pen(If(line Is Nothing, SystemColors.ControlDark, line.Color), If(line Is Nothing, 1, line.Width))
+                    g.DrawLine(p, rect.Right - 1, rect.Top, rect.Right - 1, rect.Bottom - 1)
+                End Using
+            End If
             Dim h As CellHorizontalAlignment = st.HorizontalAlignment
             If h = CellHorizontalAlignment.General Then h = CellHorizontalAlignment.Center
             Dim text As String = area.GetText(row, column)
@@ -1035,10 +1039,10 @@ Namespace FarPoint.Win.Spread
             Dim current As String = s.DataArea.GetText(row, col)
             If kind = EditKind.ComboBox Then
                 Dim combo As ComboBoxCellType = DirectCast(ct, ComboBoxCellType)
-                Dim cb As New ComboBox With {.DropDownStyle = If(combo.Editable, ComboBoxStyle.DropDown, ComboBoxStyle.DropDownList)}
+                Dim cb As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDown}
                 cb.Items.AddRange(combo.Items)
-                cb.SelectedIndex = Array.IndexOf(combo.Items, current)
-                If combo.Editable Then cb.Text = If(text, current)
+                If combo.MaxLength > 0 Then cb.MaxLength = combo.MaxLength
+                cb.Text = If(text, current)
                 AddHandler cb.SelectedIndexChanged, AddressOf Editor_TextChanged
                 _editor = cb
             Else

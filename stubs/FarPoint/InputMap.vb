@@ -5,47 +5,41 @@ Namespace FarPoint.Win.Spread
 
     ''' <summary>A key with its modifier keys (Keys.Tab, Keys.None), or a typed character.</summary>
     Public Class Keystroke
-        Public ReadOnly Property KeyCode As Keys
-        Public ReadOnly Property Modifiers As Keys
-        Public ReadOnly Property OnKeyRelease As Boolean
+        Private ReadOnly _keyCode As Keys
+        Private ReadOnly _modifiers As Keys
 
         Public Sub New(ByVal keyCode As Keys, ByVal modifiers As Keys)
-            Me.New(keyCode, modifiers, False)
-        End Sub
-
-        Public Sub New(ByVal keyCode As Keys, ByVal modifiers As Keys, ByVal onKeyRelease As Boolean)
-            _KeyCode = keyCode And Keys.KeyCode
-            _Modifiers = (modifiers Or keyCode) And Keys.Modifiers
-            _OnKeyRelease = onKeyRelease
+            _keyCode = keyCode And Keys.KeyCode
+            _modifiers = (modifiers Or keyCode) And Keys.Modifiers
         End Sub
 
         Public Overrides Function Equals(ByVal obj As Object) As Boolean
             Dim k As Keystroke = TryCast(obj, Keystroke)
-            Return k IsNot Nothing AndAlso k.KeyCode = KeyCode AndAlso k.Modifiers = Modifiers AndAlso k.OnKeyRelease = OnKeyRelease
+            Return k IsNot Nothing AndAlso k._keyCode = _keyCode AndAlso k._modifiers = _modifiers
         End Function
 
         Public Overrides Function GetHashCode() As Integer
-            Return CInt(KeyCode) Xor (CInt(Modifiers) >> 8) Xor If(OnKeyRelease, &H40000000, 0)
+            Return CInt(_keyCode) Xor (CInt(_modifiers) >> 8)
         End Function
     End Class
 
     ''' <summary>The actions a key can be bound to. None makes the grid ignore the key.</summary>
     Public NotInheritable Class SpreadActions
         Public Shared ReadOnly None As Object = "None"
-        Public Shared ReadOnly MoveToNextRow As Object = "MoveToNextRow"
-        Public Shared ReadOnly MoveToPreviousRow As Object = "MoveToPreviousRow"
-        Public Shared ReadOnly MoveToNextColumn As Object = "MoveToNextColumn"
-        Public Shared ReadOnly MoveToPreviousColumn As Object = "MoveToPreviousColumn"
-        Public Shared ReadOnly MoveToNextPageOfRows As Object = "MoveToNextPageOfRows"
-        Public Shared ReadOnly MoveToPreviousPageOfRows As Object = "MoveToPreviousPageOfRows"
-        Public Shared ReadOnly MoveToFirstColumn As Object = "MoveToFirstColumn"
-        Public Shared ReadOnly MoveToLastColumn As Object = "MoveToLastColumn"
-        Public Shared ReadOnly MoveToFirstCell As Object = "MoveToFirstCell"
-        Public Shared ReadOnly MoveToLastCell As Object = "MoveToLastCell"
-        Public Shared ReadOnly MoveToNextColumnWrap As Object = "MoveToNextColumnWrap"
-        Public Shared ReadOnly MoveToPreviousColumnWrap As Object = "MoveToPreviousColumnWrap"
-        Public Shared ReadOnly StopEditing As Object = "StopEditing"
-        Public Shared ReadOnly CancelEditing As Object = "CancelEditing"
+        Friend Shared ReadOnly MoveToNextRow As Object = "MoveToNextRow"
+        Friend Shared ReadOnly MoveToPreviousRow As Object = "MoveToPreviousRow"
+        Friend Shared ReadOnly MoveToNextColumn As Object = "MoveToNextColumn"
+        Friend Shared ReadOnly MoveToPreviousColumn As Object = "MoveToPreviousColumn"
+        Friend Shared ReadOnly MoveToNextPageOfRows As Object = "MoveToNextPageOfRows"
+        Friend Shared ReadOnly MoveToPreviousPageOfRows As Object = "MoveToPreviousPageOfRows"
+        Friend Shared ReadOnly MoveToFirstColumn As Object = "MoveToFirstColumn"
+        Friend Shared ReadOnly MoveToLastColumn As Object = "MoveToLastColumn"
+        Friend Shared ReadOnly MoveToFirstCell As Object = "MoveToFirstCell"
+        Friend Shared ReadOnly MoveToLastCell As Object = "MoveToLastCell"
+        Friend Shared ReadOnly MoveToNextColumnWrap As Object = "MoveToNextColumnWrap"
+        Friend Shared ReadOnly MoveToPreviousColumnWrap As Object = "MoveToPreviousColumnWrap"
+        Friend Shared ReadOnly StopEditing As Object = "StopEditing"
+        Friend Shared ReadOnly CancelEditing As Object = "CancelEditing"
 
         Private Sub New()
         End Sub
@@ -66,12 +60,8 @@ Namespace FarPoint.Win.Spread
             _map(key) = action
         End Sub
 
-        Public Sub Remove(ByVal key As Keystroke)
-            _map.Remove(key)
-        End Sub
-
         ''' <summary>The action bound to a key, or Nothing when the key is not in the map.</summary>
-        Public Function [Get](ByVal key As Keystroke) As Object
+        Friend Function [Get](ByVal key As Keystroke) As Object
             Dim a As Object = Nothing
             If _map.TryGetValue(key, a) Then Return a
             If _parent IsNot Nothing Then Return _parent.Get(key)

@@ -36,16 +36,16 @@ Namespace FarPoint.Win.Spread
 
     ''' <summary>One sort key: a column (or row) index, the direction and the comparer to use.</summary>
     Public Class SortInfo
-        Public ReadOnly Property Index As Integer
-        Public ReadOnly Property Ascending As Boolean
-        Public ReadOnly Property Comparer As Collections.IComparer
+        Friend ReadOnly Index As Integer
+        Friend ReadOnly Ascending As Boolean
+        Friend ReadOnly Comparer As Collections.IComparer
 
-        Public Sub New(ByVal index As Integer, ByVal ascending As Boolean)
+        Friend Sub New(ByVal index As Integer, ByVal ascending As Boolean)
             Me.New(index, ascending, Nothing)
         End Sub
 
         Public Sub New(ByVal index As Integer, ByVal ascending As Boolean, ByVal comparer As Collections.IComparer)
-            _Index = index : _Ascending = ascending : _Comparer = comparer
+            Me.Index = index : Me.Ascending = ascending : Me.Comparer = comparer
         End Sub
     End Class
 

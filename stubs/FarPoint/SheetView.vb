@@ -258,12 +258,9 @@ Namespace FarPoint.Win.Spread
         Public Property SheetCornerStyleName As String
         Public Property HorizontalGridLine As GridLine = New GridLine(GridLineType.Flat, Color.LightGray)
         Public Property VerticalGridLine As GridLine = New GridLine(GridLineType.Flat, Color.LightGray)
-        Public Property SheetCornerHorizontalGridLine As GridLine
         Public Property SheetCornerVerticalGridLine As GridLine
-        Public Property ColumnHeaderHorizontalGridLine As GridLine
         Public Property ColumnHeaderVerticalGridLine As GridLine
         Public Property DataAutoSizeColumns As Boolean = True
-        Public Property DataAutoHeadings As Boolean = True
         Public Property PrintInfo As PrintInfo = New PrintInfo
         Public Property AllowGroup As Boolean
         Public Property GroupBarVisible As Boolean
@@ -375,15 +372,6 @@ Namespace FarPoint.Win.Spread
             End Set
         End Property
 
-        Public Property ColumnHeaderVisible As Boolean
-            Get
-                Return _columnHeader.Visible
-            End Get
-            Set(ByVal value As Boolean)
-                _columnHeader.Visible = value
-            End Set
-        End Property
-
         Public Property RowHeaderColumnCount As Integer
             Get
                 Return _rowHeader.ColumnCount
@@ -421,18 +409,6 @@ Namespace FarPoint.Win.Spread
             Return DataArea.GetText(row, column)
         End Function
 
-        Public Sub SetText(ByVal row As Integer, ByVal column As Integer, ByVal value As String)
-            DataArea.SetText(row, column, value)
-        End Sub
-
-        Public Function GetValue(ByVal row As Integer, ByVal column As Integer) As Object
-            Return DataArea.GetValue(row, column)
-        End Function
-
-        Public Sub SetValue(ByVal row As Integer, ByVal column As Integer, ByVal value As Object)
-            DataArea.SetValue(row, column, value)
-        End Sub
-
 #Region " Active cell and selections "
 
         Public Property ActiveRowIndex As Integer
@@ -465,12 +441,6 @@ Namespace FarPoint.Win.Spread
             End Get
         End Property
 
-        Public ReadOnly Property ActiveColumn As Column
-            Get
-                Return ColumnList.Get(ActiveColumnField)
-            End Get
-        End Property
-
         Public Sub SetActiveCell(ByVal row As Integer, ByVal column As Integer)
             ActiveRowField = row
             ActiveColumnField = column
@@ -487,7 +457,7 @@ Namespace FarPoint.Win.Spread
             Return Selections(index)
         End Function
 
-        Public ReadOnly Property SelectionCount As Integer
+        Friend ReadOnly Property SelectionCount As Integer
             Get
                 Return Selections.Count
             End Get
@@ -496,11 +466,6 @@ Namespace FarPoint.Win.Spread
         Public Sub AddSelection(ByVal row As Integer, ByVal column As Integer, ByVal rowCount As Integer, ByVal columnCount As Integer)
             If SelectionPolicy = SelectionPolicy.Single OrElse SelectionPolicy = SelectionPolicy.Range Then Selections.Clear()
             Selections.Add(New CellRange(row, column, rowCount, columnCount))
-            Changed()
-        End Sub
-
-        Public Sub ClearSelection()
-            Selections.Clear()
             Changed()
         End Sub
 
@@ -612,11 +577,9 @@ Namespace FarPoint.Win.Spread
                 ColumnList.Items.Add(col)
             Next
             If _columnHeader.RowCount = 0 Then _columnHeader.RowCount = 1
-            If DataAutoHeadings Then
-                For c As Integer = 0 To ColumnList.Items.Count - 1
-                    _columnHeader.Area.Data(_columnHeader.RowCount - 1, c, True).Value = ColumnList.Items(c)._dataField
-                Next
-            End If
+            For c As Integer = 0 To ColumnList.Items.Count - 1
+                _columnHeader.Area.Data(_columnHeader.RowCount - 1, c, True).Value = ColumnList.Items(c)._dataField
+            Next
         End Sub
 
         Private Sub View_ListChanged(ByVal sender As Object, ByVal e As ComponentModel.ListChangedEventArgs)
@@ -780,7 +743,7 @@ Namespace FarPoint.Win.Spread
             Dim font As Font = If(_defaultStyle.Font, If(Owner IsNot Nothing, Owner.Font, Control.DefaultFont))
             Dim w As Integer = 20
             If rowHeader Then
-                For r As Integer = 0 To Math.Min(RowList.Items.Count, 500) - 1
+                For r As Integer = 0 To Math.Min(RowList.Items.Count, 100) - 1
                     w = Math.Max(w, TextRenderer.MeasureText(_rowHeader.Area.GetText(r, column), font).Width + 6)
                 Next
                 Return w
@@ -789,7 +752,7 @@ Namespace FarPoint.Win.Spread
                 Dim hf As Font = If(_columnHeader.Area.GetStyle(r, column).Font, font)
                 w = Math.Max(w, TextRenderer.MeasureText(_columnHeader.Area.GetText(r, column), hf).Width + 10)
             Next
-            For r As Integer = 0 To Math.Min(RowList.Items.Count, 500) - 1
+            For r As Integer = 0 To Math.Min(RowList.Items.Count, 100) - 1
                 w = Math.Max(w, TextRenderer.MeasureText(DataArea.GetText(r, column), font).Width + 6)
             Next
             Return w

@@ -120,11 +120,11 @@ Namespace FarPoint.Win.Spread
         Public Property NoteIndicatorColor As Color = Color.Red
         Public Property VisualStyles As VisualStyles = VisualStyles.Auto
 
-        Public Sub ResetBackColor()
+        Friend Sub ResetBackColor()
             _backColor = Nothing : Notify()
         End Sub
 
-        Public Sub ResetForeColor()
+        Friend Sub ResetForeColor()
             _foreColor = Nothing : Notify()
         End Sub
 
@@ -235,22 +235,22 @@ Namespace FarPoint.Win.Spread
     ''' alternating row colours. Apply copies them onto a sheet (or every sheet of a grid).
     ''' </summary>
     Public Class SheetSkin
-        Public ReadOnly Property Name As String
-        Public ReadOnly Property BackColor As Color
-        Public ReadOnly Property CellBackColor As Color
-        Public ReadOnly Property CellForeColor As Color
-        Public ReadOnly Property GridLineColor As Color
-        Public ReadOnly Property GridLines As GridLines
-        Public ReadOnly Property HeaderBackColor As Color
-        Public ReadOnly Property HeaderForeColor As Color
-        Public ReadOnly Property LockedBackColor As Color
-        Public ReadOnly Property LockedForeColor As Color
-        Public ReadOnly Property SelectionBackColor As Color
-        Public ReadOnly Property SelectionForeColor As Color
-        Public ReadOnly Property OddRowBackColor As Color
-        Public ReadOnly Property EvenRowBackColor As Color
-        Public ReadOnly Property Flags As Boolean()
-        Public ReadOnly Property StyleNames As String()
+        Friend ReadOnly Property Name As String
+        Friend ReadOnly Property BackColor As Color
+        Friend ReadOnly Property CellBackColor As Color
+        Friend ReadOnly Property CellForeColor As Color
+        Friend ReadOnly Property GridLineColor As Color
+        Friend ReadOnly Property GridLines As GridLines
+        Friend ReadOnly Property HeaderBackColor As Color
+        Friend ReadOnly Property HeaderForeColor As Color
+        Friend ReadOnly Property LockedBackColor As Color
+        Friend ReadOnly Property LockedForeColor As Color
+        Friend ReadOnly Property SelectionBackColor As Color
+        Friend ReadOnly Property SelectionForeColor As Color
+        Friend ReadOnly Property OddRowBackColor As Color
+        Friend ReadOnly Property EvenRowBackColor As Color
+        Friend ReadOnly Property Flags As Boolean()
+        Friend ReadOnly Property StyleNames As String()
 
         Public Sub New(ByVal name As String, ByVal backColor As Color, ByVal cellBackColor As Color, ByVal cellForeColor As Color,
                        ByVal gridLineColor As Color, ByVal gridLines As GridLines, ByVal headerBackColor As Color, ByVal headerForeColor As Color,
@@ -298,8 +298,8 @@ Namespace FarPoint.Win.Spread
             If Not BackColor.IsEmpty Then sheet.GrayAreaBackColor = BackColor
             If Not CellBackColor.IsEmpty Then sheet.DefaultStyle.BackColor = CellBackColor
             If Not CellForeColor.IsEmpty Then sheet.DefaultStyle.ForeColor = CellForeColor
-            Dim line As New GridLine(If(GridLineColor.IsEmpty, Color.LightGray, GridLineColor))
-            Dim none As New GridLine(GridLineType.None)
+            Dim line As New GridLine(GridLineType.Flat, If(GridLineColor.IsEmpty, Color.LightGray, GridLineColor))
+            Dim none As New GridLine(GridLineType.None, Color.Empty)
             sheet.HorizontalGridLine = If((GridLines And GridLines.Horizontal) <> 0, line, none)
             sheet.VerticalGridLine = If((GridLines And GridLines.Vertical) <> 0, line, none)
             If Not HeaderBackColor.IsEmpty Then
@@ -357,29 +357,13 @@ Namespace FarPoint.Win.Spread
         Public ReadOnly Property Type As GridLineType
         Public ReadOnly Property Color As Color
 
-        Public Sub New()
-            Me.New(GridLineType.Flat, Color.LightGray)
-        End Sub
-
         Public Sub New(ByVal type As GridLineType)
             Me.New(type, Color.LightGray)
-        End Sub
-
-        Public Sub New(ByVal color As Color)
-            Me.New(GridLineType.Flat, color)
         End Sub
 
         Public Sub New(ByVal type As GridLineType, ByVal color As Color)
             _Type = type
             _Color = color
-        End Sub
-
-        Public Sub New(ByVal type As GridLineType, ByVal color As Color, ByVal highlightColor As Color, ByVal shadowColor As Color)
-            Me.New(type, color)
-        End Sub
-
-        Public Sub New(ByVal type As GridLineType, ByVal color As Color, ByVal highlightColor As Color, ByVal shadowColor As Color, ByVal width As Integer)
-            Me.New(type, color)
         End Sub
 
         Friend ReadOnly Property Visible As Boolean
@@ -425,7 +409,7 @@ Namespace FarPoint.Win.Spread
 
     ''' <summary>Draws the frame around the active cell, with the given pen thickness.</summary>
     Public Class DefaultFocusIndicatorRenderer
-        Public ReadOnly Property Thickness As Integer
+        Friend ReadOnly Property Thickness As Integer
 
         Public Sub New()
             Me.New(1)
