@@ -140,9 +140,11 @@ Namespace FarPoint.Win.Spread.CellType
             Return text
         End Function
 
+        ''' <summary>The number in the text, within range and rounded to DecimalPlaces; other text stays text.</summary>
         Friend Overrides Function Parse(ByVal text As String) As Object
             Dim d As Double
-            If text Is Nothing OrElse Not ToNumber(Undecorate(text), d) Then Return Nothing
+            If String.IsNullOrEmpty(text) OrElse text.Trim = "" Then Return Nothing
+            If Not ToNumber(Undecorate(text), d) Then Return text
             If d > MaximumValue Then d = MaximumValue
             If d < MinimumValue Then d = MinimumValue
             Return Math.Round(d, Math.Max(0, Math.Min(15, DecimalPlaces)))
@@ -198,7 +200,7 @@ Namespace FarPoint.Win.Spread.CellType
             If TypeOf value Is TimeSpan Then Return (DateTime.Today + DirectCast(value, TimeSpan)).ToString(Pattern)
             If TypeOf value Is String Then
                 Dim d As Object = Parse(DirectCast(value, String))
-                If d IsNot Nothing Then Return DirectCast(d, DateTime).ToString(Pattern)
+                If TypeOf d Is DateTime Then Return DirectCast(d, DateTime).ToString(Pattern)
             End If
             Return MyBase.Format(value)
         End Function
@@ -208,7 +210,7 @@ Namespace FarPoint.Win.Spread.CellType
             Dim d As DateTime
             If DateTime.TryParseExact(text.Trim, Pattern, CultureInfo.CurrentCulture, DateTimeStyles.AllowWhiteSpaces, d) Then Return d
             If DateTime.TryParse(text, CultureInfo.CurrentCulture, DateTimeStyles.AllowWhiteSpaces, d) Then Return d
-            Return Nothing
+            Return text
         End Function
     End Class
 

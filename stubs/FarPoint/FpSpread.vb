@@ -940,6 +940,12 @@ Namespace FarPoint.Win.Spread
         Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
             MyBase.OnKeyPress(e)
             If e.Handled OrElse Char.IsControl(e.KeyChar) OrElse e.KeyChar = " "c AndAlso IsToggleCell() Then Return
+            Dim s As SheetView = ActiveSheet
+            If s Is Nothing Then Return
+            If TypeOf s.DataArea.GetCellType(s.ActiveRowIndex, s.ActiveColumnIndex) Is NumberCellType Then
+                NumberEditor_KeyPress(Me, e)
+                If e.Handled Then Return
+            End If
             If StartEditing(e.KeyChar.ToString) Then e.Handled = True
         End Sub
 
@@ -1052,6 +1058,7 @@ Namespace FarPoint.Win.Spread
                 tb.TextAlign = If(st.HorizontalAlignment = CellHorizontalAlignment.Right OrElse (ct IsNot Nothing AndAlso ct.DefaultAlignment = CellHorizontalAlignment.Right AndAlso st.HorizontalAlignment = CellHorizontalAlignment.General),
                                   Windows.Forms.HorizontalAlignment.Right, Windows.Forms.HorizontalAlignment.Left)
                 AddHandler tb.TextChanged, AddressOf Editor_TextChanged
+                If TypeOf ct Is NumberCellType Then AddHandler tb.KeyPress, AddressOf NumberEditor_KeyPress
                 _editor = tb
             End If
             _editSheet = s : _editRow = row : _editCol = col
@@ -1107,6 +1114,11 @@ Namespace FarPoint.Win.Spread
 
         Private Sub Editor_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
             If e.KeyChar = ChrW(13) OrElse e.KeyChar = ChrW(27) OrElse e.KeyChar = ChrW(9) Then e.Handled = True
+        End Sub
+
+        ''' <summary>A number cell's editor takes digits, a sign and separators only.</summary>
+        Private Sub NumberEditor_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
+            If Not (Char.IsControl(e.KeyChar) OrElse Char.IsDigit(e.KeyChar) OrElse "-.,".IndexOf(e.KeyChar) >= 0) Then e.Handled = True
         End Sub
 
         Private Sub Editor_Leave(ByVal sender As Object, ByVal e As EventArgs)
