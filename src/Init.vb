@@ -323,40 +323,6 @@ Partial Public Module Init
     Public LPTM_ClientCode As String = "OWN"
 
     ''' <summary>
-    ''' The auto log-off setting lives on Start, which reads it by its own name; other windows
-    ''' reach the same value through here.
-    ''' </summary>
-    Public Property ALOFlag_XML As Boolean
-        Get
-            Return Start.ALOFlag_XML
-        End Get
-        Set(ByVal value As Boolean)
-            Start.ALOFlag_XML = value
-        End Set
-    End Property
-
-    ''' <summary>
-    ''' Counters of handled broadcasts, kept on Start like ALOFlag_XML.
-    ''' </summary>
-    Public Property Var2 As Integer
-        Get
-            Return Start.Var2
-        End Get
-        Set(ByVal value As Integer)
-            Start.Var2 = value
-        End Set
-    End Property
-
-    Public Property Var4 As Integer
-        Get
-            Return Start.Var4
-        End Get
-        Set(ByVal value As Integer)
-            Start.Var4 = value
-        End Set
-    End Property
-
-    ''' <summary>
     ''' Print-markup header of the report a window last sent to print.
     ''' </summary>
     Public RepHeaderStr As String = ""

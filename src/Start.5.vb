@@ -246,7 +246,7 @@ Partial Public Class Start
         ' Comparing with Nothing tests against the type's default value. A zero or empty zoom
         ' factor therefore also loads the defaults.
         If Init.mwZoomFactor = Nothing Then
-            Call ReadIXTAVELDefault()
+            Call ReadNMCEDefault()
         End If
         ' The market-watch window is styled and shown before its settings are copied into the
         ' configuration dialog.

@@ -261,14 +261,7 @@ Partial Module Utility
         InstAlertFlag = (ConfArr(1) = "Y")
         AlertBeepSound = (ConfArr(4) = "Y")
         SingleEnterOrderSubmission = (ConfArr(5) = "Y")
-        If ConfArr.Length > 6 Then ALOFlag_XML = (ConfArr(6) = "Y")
-    End Sub
-
-    ''' <summary>
-    ''' Opens the default market watch and keeps its look for new market watches.
-    ''' </summary>
-    Public Sub ReadIXTAVELDefault()
-        Start.ReadNMCEDefault()
+        If ConfArr.Length > 6 Then Start.ALOFlag_XML = (ConfArr(6) = "Y")
     End Sub
 
     ''' <summary>

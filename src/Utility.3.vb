@@ -173,7 +173,7 @@ Partial Module Utility
             MWDCArr(Indx).SellDepth = GetNumberLE(ByteArr, Fld1 + 228, 4)
             MWDCArr(Indx).SellAvgPrice = BitConverter.ToInt32(ByteArr, Fld1 + 232)
 
-            Var2 = Var2 + 1
+            Start.Var2 = Start.Var2 + 1
         End If
 
         RetIndx = Indx

@@ -337,7 +337,7 @@ Public Class frmAlert
         Confirmation += IIf(ChkBeeponTrade.Checked = True, "Y", "N") & ","
         Confirmation += IIf(chkSingleEnterOrderSub.Checked = True, "Y", "N") & ","
         Confirmation += IIf(chkAutoLogoff.Checked = True, "Y", "N")
-        ALOFlag_XML = chkAutoLogoff.Checked
+        Start.ALOFlag_XML = chkAutoLogoff.Checked
         ObjAlertMain.Confirmation = Trim(Confirmation)
 
         ' Written as "protection,client type,client code", for example "5,O,OWN". The reader

@@ -137,7 +137,7 @@ Partial Public Class frmMarketwatch
             ' Marks the edited row unchanged in tmpTable. The new values stay in place.
             SprRows(0).AcceptChanges()
 
-            Var4 = Var4 + 1
+            Start.Var4 = Start.Var4 + 1
 
             ' Each returned value is used as an index into Init.SeriesArr for a spread series to
             ' recompute.
