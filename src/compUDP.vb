@@ -94,9 +94,9 @@ Public Class compUDP
             ReDim Preserve udpSock(cnt - 1), udpSock_T(cnt - 1), udpSock_S(cnt - 1), RemoteEP(cnt - 1), RemoteEP_T(cnt - 1), RemoteEP_S(cnt - 1)
             For Each ipaddr In hostentry.AddressList
                 If ipaddr.AddressFamily = AddressFamily.InterNetwork Then
-                    ' Binding to the interface address and joining the group on that same
-                    ' interface receives the group's traffic per interface.
-                    udpSock(ipctr) = New UdpClient(New Net.IPEndPoint(Net.IPAddress.Parse(ipaddr.ToString), ConnPort))
+                    ' Each socket joins the group on this interface. It binds to the port on any
+                    ' address: on Linux a socket bound to a unicast address gets no multicast.
+                    udpSock(ipctr) = New UdpClient(New Net.IPEndPoint(Net.IPAddress.Any, ConnPort))
                     ' The socket is non-blocking. ReceiveLoop checks Available before Receive so a
                     ' read only happens when data is waiting.
                     udpSock(ipctr).Client.Blocking = False
@@ -109,7 +109,7 @@ Public Class compUDP
                     ' Receive overwrites this endpoint with the sender's address.
                     RemoteEP(ipctr) = New Net.IPEndPoint(Net.IPAddress.Any, ConnPort)
 
-                    udpSock_T(ipctr) = New UdpClient(New Net.IPEndPoint(Net.IPAddress.Parse(ipaddr.ToString), ConnPort_T))
+                    udpSock_T(ipctr) = New UdpClient(New Net.IPEndPoint(Net.IPAddress.Any, ConnPort_T))
                     udpSock_T(ipctr).Client.Blocking = False
                     udpSock_T(ipctr).Client.ReceiveTimeout = 500
                     udpSock_T(ipctr).Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
@@ -118,7 +118,7 @@ Public Class compUDP
                     udpSock_T(ipctr).Ttl = 31
                     RemoteEP_T(ipctr) = New Net.IPEndPoint(Net.IPAddress.Parse(ipaddr.ToString), ConnPort_T)
 
-                    udpSock_S(ipctr) = New UdpClient(New Net.IPEndPoint(Net.IPAddress.Parse(ipaddr.ToString), ConnPort_S))
+                    udpSock_S(ipctr) = New UdpClient(New Net.IPEndPoint(Net.IPAddress.Any, ConnPort_S))
                     udpSock_S(ipctr).Client.Blocking = False
                     udpSock_S(ipctr).Client.ReceiveTimeout = 500
                     udpSock_S(ipctr).Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
