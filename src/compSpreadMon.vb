@@ -524,9 +524,9 @@ Public Class compSpreadMon
 
 				SpreadSeriesIdx = GetSpreadSeriesIndex(SpreadDet.SpreadSeriesId)
 				If OrdType = "S" Then
-					Price = SpreadSeriesArr.Item(SpreadSeriesIdx).NrMthSeriesArr(0).BidPrice
+					Price = SpreadSeriesArr(SpreadSeriesIdx).NrMthSeriesArr(0).BidPrice
 				Else
-					Price = SpreadSeriesArr.Item(SpreadSeriesIdx).NrMthSeriesArr(0).OfferPrice
+					Price = SpreadSeriesArr(SpreadSeriesIdx).NrMthSeriesArr(0).OfferPrice
 				End If
 
 				SpreadDet.SQFInfo.SeriesId = SeriesId
@@ -541,9 +541,9 @@ Public Class compSpreadMon
 
 				SpreadSeriesIdx = GetSpreadSeriesIndex(SpreadDet.SpreadSeriesId)
 				If OrdType = "S" Then
-					Price = SpreadSeriesArr.Item(SpreadSeriesIdx).FrMthSeriesArr(0).BidPrice
+					Price = SpreadSeriesArr(SpreadSeriesIdx).FrMthSeriesArr(0).BidPrice
 				Else
-					Price = SpreadSeriesArr.Item(SpreadSeriesIdx).FrMthSeriesArr(0).OfferPrice
+					Price = SpreadSeriesArr(SpreadSeriesIdx).FrMthSeriesArr(0).OfferPrice
 				End If
 
 				SpreadDet.SQFInfo.SeriesId = SeriesId
@@ -640,9 +640,9 @@ Public Class compSpreadMon
 				SpreadSeriesIdx = GetSpreadSeriesIndex(SpreadDet.SpreadSeriesId)
 				'Infact, we can readily take the best buy / sell from bidding panel because the same were fetched when the last trade message was received
 				If OrdType = "S" Then
-					Price = SpreadSeriesArr.Item(SpreadSeriesIdx).NrMthSeriesArr(0).BidPrice
+					Price = SpreadSeriesArr(SpreadSeriesIdx).NrMthSeriesArr(0).BidPrice
 				Else
-					Price = SpreadSeriesArr.Item(SpreadSeriesIdx).NrMthSeriesArr(0).OfferPrice
+					Price = SpreadSeriesArr(SpreadSeriesIdx).NrMthSeriesArr(0).OfferPrice
 				End If
 			Else
 				Qty = SpreadDet.FrMth.TradQty - SpreadDet.NrMth.TradQty
@@ -651,9 +651,9 @@ Public Class compSpreadMon
 
 				SpreadSeriesIdx = GetSpreadSeriesIndex(SpreadDet.SpreadSeriesId)
 				If OrdType = "S" Then
-					Price = SpreadSeriesArr.Item(SpreadSeriesIdx).FrMthSeriesArr(0).BidPrice
+					Price = SpreadSeriesArr(SpreadSeriesIdx).FrMthSeriesArr(0).BidPrice
 				Else
-					Price = SpreadSeriesArr.Item(SpreadSeriesIdx).FrMthSeriesArr(0).OfferPrice
+					Price = SpreadSeriesArr(SpreadSeriesIdx).FrMthSeriesArr(0).OfferPrice
 				End If
 			End If
 
