@@ -109,7 +109,7 @@ Partial Public Class Start
         End If
     End Sub
 
-    Private Sub NewToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NewToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewToolStripMenuItem.Click
         frmCCM_New.MdiParent = Me
         PictureBox1.SendToBack()
         frmCCM_New.BringToFront()
@@ -123,7 +123,7 @@ Partial Public Class Start
         frmCCM_New.WindowState = FormWindowState.Normal
     End Sub
 
-    Private Sub SubToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SubToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubToolStripMenuItem.Click
         frmCCMSubmitted.MdiParent = Me
         PictureBox1.SendToBack()
         frmCCMSubmitted.BringToFront()

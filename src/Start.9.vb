@@ -247,7 +247,7 @@ Partial Public Class Start
             Dim svr As String = IIf(ServerType = eCurrEvnt.TEST_SERVER, TDef_Trade_Id, Def_Trade_Id)
             Dim mem As String = IIf(ServerType = eCurrEvnt.TEST_SERVER, TDef_Trad_Mem_Id, Def_Trad_Mem_Id)
             If svr = mem Then
-                frmTraderGroupNew.ShowDialog()
+                frmTraderGroup.ShowDialog()
             Else
                 MsgBox("You are not authorised to use.", MsgBoxStyle.Information)
             End If
