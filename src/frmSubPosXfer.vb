@@ -702,9 +702,9 @@ Public Class frmSubPosXfer
         Dim ReplyArr As Byte()
 
         ReplyArr = UMSRouteObj.Fetch()
-        ' Type 1605 is the type registered in Load. Bytes 26 to 29 must match PacketReplyId before
+        ' Type 1605 is the type registered in Load. Bytes 24 to 27 must match PacketReplyId before
         ' the wait loop in btnRefresh_Click is released.
-        If UMSType = 1605 And GetNumber(ReplyArr, 26, 4) = PacketReplyId Then
+        If UMSType = 1605 And GetNumber(ReplyArr, 24, 4) = PacketReplyId Then
             ExitFlag = True
         End If
     End Sub
