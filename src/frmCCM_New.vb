@@ -1171,7 +1171,9 @@ Public Class frmCCM_New
                         BtnSubmitAll.Enabled = True
 
                         If UpdateFBStatus(lblReplyImage, lblReplyText, tmpArr) = eFBStatus.eFBStatus_Success Then
-                            .Cells(i, cMainGrid.StatusId).Text = 1
+                            ' StatusId 0 marks the row as accepted: SaveToFile drops its batch
+                            ' line and hides it, and later passes skip it.
+                            .Cells(i, cMainGrid.StatusId).Text = 0
                             btnok = True
 
                         End If
@@ -1186,6 +1188,7 @@ Public Class frmCCM_New
             Next
 
         End With
+        If btnok Then SaveToFile()
     End Sub
     ''' <summary>
     ''' This rewrites the daily batch file through tmp.seldarex. A line is dropped when its seventh field
