@@ -53,19 +53,12 @@ Namespace FarPoint.Win.Spread.CellType
         End Function
     End Class
 
-    ''' <summary>Shows any value as it is: numbers as numbers, dates as dates.</summary>
+    ''' <summary>Shows any value as it is (dates as dates) and keeps text as typed.</summary>
     Public Class GeneralCellType
         Inherits BaseCellType
 
         Public Property WordWrap As Boolean = True
         Public Property BackgroundImage As Picture
-
-        Friend Overrides Function Parse(ByVal text As String) As Object
-            If String.IsNullOrEmpty(text) Then Return Nothing
-            Dim d As Double
-            If Double.TryParse(text, NumberStyles.Float, CultureInfo.CurrentCulture, d) Then Return d
-            Return text
-        End Function
     End Class
 
     Public Class TextCellType
