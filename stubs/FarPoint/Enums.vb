@@ -83,8 +83,6 @@ Namespace FarPoint.Win.Spread
         [ReadOnly]
         RowMode
         SingleSelect
-        MultiSelect
-        ExtendedSelect
     End Enum
 
     Public Enum HeaderAutoText

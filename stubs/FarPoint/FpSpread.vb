@@ -606,11 +606,10 @@ Namespace FarPoint.Win.Spread
             Return Rectangle.FromLTRB(cs.Pos, hs.Pos, right, bottom)
         End Function
 
-        ''' <summary>True when a click picks whole rows (row mode, single select, row selection unit).</summary>
+        ''' <summary>True when a click picks whole rows (row mode, single select, or rows as the selection unit).</summary>
         Private Shared Function RowsSelect(ByVal s As SheetView) As Boolean
             Return s.SelectionUnit = SelectionUnit.Row OrElse s.OperationMode = OperationMode.RowMode OrElse
-                   s.OperationMode = OperationMode.SingleSelect OrElse s.OperationMode = OperationMode.MultiSelect OrElse
-                   s.OperationMode = OperationMode.ExtendedSelect
+                   s.OperationMode = OperationMode.SingleSelect
         End Function
 
         Private Function CellFont(ByVal st As StyleInfo) As Font
@@ -744,7 +743,6 @@ Namespace FarPoint.Win.Spread
 #Region " Mouse "
 
         Private _dragging As Boolean
-        Private _lastClick As Point
 
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
             MyBase.OnMouseDown(e)
@@ -753,7 +751,6 @@ Namespace FarPoint.Win.Spread
             Dim area As AreaKind, row, col As Integer
             If s Is Nothing OrElse Not HitTest(e.Location, area, row, col) Then Return
             StopEditing(True)
-            _lastClick = e.Location
             Select Case area
                 Case AreaKind.ColumnHeader
                     If e.Button = MouseButtons.Left AndAlso row = s.ColumnHeader.RowCount - 1 Then
@@ -1022,7 +1019,7 @@ Namespace FarPoint.Win.Spread
         Private Shared Function CanEdit(ByVal s As SheetView, ByVal row As Integer, ByVal col As Integer) As Boolean
             If Not s.DataArea.Contains(row, col) Then Return False
             Select Case s.OperationMode
-                Case OperationMode.ReadOnly, OperationMode.SingleSelect, OperationMode.MultiSelect, OperationMode.ExtendedSelect
+                Case OperationMode.ReadOnly, OperationMode.SingleSelect
                     Return False
             End Select
             Return Not (s.Protect AndAlso s.DataArea.GetStyle(row, col).Locked)
