@@ -32,6 +32,15 @@ Namespace FarPoint.Win.Spread
             If o IsNot Nothing Then o.Changed()
         End Sub
 
+        ''' <summary>The height of a row or width of a column: its own, else the collection's default.</summary>
+        Friend ReadOnly Property Extent As Single
+            Get
+                Dim s As AxisBase = Self
+                If s.Size >= 0 Then Return s.Size
+                Return If(s.Owner IsNot Nothing, s.Owner.DefaultSize, 20)
+            End Get
+        End Property
+
         Public ReadOnly Property Index As Integer
             Get
                 Dim s As AxisBase = Self
@@ -144,9 +153,7 @@ Namespace FarPoint.Win.Spread
 
         Public Property Height As Single
             Get
-                Dim s As AxisBase = Self
-                If s.Size >= 0 Then Return s.Size
-                Return If(s.Owner IsNot Nothing, s.Owner.DefaultSize, 20)
+                Return Extent
             End Get
             Set(ByVal value As Single)
                 ForAll(Sub(a) a.Size = value)
@@ -158,14 +165,13 @@ Namespace FarPoint.Win.Spread
         Inherits AxisBase
 
         Friend _dataField As String
+        ''' <summary>A click on the header sorts the rows by this column.</summary>
         Friend _allowAutoSort As Boolean
         Friend _allowAutoFilter As Boolean
 
         Public Property Width As Single
             Get
-                Dim s As AxisBase = Self
-                If s.Size >= 0 Then Return s.Size
-                Return If(s.Owner IsNot Nothing, s.Owner.DefaultSize, 60)
+                Return Extent
             End Get
             Set(ByVal value As Single)
                 ForAll(Sub(a) a.Size = value)
@@ -179,16 +185,6 @@ Namespace FarPoint.Win.Spread
             End Get
             Set(ByVal value As String)
                 ForAll(Sub(a) DirectCast(a, Column)._dataField = value)
-            End Set
-        End Property
-
-        ''' <summary>A click on the header sorts the rows by this column.</summary>
-        Public Property AllowAutoSort As Boolean
-            Get
-                Return DirectCast(Self, Column)._allowAutoSort
-            End Get
-            Set(ByVal value As Boolean)
-                ForAll(Sub(a) DirectCast(a, Column)._allowAutoSort = value)
             End Set
         End Property
 

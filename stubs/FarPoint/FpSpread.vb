@@ -244,21 +244,11 @@ Namespace FarPoint.Win.Spread
         End Function
 
         Private Function ColumnHeaderHeight(ByVal s As SheetView) As Integer
-            If Not s.ColumnHeader.Visible Then Return 0
-            Dim h As Integer = 0
-            For Each r As Row In s.ColumnHeader.Rows.Items
-                If r._visible Then h += Px(r.Height)
-            Next
-            Return h
+            Return HeaderRowSlots(s, 0).Sum(Function(x) x.Size)
         End Function
 
         Private Function RowHeaderWidth(ByVal s As SheetView) As Integer
-            If Not s.RowHeader.Visible Then Return 0
-            Dim w As Integer = 0
-            For Each c As Column In s.RowHeader.Columns.Items
-                If c._visible Then w += Px(c.Width)
-            Next
-            Return w
+            Return RowHeaderSlots(s, 0).Sum(Function(x) x.Size)
         End Function
 
         Private Shared Function Shown(ByVal r As Row) As Boolean
@@ -301,29 +291,24 @@ Namespace FarPoint.Win.Spread
         End Function
 
         Private Function RowHeaderSlots(ByVal s As SheetView, ByVal left As Integer) As List(Of Slot)
-            Dim list As New List(Of Slot)
-            If Not s.RowHeader.Visible Then Return list
-            Dim x As Integer = left
-            Dim cols As List(Of Column) = s.RowHeader.Columns.Items
-            For i As Integer = 0 To cols.Count - 1
-                If cols(i)._visible Then
-                    list.Add(New Slot With {.Index = i, .Pos = x, .Size = Px(cols(i).Width)})
-                    x += Px(cols(i).Width)
-                End If
-            Next
-            Return list
+            Return HeaderSlots(s.RowHeader.Visible, s.RowHeader.Columns.Items, left)
         End Function
 
         Private Function HeaderRowSlots(ByVal s As SheetView, ByVal top As Integer) As List(Of Slot)
+            Return HeaderSlots(s.ColumnHeader.Visible, s.ColumnHeader.Rows.Items, top)
+        End Function
+
+        ''' <summary>The header rows (or row header columns) on screen, from start on.</summary>
+        Private Function HeaderSlots(ByVal visible As Boolean, ByVal items As IEnumerable(Of AxisBase), ByVal start As Integer) As List(Of Slot)
             Dim list As New List(Of Slot)
-            If Not s.ColumnHeader.Visible Then Return list
-            Dim y As Integer = top
-            Dim rows As List(Of Row) = s.ColumnHeader.Rows.Items
-            For i As Integer = 0 To rows.Count - 1
-                If rows(i)._visible Then
-                    list.Add(New Slot With {.Index = i, .Pos = y, .Size = Px(rows(i).Height)})
-                    y += Px(rows(i).Height)
+            If Not visible Then Return list
+            Dim i As Integer = 0
+            For Each a As AxisBase In items
+                If a._visible Then
+                    list.Add(New Slot With {.Index = i, .Pos = start, .Size = Px(a.Extent)})
+                    start += Px(a.Extent)
                 End If
+                i += 1
             Next
             Return list
         End Function

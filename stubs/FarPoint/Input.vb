@@ -113,18 +113,36 @@ Namespace FarPoint.Win.Input
         End Function
     End Class
 
-    ''' <summary>A number box: digits, a sign and (with decimals) the decimal separator.</summary>
-    Public MustInherit Class FpNumberBase
+    ''' <summary>
+    ''' A number box: it takes digits, a sign and (with decimals) the decimal separator, and its
+    ''' Value is the Double shown, kept within MinValue..MaxValue.
+    ''' </summary>
+    Public Class FpDouble
         Inherits FpEditBase
 
+        Public Property DecimalPlaces As Integer = 2
         Public Property DecimalSeparator As String = "."
         Public Property NumberGroupSeparator As String = ","
         Public Property FixedPoint As Boolean
         Public Property CurrencySymbol As String = ""
+        Public Property MinValue As Double = -99999999999999.0
+        Public Property MaxValue As Double = 99999999999999.0
 
-        Protected MustOverride ReadOnly Property Places As Integer
-        Protected MustOverride ReadOnly Property Lowest As Double
-        Protected MustOverride ReadOnly Property Highest As Double
+        ''' <summary>The number shown; anything set that is not a number shows as 0.</summary>
+        Public Property Value As Object
+            Get
+                Return Math.Round(Number, Places)
+            End Get
+            Set(ByVal value As Object)
+                ShowNumber(ToDouble(value))
+            End Set
+        End Property
+
+        Private ReadOnly Property Places As Integer
+            Get
+                Return Math.Max(0, Math.Min(15, DecimalPlaces))
+            End Get
+        End Property
 
         Private Function Nfi() As NumberFormatInfo
             Dim n As NumberFormatInfo = DirectCast(CultureInfo.InvariantCulture.NumberFormat.Clone, NumberFormatInfo)
@@ -134,15 +152,15 @@ Namespace FarPoint.Win.Input
         End Function
 
         ''' <summary>The number the text shows, kept within the box's range; 0 for no number.</summary>
-        Protected Function Number() As Double
+        Private Function Number() As Double
             Dim t As String = Text
             If Not String.IsNullOrEmpty(CurrencySymbol) Then t = t.Replace(CurrencySymbol, "")
             Dim d As Double
             If Not Double.TryParse(t.Trim, NumberStyles.Any, Nfi, d) Then d = 0
-            Return Math.Max(Lowest, Math.Min(Highest, d))
+            Return Math.Max(MinValue, Math.Min(MaxValue, d))
         End Function
 
-        Protected Function ToDouble(ByVal value As Object) As Double
+        Private Function ToDouble(ByVal value As Object) As Double
             Dim d As Double
             If value Is Nothing OrElse IsDBNull(value) Then Return 0
             If TypeOf value Is String Then Return If(Double.TryParse(DirectCast(value, String), NumberStyles.Any, Nfi, d), d, 0)
@@ -153,8 +171,8 @@ Namespace FarPoint.Win.Input
             End Try
         End Function
 
-        Protected Sub ShowNumber(ByVal d As Double)
-            d = Math.Max(Lowest, Math.Min(Highest, d))
+        Private Sub ShowNumber(ByVal d As Double)
+            d = Math.Max(MinValue, Math.Min(MaxValue, d))
             Dim fmt As String = "0"
             If Places > 0 Then fmt &= "." & New String(If(FixedPoint, "0"c, "#"c), Places)
             Text = d.ToString(fmt, Nfi)
@@ -163,7 +181,7 @@ Namespace FarPoint.Win.Input
         Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
             MyBase.OnKeyPress(e)
             If e.Handled OrElse Char.IsControl(e.KeyChar) OrElse Char.IsDigit(e.KeyChar) Then Return
-            If e.KeyChar = "-"c AndAlso Lowest < 0 Then Return
+            If e.KeyChar = "-"c AndAlso MinValue < 0 Then Return
             If Places > 0 AndAlso e.KeyChar.ToString = DecimalSeparator AndAlso Not Text.Contains(DecimalSeparator) Then Return
             e.Handled = True
         End Sub
@@ -174,110 +192,37 @@ Namespace FarPoint.Win.Input
         End Sub
     End Class
 
+    ''' <summary>A number box for whole numbers; its Value is an Integer.</summary>
     Public Class FpInteger
-        Inherits FpNumberBase
+        Inherits FpDouble
 
-        Public Property MinValue As Integer = Integer.MinValue
-        Public Property MaxValue As Integer = Integer.MaxValue
+        Public Sub New()
+            DecimalPlaces = 0
+            MinValue = Integer.MinValue
+            MaxValue = Integer.MaxValue
+        End Sub
 
-        ''' <summary>The Integer shown; anything set that is not a number shows as 0.</summary>
-        Public Property Value As Object
+        Public Shadows Property Value As Object
             Get
-                Return CInt(Number)
+                Return CInt(MyBase.Value)
             End Get
             Set(ByVal value As Object)
-                ShowNumber(ToDouble(value))
+                MyBase.Value = value
             End Set
-        End Property
-
-        Protected Overrides ReadOnly Property Places As Integer
-            Get
-                Return 0
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property Lowest As Double
-            Get
-                Return MinValue
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property Highest As Double
-            Get
-                Return MaxValue
-            End Get
         End Property
     End Class
 
-    Public Class FpDouble
-        Inherits FpNumberBase
-
-        Public Property DecimalPlaces As Integer = 2
-        Public Property MinValue As Double = -99999999999999.0
-        Public Property MaxValue As Double = 99999999999999.0
-
-        ''' <summary>The Double shown; anything set that is not a number shows as 0.</summary>
-        Public Property Value As Object
-            Get
-                Return Math.Round(Number, Math.Max(0, Math.Min(15, DecimalPlaces)))
-            End Get
-            Set(ByVal value As Object)
-                ShowNumber(ToDouble(value))
-            End Set
-        End Property
-
-        Protected Overrides ReadOnly Property Places As Integer
-            Get
-                Return Math.Max(0, Math.Min(15, DecimalPlaces))
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property Lowest As Double
-            Get
-                Return MinValue
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property Highest As Double
-            Get
-                Return MaxValue
-            End Get
-        End Property
-    End Class
-
+    ''' <summary>A number box whose Value is a Decimal; the currency symbol may be typed or shown.</summary>
     Public Class FpCurrency
-        Inherits FpNumberBase
+        Inherits FpDouble
 
-        Public Property DecimalPlaces As Integer = 2
-        Public Property MinValue As Decimal = -99999999999999D
-        Public Property MaxValue As Decimal = 99999999999999D
-
-        ''' <summary>The Decimal shown; anything set that is not a number shows as 0.</summary>
-        Public Property Value As Object
+        Public Shadows Property Value As Object
             Get
-                Return Math.Round(CDec(Number), Math.Max(0, Math.Min(15, DecimalPlaces)))
+                Return CDec(MyBase.Value)
             End Get
             Set(ByVal value As Object)
-                ShowNumber(ToDouble(value))
+                MyBase.Value = value
             End Set
-        End Property
-
-        Protected Overrides ReadOnly Property Places As Integer
-            Get
-                Return Math.Max(0, Math.Min(15, DecimalPlaces))
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property Lowest As Double
-            Get
-                Return CDbl(MinValue)
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property Highest As Double
-            Get
-                Return CDbl(MaxValue)
-            End Get
         End Property
     End Class
 

@@ -4,24 +4,22 @@
 
 Namespace FarPoint.Win.Spread
 
-    ''' <summary>The column header (or footer) rows above (below) the cells.</summary>
-    Public Class ColumnHeader
+    ''' <summary>What the column header and the row header share: their cells, style and look.</summary>
+    Public MustInherit Class HeaderBase
         Friend ReadOnly Area As CellArea
-        Private ReadOnly _rows As Rows
         Private ReadOnly _cells As Cells
-        Private _visible As Boolean = True
+        Private _visible As Boolean
 
-        Friend Sub New(ByVal sheet As SheetView, ByVal kind As AreaKind, ByVal visible As Boolean)
-            _rows = New Rows(sheet, True)
-            Area = New CellArea(sheet, kind, _rows, sheet.ColumnList, New StyleInfo With {.Changed = AddressOf sheet.Changed})
-            _cells = New Cells(Area)
+        Friend Sub New(ByVal area As CellArea, ByVal visible As Boolean, ByVal autoText As HeaderAutoText)
+            Me.Area = area
+            _cells = New Cells(area)
             _visible = visible
-            _rows.Add(0, 1)
+            Me.AutoText = autoText
         End Sub
 
         Public ReadOnly Property Rows As Rows
             Get
-                Return _rows
+                Return Area.RowList
             End Get
         End Property
 
@@ -37,15 +35,6 @@ Namespace FarPoint.Win.Spread
             End Get
         End Property
 
-        Public Property RowCount As Integer
-            Get
-                Return _rows.Count
-            End Get
-            Set(ByVal value As Integer)
-                _rows.Count = value
-            End Set
-        End Property
-
         Public ReadOnly Property DefaultStyle As StyleInfo
             Get
                 Return Area.DefaultStyle
@@ -62,71 +51,49 @@ Namespace FarPoint.Win.Spread
             End Set
         End Property
 
-        Public Property AutoText As HeaderAutoText = HeaderAutoText.Letters
+        Public Property AutoText As HeaderAutoText
         Public Property HorizontalGridLine As GridLine = New GridLine(GridLineType.Flat, Color.Gray)
         Public Property VerticalGridLine As GridLine = New GridLine(GridLineType.Flat, Color.Gray)
     End Class
 
-    ''' <summary>The row header columns left of the cells.</summary>
-    Public Class RowHeader
-        Friend ReadOnly Area As CellArea
-        Private ReadOnly _columns As Columns
-        Private ReadOnly _cells As Cells
-        Private _visible As Boolean = True
+    ''' <summary>The column header (or footer) rows above (below) the cells.</summary>
+    Public Class ColumnHeader
+        Inherits HeaderBase
 
-        Friend Sub New(ByVal sheet As SheetView)
-            _columns = New Columns(sheet, True)
-            Area = New CellArea(sheet, AreaKind.RowHeader, sheet.RowList, _columns, New StyleInfo With {.Changed = AddressOf sheet.Changed})
-            _cells = New Cells(Area)
-            _columns.Add(0, 1)
+        Friend Sub New(ByVal sheet As SheetView, ByVal kind As AreaKind, ByVal visible As Boolean)
+            MyBase.New(New CellArea(sheet, kind, New Rows(sheet, True), sheet.ColumnList, New StyleInfo With {.Changed = AddressOf sheet.Changed}),
+                       visible, HeaderAutoText.Letters)
+            Rows.Add(0, 1)
         End Sub
 
-        Public ReadOnly Property Rows As Rows
+        Public Property RowCount As Integer
             Get
-                Return Area.RowList
+                Return Rows.Count
             End Get
+            Set(ByVal value As Integer)
+                Rows.Count = value
+            End Set
         End Property
+    End Class
 
-        Public ReadOnly Property Columns As Columns
-            Get
-                Return _columns
-            End Get
-        End Property
+    ''' <summary>The row header columns left of the cells.</summary>
+    Public Class RowHeader
+        Inherits HeaderBase
 
-        Public ReadOnly Property Cells As Cells
-            Get
-                Return _cells
-            End Get
-        End Property
+        Friend Sub New(ByVal sheet As SheetView)
+            MyBase.New(New CellArea(sheet, AreaKind.RowHeader, sheet.RowList, New Columns(sheet, True), New StyleInfo With {.Changed = AddressOf sheet.Changed}),
+                       True, HeaderAutoText.Numbers)
+            Columns.Add(0, 1)
+        End Sub
 
         Public Property ColumnCount As Integer
             Get
-                Return _columns.Count
+                Return Columns.Count
             End Get
             Set(ByVal value As Integer)
-                _columns.Count = value
+                Columns.Count = value
             End Set
         End Property
-
-        Public ReadOnly Property DefaultStyle As StyleInfo
-            Get
-                Return Area.DefaultStyle
-            End Get
-        End Property
-
-        Public Property Visible As Boolean
-            Get
-                Return _visible
-            End Get
-            Set(ByVal value As Boolean)
-                _visible = value
-                Area.Sheet.Changed()
-            End Set
-        End Property
-
-        Public Property AutoText As HeaderAutoText = HeaderAutoText.Numbers
-        Public Property HorizontalGridLine As GridLine = New GridLine(GridLineType.Flat, Color.Gray)
-        Public Property VerticalGridLine As GridLine = New GridLine(GridLineType.Flat, Color.Gray)
     End Class
 
     ''' <summary>Which rows a column's header filter hides.</summary>
