@@ -143,7 +143,14 @@ Partial Public Class Start
         frmBroadcastTest.WindowState = FormWindowState.Normal
     End Sub
 
-    Private Sub OrderGenratorToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OrderGenratorToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OrderGenratorToolStripMenuItem.Click
+        frmOrdGenerator.MdiParent = Me
+        PictureBox1.SendToBack()
+        frmOrdGenerator.BringToFront()
+        frmOrdGenerator.Dock = DockStyle.None
+        frmOrdGenerator.StartPosition = FormStartPosition.CenterScreen
+        frmOrdGenerator.Show()
+        frmOrdGenerator.WindowState = FormWindowState.Normal
     End Sub
 
     Private Sub MarginUtilizationMTMToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -598,7 +605,7 @@ Partial Public Class Start
 
     End Sub
 
-    Private Sub DCOrderBookPendingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DCOrderBookPendingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DCOrderBookPendingToolStripMenuItem.Click
         frmPendingOrdersDC.MdiParent = Me
         PictureBox1.SendToBack()
         frmPendingOrdersDC.BringToFront()
@@ -607,7 +614,7 @@ Partial Public Class Start
         frmPendingOrdersDC.Show()
         frmPendingOrdersDC.WindowState = FormWindowState.Normal
     End Sub
-    Private Sub DCOrderBookReturnedToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DCOrderBookReturnedToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DCOrderBookReturnedToolStripMenuItem.Click
         frmReturnedOrdersDC.MdiParent = Me
         PictureBox1.SendToBack()
         frmReturnedOrdersDC.BringToFront()
@@ -616,7 +623,7 @@ Partial Public Class Start
         frmReturnedOrdersDC.Show()
         frmReturnedOrdersDC.WindowState = FormWindowState.Normal
     End Sub
-    Private Sub DCTradeBookToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DCTradeBookToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DCTradeBookToolStripMenuItem1.Click
         frmTradeBookDC.MdiParent = Me
         PictureBox1.SendToBack()
         frmTradeBookDC.BringToFront()
