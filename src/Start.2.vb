@@ -218,6 +218,11 @@ Partial Public Class Start
         ' Add this object to the container of all such objects
         NIML_MsgBridge.BCastRouteRegister.Add(BCastRouteObj)
 
+        ' The spread monitor places the legs of the pending spread orders the market reaches; Exit
+        ' stops it.
+        SpreadMon = New compSpreadMon
+        SpreadMon.StartSpreadMon()
+
         ' This default is set before the settings files are read, so any key those reads load
         ' replaces it.
         OrdSubmitKey = eOrdSubmitKey.ENTER_ENTER
