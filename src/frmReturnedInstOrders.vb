@@ -1456,7 +1456,7 @@ Public Class frmReturnedInstOrders
     ''' Appends one accepted order to the pending-orders log. The field order is SeriesCode,
     ''' Quantity, Price, Protection, Retention, Days, Buy/Sell initial, RR flag initial, new order
     ''' id, ClientCode, new order time, order type code, new order date. Price and Protection are
-    ''' written as shown in the grid, not multiplied by 100.
+    ''' multiplied back by 100 into the raw form the other writers of the log use.
     ''' </summary>
     Function SaveToPendInst(ByVal tmpRowId As Integer)
         Dim tmpStr As String = ""
@@ -1465,8 +1465,8 @@ Public Class frmReturnedInstOrders
         Dim inStr As String = ""
         inStr = inStr & sheet2.Cells(tmpRowId, 20).Text & "|"
         inStr = inStr & sheet2.Cells(tmpRowId, 7).Text & "|"
-        inStr = inStr & sheet2.Cells(tmpRowId, 8).Text & "|"
-        inStr = inStr & sheet2.Cells(tmpRowId, 9).Text & "|"
+        inStr = inStr & (Val(sheet2.Cells(tmpRowId, 8).Text) * 100).ToString & "|"
+        inStr = inStr & (Val(sheet2.Cells(tmpRowId, 9).Text) * 100).ToString & "|"
         inStr = inStr & sheet2.Cells(tmpRowId, 10).Text & "|"
         inStr = inStr & sheet2.Cells(tmpRowId, 11).Text & "|"
         inStr = inStr & Mid(sheet2.Cells(tmpRowId, 1).Text, 1, 1) & "|"

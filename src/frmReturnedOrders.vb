@@ -2252,7 +2252,7 @@ Public Class frmReturnedOrders
             ' Both caches are overwritten and now hold only rows that were not accepted.
             My.Computer.FileSystem.WriteAllText(PathStr & "\" & "DL_RET_ORD.dat", sb.ToString, False)
 
-            My.Computer.FileSystem.WriteAllText(PathStr & "\" & "DL_RET_SL_ORD.dat" & RetStockLSFileName, slsb.ToString, False)
+            My.Computer.FileSystem.WriteAllText(PathStr & "\" & RetStockLSFileName, slsb.ToString, False)
         End With
 
     End Function
@@ -2310,7 +2310,7 @@ Public Class frmReturnedOrders
             lStr = lStr & .Cells(tmpRowId, 8).Text & "|" 'Orginal Qty here Return Qty
             lStr = lStr & .Cells(tmpRowId, 8).Text & "|" 'Last Traded Qty here Return Qty
             lStr = lStr & (.Cells(tmpRowId, 9).Value * SeriesArr(IdxSeriesArr).PriceDenom).ToString & "|" 'Price entered
-            lStr = lStr & .Cells(tmpRowId, 10).Text & "|" 'Stop Loss price
+            lStr = lStr & (.Cells(tmpRowId, 10).Value * SeriesArr(IdxSeriesArr).PriceDenom).ToString & "|" 'Stop Loss price
             lStr = lStr & .Cells(tmpRowId, 11).Text & "|" 'Retention
             lStr = lStr & .Cells(tmpRowId, 12).Text & "|" 'NoofDays
             lStr = lStr & GetOrderType(.Cells(tmpRowId, 14).Text) & "|" 'Transaction No
