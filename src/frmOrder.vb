@@ -449,7 +449,7 @@ Partial Public Class frmOrder
 
         ByteArr = Utility.GetInt2ByteArr(Init.SeriesArr(IdxSeriesArr).SeriesId)
         Array.Copy(ByteArr, 0, SendArr, eOrderReq.ContractId, eOrderReq.ContractId_Len)
-        ByteArr = Utility.GetInt2ByteArr(CInt(Val(ipOrdQty.Text)))
+        ByteArr = Utility.GetInt2ByteArr(CInt(ipOrdQty.Value))
         Array.Copy(ByteArr, 0, SendArr, eOrderReq.OrdQty, eOrderReq.OrdQty_Len)
         ByteArr = Utility.GetInt2ByteArr(PassVal)
         Array.Copy(ByteArr, 0, SendArr, eOrderReq.OrdPrice, eOrderReq.OrdPrice_Len)
@@ -467,7 +467,7 @@ Partial Public Class frmOrder
         If SLFlag Then
             ByteArr = Utility.GetInt2ByteArr(ProtPrice)
             Array.Copy(ByteArr, 0, SendArr, eSLOrderReq.ProtPrice, eSLOrderReq.ProtPrice_Len)
-            ByteArr = Utility.GetShort2ByteArrBE(IIf(Val(ipNoDays.Text) = 0, 1, Val(ipNoDays.Text)))
+            ByteArr = Utility.GetShort2ByteArrBE(IIf(CInt(ipNoDays.Value) = 0, 1, CInt(ipNoDays.Value)))
             Array.Copy(ByteArr, 0, SendArr, eSLOrderReq.OrdDays, eSLOrderReq.OrdDays_Len)
             ByteArr = System.Text.Encoding.UTF8.GetBytes(ClientCd)
             Array.Copy(ByteArr, 0, SendArr, eSLOrderReq.ClientCd, eSLOrderReq.ClientCd_Len)
@@ -479,7 +479,7 @@ Partial Public Class frmOrder
         Else
             ByteArr = Utility.GetShort2ByteArrBE(0)
             Array.Copy(ByteArr, 0, SendArr, eOrderReq.ProtPrice, eOrderReq.ProtPrice_Len)
-            ByteArr = Utility.GetShort2ByteArrBE(IIf(Val(ipNoDays.Text) = 0, 1, Val(ipNoDays.Text)))
+            ByteArr = Utility.GetShort2ByteArrBE(IIf(CInt(ipNoDays.Value) = 0, 1, CInt(ipNoDays.Value)))
             Array.Copy(ByteArr, 0, SendArr, eOrderReq.OrdDays, eOrderReq.OrdDays_Len)
             ByteArr = System.Text.Encoding.UTF8.GetBytes(ClientCd)
             Array.Copy(ByteArr, 0, SendArr, eOrderReq.ClientCd, eOrderReq.ClientCd_Len)
@@ -520,7 +520,7 @@ Partial Public Class frmOrder
             btnLimit.Enabled = True
             Exit Sub
         End If
-        If Val(ipOrdQty.Text) <= 0 Then
+        If CInt(ipOrdQty.Value) <= 0 Then
             UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Quantity must be more than zero")
             btnLimit.Enabled = True
             Exit Sub
