@@ -462,7 +462,9 @@ Public Class frmPendingInstOrders
         ReplyArr = SendAndWait(SendArr)
         If ReplyArr Is Nothing Then Exit Function
         Utility.UpdateFBStatus(frmOrderMod.lblReplyImage, frmOrderMod.lblReplyText, ReplyArr)
-        If Utility.UpdateFBStatus(lblReplyImage, lblReplyText, ReplyArr) = Init.eFBStatus.eFBStatus_Success Then
+        ' The row is looked up again, as the book may have been reloaded while waiting.
+        tmpRow = FindOrderRow(CurrOrderId)
+        If Utility.UpdateFBStatus(lblReplyImage, lblReplyText, ReplyArr) = Init.eFBStatus.eFBStatus_Success And tmpRow IsNot Nothing Then
             tmpRow("Quantity") = CInt(frmOrderMod.ipOrdQty.Value)
             tmpRow("Price") = frmOrderMod.ipOrdPrice.Value
             tmpRow("Retention") = frmOrderMod.cmbRetention.Text.Trim
@@ -478,29 +480,31 @@ Public Class frmPendingInstOrders
     ''' </summary>
     Private Sub btnResubmit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResubmit.Click
         Dim SendArr(), ReplyArr() As Byte
-        Dim Done As New List(Of DataRow)
+        Dim Done As New List(Of String)
+        Dim tmpRow As DataRow
 
+        If tmpTable.Select("SelFlag = True").Length = 0 Then
+            Utility.UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Error, "Select the order(s) to remove.")
+            Exit Sub
+        End If
         btnResubmit.Enabled = False
         BtnChange.Enabled = False
         btnRefresh.Enabled = False
-        For Each tmpRow As DataRow In tmpTable.Rows
-            If tmpRow("SelFlag") = True Then
-                SendArr = Utility.GetSendArr_New(2003)
-                Array.Copy(Utility.GetInt2ByteArr(tmpRow("SeriesId")), 0, SendArr, frmPendingOrders.eOrderDelReq.ContractId, 4)
-                Array.Copy(System.Text.Encoding.UTF8.GetBytes(Utility.PadR(tmpRow("OrderId").ToString, 25)), 0, SendArr, frmPendingOrders.eOrderDelReq.OrderId, 25)
-                SendArr(frmPendingOrders.eOrderDelReq.BSFlag) = Asc(Mid(tmpRow("BuySell"), 1, 1))
-                SendArr(frmPendingOrders.eOrderDelReq.OrdType) = Asc(tmpRow("OrderTypeInit").ToString & "L")
-                ReplyArr = SendAndWait(SendArr)
-                If ReplyArr IsNot Nothing Then
-                    If Utility.UpdateFBStatus(lblReplyImage, lblReplyText, ReplyArr) = Init.eFBStatus.eFBStatus_Success Then Done.Add(tmpRow)
-                End If
+        ' A copy of the checked rows, as the book may be reloaded while a reply is awaited.
+        For Each tmpRow In tmpTable.Select("SelFlag = True")
+            SendArr = Utility.GetSendArr_New(2003)
+            Array.Copy(Utility.GetInt2ByteArr(tmpRow("SeriesId")), 0, SendArr, frmPendingOrders.eOrderDelReq.ContractId, 4)
+            Array.Copy(System.Text.Encoding.UTF8.GetBytes(Utility.PadR(tmpRow("OrderId").ToString, 25)), 0, SendArr, frmPendingOrders.eOrderDelReq.OrderId, 25)
+            SendArr(frmPendingOrders.eOrderDelReq.BSFlag) = Asc(Mid(tmpRow("BuySell"), 1, 1))
+            SendArr(frmPendingOrders.eOrderDelReq.OrdType) = Asc(tmpRow("OrderTypeInit").ToString & "L")
+            ReplyArr = SendAndWait(SendArr)
+            If ReplyArr IsNot Nothing Then
+                If Utility.UpdateFBStatus(lblReplyImage, lblReplyText, ReplyArr) = Init.eFBStatus.eFBStatus_Success Then Done.Add(tmpRow("OrderId").ToString)
             End If
         Next
-        If Done.Count = 0 And lblReplyText.Text = "" Then
-            Utility.UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Error, "Select the order(s) to remove.")
-        End If
-        For Each tmpRow As DataRow In Done
-            tmpTable.Rows.Remove(tmpRow)
+        For Each OrderId As String In Done
+            tmpRow = FindOrderRow(OrderId)
+            If tmpRow IsNot Nothing Then tmpTable.Rows.Remove(tmpRow)
         Next
         SaveToFile()
         btnResubmit.Enabled = True

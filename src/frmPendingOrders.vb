@@ -615,7 +615,9 @@ Public Class frmPendingOrders
         Me.Tag = Nothing
         Start.PostUMSFetchArr.CQ_Append(ReplyArr, ReplyArr.GetLength(0))
         UpdateFBStatus(frmOrderMod.lblReplyImage, frmOrderMod.lblReplyText, ReplyArr)
-        If UpdateFBStatus(lblReplyImage, lblReplyText, ReplyArr) = eFBStatus.eFBStatus_Success Then
+        ' The row is looked up again, as the book may have been reloaded while waiting.
+        tmpRow = FindOrderRow(CurrOrderId)
+        If UpdateFBStatus(lblReplyImage, lblReplyText, ReplyArr) = eFBStatus.eFBStatus_Success And tmpRow IsNot Nothing Then
             tmpRow("ReplyCode") = 0
             tmpRow("Quantity") = CInt(frmOrderMod.ipOrdQty.Value) - SMTPRetQty
             tmpRow("Price") = frmOrderMod.ipOrdPrice.Value
@@ -633,8 +635,8 @@ Public Class frmPendingOrders
     ''' success, drops it from tmpTable.
     ''' </summary>
     Function RemoveData()
-        Dim CurrRow As Integer = MainGrid.ActiveSheet.ActiveRowIndex
-        Dim tmpRow As DataRow = FindOrderRow(MainGrid.ActiveSheet.Cells(CurrRow, cMainGrid.OrderId).Text)
+        Dim OrderId As String = MainGrid.ActiveSheet.Cells(MainGrid.ActiveSheet.ActiveRowIndex, cMainGrid.OrderId).Text
+        Dim tmpRow As DataRow = FindOrderRow(OrderId)
         Dim tmpSendArr(), RcvArr() As Byte
         Dim RequestId As Integer
 
@@ -656,9 +658,11 @@ Public Class frmPendingOrders
             RcvArr = Me.Tag
             Me.Tag = Nothing
             Start.PostUMSFetchArr.CQ_Append(RcvArr, RcvArr.GetLength(0))
-            ' Only a deleted order leaves the book, so a failed one stays listed for a retry.
+            ' Only a deleted order leaves the book, so a failed one stays listed for a retry. The
+            ' row is looked up again, as the book may have been reloaded while waiting.
             If UpdateFBStatus(lblReplyImage, lblReplyText, RcvArr) = eFBStatus.eFBStatus_Success Then
-                tmpTable.Rows.Remove(tmpRow)
+                tmpRow = FindOrderRow(OrderId)
+                If tmpRow IsNot Nothing Then tmpTable.Rows.Remove(tmpRow)
             End If
         Else
             UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
