@@ -146,7 +146,7 @@ Partial Public Class Start
     Private Sub OrderGenratorToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
     End Sub
 
-    Private Sub MarginUtilizationMTMToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MarginUtilizationMTMToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MarginUtilizationMTMToolStripMenuItem.Click
         frmClientwiseMargin_MTM.MdiParent = Me
         PictureBox1.SendToBack()
         frmClientwiseMargin_MTM.BringToFront()

@@ -3,7 +3,7 @@ Partial Class Start
 
     'Required by the Windows Form Designer
 
-    Private Sub ClientwisePositionToolStripMenuItem1_Click(sender As Object, e As EventArgs)
+    Private Sub ClientwisePositionToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles ClientwisePositionToolStripMenuItem1.Click
         ' My.Forms reuses one instance, or makes a new one after it was closed, so reopening never
         ' shows a disposed form. Set MdiParent before Show.
         My.Forms.frmQR_ClientwisePosition_DC.MdiParent = Me
@@ -17,7 +17,7 @@ Partial Class Start
         My.Forms.frmQR_ClientwisePosition_DC.WindowState = FormWindowState.Normal
     End Sub
 
-    Private Sub DailyMTMToolStripMenuItem_Click_1(sender As Object, e As EventArgs)
+    Private Sub DailyMTMToolStripMenuItem_Click_1(sender As Object, e As EventArgs) Handles DailyMTMToolStripMenuItem.Click
         My.Forms.frmMTM.MdiParent = Me
         PictureBox1.SendToBack()
         My.Forms.frmMTM.BringToFront()
