@@ -39,13 +39,13 @@ Partial Public Class Start
     End Sub
 
     Private Sub MarginCollectingReportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MarginCollectingReportToolStripMenuItem.Click
-        My.Forms.frmMarginCollRep_New.MdiParent = Me
+        My.Forms.frmMarginCollRep.MdiParent = Me
         PictureBox1.SendToBack()
-        My.Forms.frmMarginCollRep_New.BringToFront()
-        My.Forms.frmMarginCollRep_New.Dock = DockStyle.None
-        My.Forms.frmMarginCollRep_New.StartPosition = FormStartPosition.CenterScreen
-        My.Forms.frmMarginCollRep_New.Show()
-        My.Forms.frmMarginCollRep_New.WindowState = FormWindowState.Normal
+        My.Forms.frmMarginCollRep.BringToFront()
+        My.Forms.frmMarginCollRep.Dock = DockStyle.None
+        My.Forms.frmMarginCollRep.StartPosition = FormStartPosition.CenterScreen
+        My.Forms.frmMarginCollRep.Show()
+        My.Forms.frmMarginCollRep.WindowState = FormWindowState.Normal
     End Sub
 
     Private Sub MemberTurnoverToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MemberTurnoverToolStripMenuItem.Click

@@ -268,13 +268,13 @@ Partial Public Class Start
     End Sub
 
     Private Sub MnuRepMarginColreporting_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuRepMarginColreporting.Click
-        frmMarginCollRep_New.MdiParent = Me
+        frmMarginCollRep.MdiParent = Me
         PictureBox1.SendToBack()
-        frmMarginCollRep_New.BringToFront()
-        frmMarginCollRep_New.Dock = DockStyle.None
-        frmMarginCollRep_New.StartPosition = FormStartPosition.CenterScreen
-        frmMarginCollRep_New.Show()
-        frmMarginCollRep_New.WindowState = FormWindowState.Normal
+        frmMarginCollRep.BringToFront()
+        frmMarginCollRep.Dock = DockStyle.None
+        frmMarginCollRep.StartPosition = FormStartPosition.CenterScreen
+        frmMarginCollRep.Show()
+        frmMarginCollRep.WindowState = FormWindowState.Normal
     End Sub
 
     Private Sub MnuRepCollStatus_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuRepCollStatus.Click
