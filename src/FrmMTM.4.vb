@@ -373,7 +373,7 @@ Partial Public Class frmMTM
         Next
     End Sub
 
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         ExitFlag = True
     End Sub
 

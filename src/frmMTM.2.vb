@@ -326,6 +326,34 @@ Partial Public Class frmMTM
         SetGridRow(MainGrid, 0)
     End Function
 
+    ''' <summary>
+    ''' Key handling and the headers of the expiry grid, in cMainGrid_Expiry order. Only the group
+    ''' to MTM G/L columns show, the ones the expiry export keeps.
+    ''' </summary>
+    Public Function ConfMainGrid_Expiry()
+        Dim InputMapC As FarPoint.Win.Spread.InputMap
+        Dim HeadText() As String = {"TraderCD", "GroupId", "Client Cd", "Product", "Contract", "Buy Qty.", "Buy Value", "AvgBPrice", "Sell Qty.", "Sell Value", "AvgSPrice", "Net Qty.", "Net Value", "Net Price", "Mkt Price", "MTMV POS", "MTM G/L", "PBuyQty", "PSellQty", "PCP", "TDBuyQty", "TDSellQty", "ClientType", "SeriesId"}
+        Dim ColWidth() As Integer = {65, 80, 130, 140, 100, 50, 75, 65, 50, 75, 65, 50, 75, 65, 75, 75, 75, 50, 50, 65, 50, 50, 100, 100}
+
+        InputMapC = MainGrid_Expiry.GetInputMap(FarPoint.Win.Spread.InputMapMode.WhenAncestorOfFocused)
+        InputMapC.Put(New FarPoint.Win.Spread.Keystroke(System.Windows.Forms.Keys.Tab, System.Windows.Forms.Keys.None), FarPoint.Win.Spread.SpreadActions.None)
+        InputMapC.Put(New FarPoint.Win.Spread.Keystroke(System.Windows.Forms.Keys.Escape, System.Windows.Forms.Keys.None), FarPoint.Win.Spread.SpreadActions.None)
+
+        With MainGrid_Expiry.Sheets(0)
+            .ColumnHeader.RowCount = 1
+            For iCol As Integer = 0 To cMainGrid_Expiry.TotCols - 1
+                .ColumnHeader.Cells(0, iCol).Text = HeadText(iCol)
+                .ColumnHeader.Cells(0, iCol).HorizontalAlignment = IIf(iCol >= cMainGrid_Expiry.BuyQty And iCol <= cMainGrid_Expiry.TDSellQty, CellHorizontalAlignment.Right, CellHorizontalAlignment.Left)
+                .ColumnHeader.Cells(0, iCol).VerticalAlignment = CellVerticalAlignment.Center
+                .Columns(iCol).Width = ColWidth(iCol)
+                .Columns(iCol).VerticalAlignment = CellVerticalAlignment.Center
+                .Columns(iCol).Visible = iCol >= cMainGrid_Expiry.GroupId And iCol <= cMainGrid_Expiry.MTMGL
+            Next
+        End With
+
+        SetGridRow(MainGrid_Expiry, 0)
+    End Function
+
 #End Region 'Methods
 
 End Class

@@ -4,7 +4,7 @@ Partial Public Class frmMTM
     Inherits System.Windows.Forms.Form
 
 #Region " Exports MainGrid"
-    Private Sub MnuExpToxlswithHD_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MnuExpToxlswithHD_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuExpToxlswithHD.Click
         Dim frmExpObj As New frmExport()
         Dim DGColumn As New DataColumn()
         Dim DRow As DataRow
@@ -137,7 +137,7 @@ Partial Public Class frmMTM
 #End Region
 
 #Region "Button Click Events"
-    Private Sub BtnPrint_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub BtnPrint_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnPrint.Click
         With pi
             ' The print range is the grid's current selection, from anchor cell to lead cell.
             .ColStart = MainGrid.ActiveSheet.Models.Selection.AnchorColumn
@@ -155,6 +155,76 @@ Partial Public Class frmMTM
         printopts.StartPage(Me)
     End Sub
 #End Region
+
+    ''' <summary>
+    ''' Builds the daily table in cMainGrid order and binds it, builds the expiry and group trade
+    ''' tables, and registers for the 1605 that ends each reply.
+    ''' </summary>
+    Private Sub frmMTM_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Call setFormPosition(Me)
+        SetColor()
+
+        For Each iCol As cMainGrid In [Enum].GetValues(GetType(cMainGrid))
+            Select Case iCol
+                Case cMainGrid.TotCols
+                Case cMainGrid.TraderCode, cMainGrid.ClientCode, cMainGrid.Product, cMainGrid.Series, cMainGrid.ClientType, cMainGrid.GroupId
+                    tmpTable.Columns.Add(iCol.ToString, System.Type.GetType("System.String"))
+                Case cMainGrid.BuyQty, cMainGrid.SellQty, cMainGrid.NetQty, cMainGrid.SeriesId
+                    tmpTable.Columns.Add(iCol.ToString, System.Type.GetType("System.Int32"))
+                Case Else
+                    tmpTable.Columns.Add(iCol.ToString, System.Type.GetType("System.Decimal"))
+            End Select
+        Next
+        CreateTmpTable_Exp()
+        CreateTmpTable_DGT()
+
+        tmpDataView = New DataView(tmpTable)
+        MainGrid.Sheets(0).DataSource = tmpDataView
+        ConfMainGrid()
+
+        UMSRouteObj.RegisterUMSType(1605)
+        MITAREN_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
+    End Sub
+
+    Private Sub frmMTM_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' Ends a wait that is still pending before the form goes.
+        ExitFlag = True
+        Call getFormPosition(Me)
+    End Sub
+
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' The member's own login asks the trading server for the member's trades (1458, answered by
+    ''' 1558 in the FldReply / FldReplyDet layout) and works the MTM out of them.
+    ''' </summary>
+    Public Function QueryTMTrades() As Boolean
+        Dim SendArr() As Byte = GetSendArr(eReqType.RQT_MEMBERTRADES)
+
+        CurrReq = eRepType.RESP_MEMBERTRADES
+        Me.Tag = New Button
+        SocketRcvArr = New Byte(-1) {}
+        If MITAREN_MsgBridge.DispatchMsg(SendArr, eReqType.RQT_MEMBERTRADES, CurrReq, Me, False, True) = SendArr.Length Then
+            UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get TM's Trades Query Sent, Waiting for Reply !")
+            ExitFlag = False
+            While Not ExitFlag
+                If Me.Tag.GetType.IsArray Then Me.Tag = New Button
+                Application.DoEvents()
+            End While
+            MITAREN_MsgBridge.RemoveMsgNode(CurrReq)
+            If SocketRcvArr.Length = 0 Then
+                UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Success, "Get TM's Trades Query Processed!")
+            ElseIf UpdateFBStatus(lblReplyImage, lblReplyText, SocketRcvArr) = eFBStatus.eFBStatus_Success Then
+                ProssTMTrades_old(SocketRcvArr)
+                ConfMainGrid()
+            End If
+        Else
+            UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
+        End If
+        Return True
+    End Function
 
     Private Sub frmMTM_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         ' The member's own login reads trades through QueryTMTrades, and every other login reads
@@ -311,7 +381,7 @@ Partial Public Class frmMTM
     End Function
 #Region " Trade Reply receipt "
 
-    Private Sub UMSRouteObj_UMSArrived(ByVal UMSType As Integer)
+    Private Sub UMSRouteObj_UMSArrived(ByVal UMSType As Integer) Handles UMSRouteObj.UMSArrived
         Dim tmp_ba As Byte()
 
         tmp_ba = UMSRouteObj.Fetch()
@@ -325,7 +395,7 @@ Partial Public Class frmMTM
 
 #End Region
 #Region " Show Expiry & Daily "
-    Private Sub btnDaily_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnDaily_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDaily.Click
         llGrouping.Text = "Remove Grouping"
         ' The grouping link handler is run directly, with its text first set to "Remove Grouping".
         llGrouping_LinkClicked(llGrouping, Nothing)

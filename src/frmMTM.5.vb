@@ -221,7 +221,7 @@ Partial Public Class frmMTM
 #End Region
 
 #Region "KeyPress Event of Grid Expiry Wise"
-    Private Sub MainGrid_Expiry_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub MainGrid_Expiry_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MainGrid_Expiry.KeyPress
         Dim lRow As Integer, lCol As Integer
         Dim foundRow() As DataRow
         Dim strColName As String
@@ -299,7 +299,7 @@ Partial Public Class frmMTM
 #End Region
 
 #Region "Link Label Grouping"
-    Private Sub llGrouping_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
+    Private Sub llGrouping_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llGrouping.LinkClicked
         ' When the button reads "&Expiry", the daily MainGrid is the one on show and is the one
         ' acted on.
         If btnDaily.Text = "&Expiry" Then
@@ -319,7 +319,7 @@ Partial Public Class frmMTM
 #End Region
 
 #Region "Combo box selected Index Changed"
-    Private Sub cbGroupingPolicy_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cbGroupingPolicy_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbGroupingPolicy.SelectedIndexChanged
         ' The same button text decides which grid receives the policy as in
         ' llGrouping_LinkClicked.
         If btnDaily.Text = "&Expiry" Then
