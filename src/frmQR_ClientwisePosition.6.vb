@@ -240,6 +240,70 @@ Partial Public Class frmQR_ClientwisePosition
 
     End Sub
 
+    Private Sub SquareOffOrderToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SquareOffOrderToolStripMenuItem.Click
+        ' ActiveRowIndex is -1 when no row is active, and then nothing is squared off.
+        If MainGrid.Sheets(0).ActiveRowIndex <> -1 Then SquareOffOrder(MainGrid.Sheets(0).ActiveRowIndex, True)
+    End Sub
+
+    ''' <summary>
+    ''' Sends the order (1201, answered by 1301) that closes the open position of a MainGrid row: a
+    ''' long position is sold to the bids and a short one bought from the offers. At best price the
+    ''' quantity is what the best level holds; otherwise it is the whole position, priced at the
+    ''' deepest level it needs (GetBestPrice). An accepted order is added to the pending orders.
+    ''' </summary>
+    Private Sub SquareOffOrder(ByVal CurrRow As Integer, ByVal BestPriceFlag As Boolean)
+        Dim SenderArr() As Byte = Utility.GetSendArr(1201)
+        Dim ReplyArr() As Byte
+        Dim NetQty As Integer = MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.NetQuantity).Value
+        Dim SeriesId As Integer = MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.SeriesId).Value
+        Dim ClientCode As String = Trim(MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.ClientCode).Text)
+        Dim ClientType As String = If(ClientCode.ToUpper = "OWN", "O", "N")
+        Dim OrderQty As Integer = Math.Abs(NetQty)
+        Dim OrderPrice As Integer
+        Dim MWIdx As Integer = Utility.GetMWArrIdx(SeriesId)
+
+        If NetQty = 0 Or MWIdx = -1 Then Exit Sub
+        If BestPriceFlag Then OrderQty = Math.Min(OrderQty, If(NetQty > 0, Init.MWArr(MWIdx).BBOArr(0).BuyQty, Init.MWArr(MWIdx).BBOArr(0).SellQty))
+        If OrderQty > 0 Then OrderPrice = GetBestPrice(Math.Sign(NetQty) * OrderQty, SeriesId)
+        If OrderPrice = 0 Then
+            UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "No opposit order on Marketwatch")
+            Exit Sub
+        End If
+
+        ' The order layout after cSendArrOffset, as SaveToFile reads it back.
+        Array.Copy(Utility.GetInt2ByteArr(SeriesId), 0, SenderArr, cSendArrOffset + 0, 4)
+        Array.Copy(Utility.GetInt2ByteArr(OrderQty), 0, SenderArr, cSendArrOffset + 4, 4)
+        Array.Copy(Utility.GetInt2ByteArr(OrderPrice), 0, SenderArr, cSendArrOffset + 8, 4)
+        Array.Copy(Utility.GetInt2ByteArr(OrderQty), 0, SenderArr, cSendArrOffset + 12, 4)     ' Disclosed Quantity
+        Array.Copy(Utility.GetShort2ByteArrBE(0), 0, SenderArr, cSendArrOffset + 16, 2)
+        Array.Copy(Utility.GetShort2ByteArrBE(1), 0, SenderArr, cSendArrOffset + 18, 2)
+        Array.Copy(System.Text.Encoding.UTF8.GetBytes(Space(16)), 0, SenderArr, cSendArrOffset + 20, 16)
+        Array.Copy(System.Text.Encoding.UTF8.GetBytes(If(ClientType = "O", "own", ClientCode).PadRight(12, Chr(0))), 0, SenderArr, cSendArrOffset + 36, 12)
+        Array.Copy(System.Text.Encoding.UTF8.GetBytes("GFD"), 0, SenderArr, cSendArrOffset + 48, 3)
+        SenderArr(cSendArrOffset + 52) = Asc(ClientType)
+        SenderArr(cSendArrOffset + 53) = Asc("P")
+        SenderArr(cSendArrOffset + 54) = Asc(If(NetQty > 0, "S", "B"))
+        SenderArr(cSendArrOffset + 55) = Asc("N")
+        SenderArr(cSendArrOffset + 56) = Asc("N")
+
+        Me.Tag = New Button
+        If Init.NIML_MsgBridge.DispatchMsg(SenderArr, 1201, 1301, Me, True, True) = SenderArr.Length Then
+            ' The bridge encrypted the request in place; SaveToFile reads it in the clear.
+            DecryptSendArr(SenderArr)
+            UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Square Off Order Sent, Waiting for Reply !")
+            ExitFlag = False
+            While Not (Me.Tag.GetType.IsArray Or ExitFlag)
+                Application.DoEvents()
+            End While
+            If Me.Tag.GetType.IsArray Then
+                ReplyArr = Me.Tag
+                If UpdateFBStatus(lblReplyImage, lblReplyText, ReplyArr) = eFBStatus.eFBStatus_Success Then SaveToFile(SenderArr, ReplyArr, ClientType, "L")
+            End If
+        Else
+            UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
+        End If
+    End Sub
+
 #End Region
 
 #Region "Query Selected Button"
