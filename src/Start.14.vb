@@ -133,7 +133,7 @@ Partial Public Class Start
         frmCCMSubmitted.WindowState = FormWindowState.Normal
     End Sub
 
-    Private Sub BroadcastTestingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BroadcastTestingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BroadcastTestingToolStripMenuItem.Click
         frmBroadcastTest.MdiParent = Me
         PictureBox1.SendToBack()
         frmBroadcastTest.BringToFront()
