@@ -13,8 +13,9 @@ Public Class printopts
     Public Sub StartPage(ByVal frm As Form)
         printingfrm = frm
         lblPrintDet.Text = "You have chosen to print " & frm.Text & "......."
-        Me.Show()
-        Me.BringToFront()
+        ' Kept above the main window (or the calling window when it has none) while open.
+        If Not Me.Visible Then Me.Show(If(frm.MdiParent, frm))
+        Me.Activate()
     End Sub
 
     Private Sub printopts_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
