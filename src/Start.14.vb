@@ -78,7 +78,7 @@ Partial Public Class Start
         frmMarketWatchQuery_130816.WindowState = FormWindowState.Normal
     End Sub
 
-    Private Sub tmrServerTime_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tmrServerTime_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrServerTime.Tick
         ' Any interval other than one minute is a one-off first tick. The elapsed time is added,
         ' then the timer restarts with 60000 ms ticks. For example, an interval of 45000 adds 45
         ' seconds and every later tick adds one minute.

@@ -123,7 +123,7 @@ Public Class frmLogOff
         End If
     End Sub
 
-    Private Function ConnectNIML() As Boolean
+    Public Function ConnectNIML() As Boolean
 
         Dim pDoneFlag As Boolean
 
