@@ -1,6 +1,8 @@
-' Stand-in exchange server: the market broadcast. UDP multicast to the data's group and ports, sent
-' on the loopback interface (IP_MULTICAST_IF 127.0.0.1) with TTL 0 so that nothing leaves the
-' machine; numbers little-endian, the message type in the first 4 bytes. compUDP puts the
+' Stand-in exchange server: the market broadcast. UDP multicast to the data's group and ports with
+' TTL 0, which Linux delivers to this machine's sockets only; numbers little-endian, the message
+' type in the first 4 bytes. Each datagram goes out on the loopback interface (IP_MULTICAST_IF
+' 127.0.0.1) and on each interface of the machine's host name, the one compUDP joins the group on:
+' a socket gets only the copy of the interface it joined on. compUDP puts the
 ' datagram's length ahead of it, so the workstation's offsets (Utility.UpdateMWArr,
 ' UpdateSpotPriceArr, Start.BCastFetchTimer_Tick) are 4 more than the ones written here.
 
@@ -11,15 +13,18 @@ Public Module Broadcast
 
     Private Sock As Socket
     Private Group As IPAddress
+    Private Interfaces As New List(Of IPAddress) From {IPAddress.Loopback}
     Private TickerNext As Integer
 
     Public Sub Start()
         Sock = New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
-        Sock.SetSocketOption(SocketOptionLevel.IP, SocketOptionName.MulticastInterface, IPAddress.Loopback.GetAddressBytes)
         Sock.SetSocketOption(SocketOptionLevel.IP, SocketOptionName.MulticastTimeToLive, 0)
         Sock.SetSocketOption(SocketOptionLevel.IP, SocketOptionName.MulticastLoopback, True)
         Group = IPAddress.Parse(Data.BroadcastGroup)
-        Console.WriteLine("Broadcast to {0}, ports {1} {2} {3}, every {4} s", Group, Data.MarketPicturePort, Data.SpotPort, Data.TickPort, Data.BroadcastSeconds)
+        For Each A As IPAddress In Dns.GetHostEntry(Environment.MachineName).AddressList
+            If A.AddressFamily = AddressFamily.InterNetwork AndAlso Not Interfaces.Contains(A) Then Interfaces.Add(A)
+        Next
+        Console.WriteLine("Broadcast to {0}, ports {1} {2} {3}, every {4} s, on {5}", Group, Data.MarketPicturePort, Data.SpotPort, Data.TickPort, Data.BroadcastSeconds, String.Join(" ", Interfaces))
         Dim T As New Threading.Thread(Sub()
                                          Do
                                              SyncLock Data
@@ -32,7 +37,10 @@ Public Module Broadcast
     End Sub
 
     Private Sub Send(ByVal Port As Integer, ByVal Msg() As Byte)
-        Sock.SendTo(Msg, New IPEndPoint(Group, Port))
+        For Each A As IPAddress In Interfaces
+            Sock.SetSocketOption(SocketOptionLevel.IP, SocketOptionName.MulticastInterface, A.GetAddressBytes)
+            Sock.SendTo(Msg, New IPEndPoint(Group, Port))
+        Next
     End Sub
 
     ''' <summary>
