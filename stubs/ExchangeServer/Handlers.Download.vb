@@ -265,6 +265,7 @@ Public Class DownloadHandlers
     ''' </summary>
     <Answers(1452, 1552)>
     Public Shared Sub DepthPicture(ByVal R As Request)
+        If R.NotLoggedOn Then Exit Sub
         Dim C As ExContract = Data.Contract(Utility.GetNumber(R.Msg, Init.cSendArrOffset, 4))
         If C Is Nothing Then
             R.Answer(9, "Invalid Contract")

@@ -54,19 +54,19 @@ Public Module TradingServer
     ''' Hands a request to its handler under the data lock; a type no handler answers gets code 99.
     ''' </summary>
     Public Sub Dispatch(ByVal C As Client, ByVal Msg() As Byte)
-        Dim RequestId As Integer = Utility.GetNumber(Msg, 0, 4)
+        Dim R As New Request(C, Msg)
         Dim Handler As KeyValuePair(Of AnswersAttribute, MethodInfo) = Nothing
-        Console.WriteLine("{0:HH:mm:ss} {1}: request {2}", Date.Now, If(C.Trader Is Nothing, "-", C.Trader.Code), RequestId)
-        If Not Handlers.TryGetValue(RequestId, Handler) Then
-            Dim R As New Request(C, Msg, RequestId + 100)
-            R.Answer(99, "Request " & RequestId & " is not served by this server")
+        Console.WriteLine("{0:HH:mm:ss} {1}: request {2}", Date.Now, If(C.Trader Is Nothing, "-", C.Trader.Code), R.Id)
+        If Not Handlers.TryGetValue(R.Id, Handler) Then
+            R.Answer(99, "Request " & R.Id & " is not served")
             Exit Sub
         End If
+        R.ReplyId = Handler.Key.ReplyId
         SyncLock Data
             Try
-                Handler.Value.Invoke(Nothing, New Object() {New Request(C, Msg, Handler.Key.ReplyId)})
+                Handler.Value.Invoke(Nothing, New Object() {R})
             Catch ex As TargetInvocationException
-                Console.WriteLine("request {0} failed: {1}", RequestId, ex.InnerException)
+                Console.WriteLine("request {0} failed: {1}", R.Id, ex.InnerException)
             End Try
         End SyncLock
     End Sub
@@ -147,97 +147,111 @@ Public Class Client
 End Class
 
 ''' <summary>
-''' A request as its handler sees it, with the replies built in the layout the request asks for:
-''' packets of RepPacketSize_New bytes for a GetSendArr_New request, of RepPacketSize bytes for a
-''' GetSendArr one (see MsgBridge.vb).
+''' A request as its handler sees it, with the replies built in the layout the request asks for
+''' (see MsgBridge.vb): packets of RepPacketSize_New bytes for a GetSendArr_New request, of
+''' RepPacketSize bytes for a GetSendArr one, and as long as their header and rows for a request
+''' that starts with its own length.
 ''' </summary>
 Public Class Request
+    Public Enum Layout
+        Old
+        [New]
+        OwnLength
+    End Enum
+
     Public Client As Client
     Public Msg() As Byte
+    Public Kind As Layout
+    Public Id As Integer
     Public ReplyId As Integer
 
-    Public Sub New(ByVal Client As Client, ByVal Msg() As Byte, ByVal ReplyId As Integer)
+    Public Sub New(ByVal Client As Client, ByVal Msg() As Byte)
         Me.Client = Client
         Me.Msg = Msg
-        Me.ReplyId = ReplyId
+        Id = Utility.GetNumber(Msg, 0, 4)
+        ReplyId = Id + 100
+        If Id < 1000 Then
+            ' A number below 1000 at 0 is the length of the rest; the type follows.
+            Kind = Layout.OwnLength
+            Id = Utility.GetNumber(Msg, 4, 4)
+            ReplyId = Id + 100
+        ElseIf Msg.Length >= Init.ReqPacketSize AndAlso Msg(58) = AscW("T"c) AndAlso Msg(63) = AscW("N"c) Then
+            ' GetSendArr_New puts "T" at 58 and "N" at 63; GetSendArr leaves spaces there.
+            Kind = Layout.New
+        End If
     End Sub
-
-    ''' <summary>
-    ''' GetSendArr_New puts "T" at 58 and "N" at 63; GetSendArr leaves spaces there.
-    ''' </summary>
-    Public ReadOnly Property IsNew As Boolean
-        Get
-            Return Msg.Length >= Init.ReqPacketSize AndAlso Msg(58) = AscW("T"c) AndAlso Msg(63) = AscW("N"c)
-        End Get
-    End Property
 
     Public ReadOnly Property TraderCode As String
         Get
-            Return If(IsNew, GetText(Msg, 28, 10), GetText(Msg, 30, 7))
+            If Kind = Layout.OwnLength Then Return If(Client.Trader Is Nothing, "", Client.Trader.Code)
+            Return If(Kind = Layout.New, GetText(Msg, 28, 10), GetText(Msg, 30, 7))
         End Get
     End Property
 
     Public ReadOnly Property MemberCode As String
         Get
-            Return If(IsNew, GetText(Msg, 18, 10), GetText(Msg, 23, 7))
+            If Kind = Layout.OwnLength Then Return If(Client.Trader Is Nothing, "", Client.Trader.Member)
+            Return If(Kind = Layout.New, GetText(Msg, 18, 10), GetText(Msg, 23, 7))
         End Get
     End Property
 
     ''' <summary>
-    ''' Where records start in a reply packet, and the default place of its row count.
+    ''' A reply packet with its header: the reply id, the request's tag, the code and the text, and
+    ''' room for BodyLen bytes of rows after the header of an own-length reply.
     ''' </summary>
-    Public ReadOnly Property RecordStart As Integer
-        Get
-            Return If(IsNew, eBroadCastReply.TotalLen + 2, 72)
-        End Get
-    End Property
-
-    ''' <summary>
-    ''' A reply packet with its header: the reply id, the request's tag, the code and the text.
-    ''' </summary>
-    Public Function Packet(ByVal Code As Integer, ByVal Text As String) As Byte()
+    Public Function Packet(ByVal Code As Integer, ByVal Text As String, Optional ByVal BodyLen As Integer = 0) As Byte()
         Dim P() As Byte
-        If IsNew Then
-            ReDim P(Init.RepPacketSize_New - 1)
-            Array.Copy(Msg, eBroadCastReply.ClrMemberCode, P, eBroadCastReply.ClrMemberCode, eBroadCastReply.RepCode - eBroadCastReply.ClrMemberCode)
-            PutNum(P, eBroadCastReply.RepCode, Code)
-            PutText(P, eBroadCastReply.RepText, Text, 150)
-        Else
-            ReDim P(Init.RepPacketSize - 1)
-            PutNum(P, 8, Code)
-            PutText(P, 12, Text, 40)
-            PutText(P, 52, MemberCode, 7)
-            PutText(P, 59, TraderCode, 7)
-        End If
-        PutNum(P, 0, ReplyId)
-        Array.Copy(Msg, 4, P, 4, 4)
+        Select Case Kind
+            Case Layout.New
+                ReDim P(Init.RepPacketSize_New - 1)
+                PutNum(P, 0, ReplyId)
+                Array.Copy(Msg, 4, P, 4, 4)
+                Array.Copy(Msg, eBroadCastReply.ClrMemberCode, P, eBroadCastReply.ClrMemberCode, eBroadCastReply.RepCode - eBroadCastReply.ClrMemberCode)
+                PutNum(P, eBroadCastReply.RepCode, Code)
+                PutText(P, eBroadCastReply.RepText, Text, 150)
+                Return P
+            Case Layout.Old
+                ReDim P(Init.RepPacketSize - 1)
+            Case Else
+                ReDim P(72 + BodyLen - 1)
+        End Select
+        ' The old header; an own-length reply has it 4 bytes on, after its length.
+        Dim L As Integer = If(Kind = Layout.OwnLength, 4, 0)
+        If L > 0 Then PutNum(P, 0, P.Length - 4)
+        PutNum(P, L, ReplyId)
+        Array.Copy(Msg, 4 + L, P, 4 + L, 4)
+        PutNum(P, 8 + L, Code)
+        PutText(P, 12 + L, Text, 40)
+        PutText(P, 52 + L, MemberCode, 7)
+        PutText(P, 59 + L, TraderCode, 7)
         Return P
     End Function
 
     ''' <summary>
-    ''' A one-packet reply; Fill writes its body.
+    ''' A one-packet reply; Fill writes its body, BodyLen bytes of it in an own-length reply.
     ''' </summary>
-    Public Sub Answer(ByVal Code As Integer, ByVal Text As String, Optional ByVal Fill As Action(Of Byte()) = Nothing)
-        Dim P() As Byte = Packet(Code, Text)
+    Public Sub Answer(ByVal Code As Integer, ByVal Text As String, Optional ByVal Fill As Action(Of Byte()) = Nothing, Optional ByVal BodyLen As Integer = 0)
+        Dim P() As Byte = Packet(Code, Text, BodyLen)
         If Fill IsNot Nothing Then Fill(P)
         Client.Send(P)
     End Sub
 
     ''' <summary>
-    ''' A download: the rows PerPacket to a packet, each RecSize bytes from RecordStart, written by
-    ''' Write(packet, offset of the row's slot, row) at the offsets the window's reader uses; the
-    ''' packet's row count at CountPos (2 bytes). No rows give the code 1 "no data" the readers know.
-    ''' The UMS 1605 naming the reply id ends it.
+    ''' A download: the rows PerPacket to a packet, each RecSize bytes, written by Write(packet,
+    ''' offset of the row's slot, row) at the offsets the window's reader uses (records start at 232
+    ''' in a GetSendArr_New reply, at 72 in the others); the packet's row count (2 bytes) at
+    ''' CountPos, by default 230, 68 or 70. No rows give the code 1 "no data" the readers know. The
+    ''' UMS 1605 naming the reply id ends it.
     ''' </summary>
     Public Sub AnswerRows(Of T)(ByVal Rows As IList(Of T), ByVal PerPacket As Integer, ByVal RecSize As Integer,
                                ByVal Write As Action(Of Byte(), Integer, T), Optional ByVal CountPos As Integer = -1)
-        If CountPos < 0 Then CountPos = If(IsNew, eBroadCastReply.TotalLen, 68)
+        If CountPos < 0 Then CountPos = {68, eBroadCastReply.TotalLen, 70}(Kind)
         If Rows.Count = 0 Then
             Client.Send(Packet(1, "No Data Found"))
         End If
         For First As Integer = 0 To Rows.Count - 1 Step PerPacket
-            Dim P() As Byte = Packet(0, Rows.Count & " record(s)")
             Dim InPacket As Integer = Math.Min(PerPacket, Rows.Count - First)
+            Dim P() As Byte = Packet(0, Rows.Count & " record(s)", InPacket * RecSize)
             PutNum(P, CountPos, InPacket, 2)
             For Slot As Integer = 0 To InPacket - 1
                 Write(P, Slot * RecSize, Rows(First + Slot))
