@@ -37,17 +37,17 @@ Public Module TradingServer
         Dim Listener As New TcpListener(IPAddress.Loopback, Port)
         Listener.Start()
         Console.WriteLine("Trading server on 127.0.0.1:{0}, answering {1} request types", Port, Handlers.Count)
-        Dim T2 As New Threading.Thread(Sub()
-                                          Do
-                                              Dim C As New Client(Listener.AcceptTcpClient)
-                                              SyncLock Clients
-                                                  Clients.Add(C)
-                                              End SyncLock
-                                              Dim Reader As New Threading.Thread(AddressOf C.Run) With {.IsBackground = True}
-                                              Reader.Start()
-                                          Loop
-                                      End Sub) With {.IsBackground = True}
-        T2.Start()
+        Dim Acceptor As New Threading.Thread(Sub()
+                                                Do
+                                                    Dim C As New Client(Listener.AcceptTcpClient)
+                                                    SyncLock Clients
+                                                        Clients.Add(C)
+                                                    End SyncLock
+                                                    Dim Reader As New Threading.Thread(AddressOf C.Run) With {.IsBackground = True}
+                                                    Reader.Start()
+                                                Loop
+                                            End Sub) With {.IsBackground = True}
+        Acceptor.Start()
     End Sub
 
     ''' <summary>
