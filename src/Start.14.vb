@@ -58,7 +58,7 @@ Partial Public Class Start
         frmMarginView.WindowState = FormWindowState.Normal
     End Sub
 
-    Private Sub MarketWatchQueryToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MarketWatchQueryToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MarketWatchQueryToolStripMenuItem.Click
         Dim mdiChildForm As Form
         For Each mdiChildForm In Me.MdiChildren
             ' Any open query window is closed first, so only one is ever shown.
@@ -133,7 +133,7 @@ Partial Public Class Start
         frmCCMSubmitted.WindowState = FormWindowState.Normal
     End Sub
 
-    Private Sub BroadcastTestingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BroadcastTestingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BroadcastTestingToolStripMenuItem.Click
         frmBroadcastTest.MdiParent = Me
         PictureBox1.SendToBack()
         frmBroadcastTest.BringToFront()
@@ -214,7 +214,7 @@ Partial Public Class Start
     Private Sub ToolStripDropDownButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripDropDownButton1.Click
     End Sub
 
-    Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
         'close all market watch windows
         Dim MDIChild As Form
         Dim m_Tmp As String
@@ -246,7 +246,7 @@ Partial Public Class Start
 
     End Sub
 
-    Private Sub ToolStripMenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem2.Click
         Dim objfrm As New frmWMDCConfig
         ' A zero zoom means no layout has been loaded yet, so the default is read before CreatMWDC
         ' builds the window.
@@ -277,14 +277,14 @@ Partial Public Class Start
         objfrm.ShowDialog()
     End Sub
 
-    Private Sub ToolStripMenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem3.Click
         frmMWDCDel.StartPosition = FormStartPosition.CenterScreen
         frmMWDCDel.ShowDialog()
         ' ShowDialog is modal, so this line runs only after the dialog has closed.
         frmMWDCDel.WindowState = FormWindowState.Normal
     End Sub
 
-    Private Sub ToolStripDropDownButtonDC_DropDownItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs)
+    Private Sub ToolStripDropDownButtonDC_DropDownItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ToolStripDropDownButtonDC.DropDownItemClicked
         Dim dcMWTmp As Utility.MWDCClass
         Dim dcMWDCSettings As New Utility.MarketWatchDCSettings
 

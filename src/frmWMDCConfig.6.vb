@@ -6,7 +6,6 @@ Imports FarPoint.Win.Spread.CellType
 Partial Public Class frmWMDCConfig
     Inherits System.Windows.Forms.Form
 
-    Dim FindStr$
     'Copy-Paste
 
     ''' <summary>
@@ -248,7 +247,7 @@ Partial Public Class frmWMDCConfig
     ''' layout.
     ''' </summary>
     Private Sub btnConfirm_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnConfirm.Click
-        Dim tmpSeries As MarketWatchDC, tmpCols As MarketWatchDC
+        Dim tmpSeries As MarketWatchDCSettings, tmpCols As MarketWatchDCSettings
 
         If Not ValidateTxtMWName() Then Exit Sub
 
