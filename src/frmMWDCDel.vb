@@ -17,7 +17,7 @@ Public Class frmMWDCDel
         GetMWNames = New List(Of String)
         MWDCObj.ReadSettings()
         For Each tmpMW As MWDCClass In MWDCObj.MWDCDet
-            If tmpMW.IS_DEFAULT <> "Y" Then GetMWNames.Add(tmpMW.Name)
+            If Not IsFixedMW(tmpMW.Name, tmpMW.IS_DEFAULT) Then GetMWNames.Add(tmpMW.Name)
         Next
     End Function
 

@@ -4,7 +4,8 @@ Imports FarPoint.Win.Spread.CellType
 ''' <summary>
 ''' Deletes saved futures market watches (MWConfig.xml) and their items in the Mkt Watch (Futures)
 ''' tool menu. frmMWDCDel does the same for the delivery market watches. The default market watch
-''' is not listed, so Market View always has one to open.
+''' and the two the program opens by name ("IIBX Default", and "WELLAFEN Default" that Create
+''' starts from) are not listed.
 ''' </summary>
 Public Class frmMWDel
 
@@ -72,8 +73,12 @@ Public Class frmMWDel
         GetMWNames = New List(Of String)
         MWObj.ReadSettings()
         For Each tmpMW As MWClass In MWObj.MWDet
-            If tmpMW.IS_DEFAULT <> "Y" Then GetMWNames.Add(tmpMW.Name)
+            If Not IsFixedMW(tmpMW.Name, tmpMW.IS_DEFAULT) Then GetMWNames.Add(tmpMW.Name)
         Next
+    End Function
+
+    Protected Function IsFixedMW(ByVal MWName As String, ByVal IsDefault As String) As Boolean
+        Return IsDefault = "Y" Or MWName = "IIBX Default" Or MWName = "WELLAFEN Default"
     End Function
 
     Protected Overridable Sub DeleteMW(ByVal MWName As String)
