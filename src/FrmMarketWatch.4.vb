@@ -2,7 +2,7 @@ Partial Public Class frmMarketwatch
 
     Inherits System.Windows.Forms.Form
 
-    Dim IXTAVELDfltMsg As String
+    Dim IXTAVELDfltMsg As String = "Cannot Make changes to default Market Watch"
 
     '============== market depth ===========
 

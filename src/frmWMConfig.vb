@@ -526,7 +526,12 @@ Public Class frmWMConfig
                     For j = 0 To .DropDownItems.Count - 5
                         If .DropDownItems(j).Text = tmpName Then CType(.DropDownItems(j), ToolStripMenuItem).Checked = True
                     Next
-                    CallByName(frm, "SetMnuCheckSetDefMW", CallType.Method, tmpName = MWObj.Name And SetDef)
+                    ' The saved window takes its default mark; a new default takes it from the others.
+                    If tmpName = MWObj.Name Then
+                        CallByName(frm, "SetMnuCheckSetDefMW", CallType.Method, SetDef)
+                    ElseIf SetDef Then
+                        CallByName(frm, "SetMnuCheckSetDefMW", CallType.Method, False)
+                    End If
                 End If
             Next
         End With
