@@ -1032,6 +1032,8 @@ Partial Class frmWMDCConfig
         '
         Me.ColorGrid_Sheet1.Reset()
         Me.ColorGrid_Sheet1.SheetName = "Sheet1"
+        Me.ColorGrid_Sheet1.ColumnCount = 12
+        Me.ColorGrid_Sheet1.RowCount = 20
         Me.ColorGrid_Sheet1.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.R1C1
         Me.ColorGrid_Sheet1.RowHeader.ColumnCount = 0
         Me.ColorGrid_Sheet1.Cells.Get(0, 0).BackColor = System.Drawing.Color.White
