@@ -369,8 +369,8 @@ Partial Public Module Init
 
 #Region "Master and window arrays"
 
-    Public SeriesArr() As SeriesDet
-    Public SeriesDCArr() As SeriesDet
+    Public SeriesArr() As SeriesDet = {}
+    Public SeriesDCArr() As SeriesDet = {}
     Public BaseSeriesArr() As Integer = {}
     Public SpreadSeriesArr() As SpreadSeriesDet = {}
     Public ProdArr() As ProdDet

@@ -45,6 +45,7 @@ Public Class LocalStoreTests
     Private Function PendingSpreadOrders() As List(Of String)
         Dim Rows As New List(Of String)
         Using Frm As New frmPendingSpreadOrders
+            Frm.Show()
             Frm.nFillGridData()
             With Frm.MainGrid.Sheets(0)
                 For R As Integer = 0 To .RowCount - 1
@@ -60,7 +61,7 @@ Public Class LocalStoreTests
     <Fact>
     Public Sub SpreadOrderIsStoredAndShownInThePendingBook()
         Assert.Equal("Accepted OrderId 000000000000001.", PlaceSpreadOrder(5, 2.5D, "GFD"))
-        Assert.Equal({"000000000000001 5 2.5 GFD 1"}, PendingSpreadOrders())
+        Assert.Equal({"000000000000001 5 2.50 GFD 1"}, PendingSpreadOrders())
     End Sub
 
     <Fact>
@@ -83,7 +84,7 @@ Public Class LocalStoreTests
 
         ' The day order and the GTD order of one day are gone, the order log is emptied and the
         ' order numbers go on from the last one given.
-        Assert.Equal({"000000000000002 6 3 GTC 0", "000000000000004 8 4 GTD 2"}, PendingSpreadOrders())
+        Assert.Equal({"000000000000002 6 3.00 GTC 0", "000000000000004 8 4.00 GTD 2"}, PendingSpreadOrders())
         Assert.Equal(0D, Utility.GetSpreadPrice1(2, 1, "S", Nothing))
         Assert.Equal("000000000000005", Utility.GetOrderId(0))
         Assert.False(IO.File.Exists(IO.Path.Combine(AppDir, "Data1.SELDAREX")))
