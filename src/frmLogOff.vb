@@ -89,9 +89,9 @@ Public Class frmLogOff
                     Start.SaveLayoutToFile()
                     Start.SetAltSettingFlag()
 
-                    If ExitFlag = True Then
-                        Start.Close()
-                    End If
+                    ' On Exit, Start's exit handler closes the main window once this dialog has
+                    ' returned; closed from inside the dialog, it would end the dialog's message
+                    ' loop instead of the program's.
 
                     For Each tmpForm In Start.MdiChildren
                         ' This dialog is skipped by name while the other child windows are closed.

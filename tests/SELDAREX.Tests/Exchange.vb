@@ -15,11 +15,37 @@ Friend Module Exchange
         ExchangeServer.Allocator.Start(ExchangeServer.TradingServer.Data.AllocatorPort)
         ExchangeServer.TradingServer.Start(ExchangeServer.TradingServer.Data.TradingPort)
         ExchangeServer.Broadcast.Start()
+        AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf KeepFormsFromTheFinalizer
         Started = True
     End Sub
 
+    ''' <summary>
+    ''' The runner unloads the tests' domain at the end, and Mono then finalizes every object left,
+    ''' the program's hidden modal windows too. A form's finalizer lays out the form that showed it
+    ''' modally, whose fonts may already be finalized: GDI+ throws on the finalizer thread and the
+    ''' run fails. Forms nothing holds are finalized here first, while all is alive; the forms the
+    ''' program holds are then left out of the finalization.
+    ''' </summary>
+    Private Sub KeepFormsFromTheFinalizer(ByVal sender As Object, ByVal e As EventArgs)
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
+        Dim Held As Object = Global.SELDAREX.My.MyProject.Forms
+        For Each Field As Reflection.FieldInfo In Held.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
+            If GetType(Form).IsAssignableFrom(Field.FieldType) AndAlso Field.GetValue(Held) IsNot Nothing Then GC.SuppressFinalize(Field.GetValue(Held))
+        Next
+        For Each Frm As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+            GC.SuppressFinalize(Frm)
+        Next
+    End Sub
+
+    ''' <summary>Loads the data file again; a trader logged on stays logged on as the reloaded trader.</summary>
     Public Sub Reset()
         ExchangeServer.TradingServer.Data = ExchangeServer.ExchangeData.Load(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ExchangeData.xml"))
+        SyncLock ExchangeServer.TradingServer.Clients
+            For Each C As ExchangeServer.Client In ExchangeServer.TradingServer.Clients
+                If C.Trader IsNot Nothing Then C.Trader = ExchangeServer.TradingServer.Data.Trader(C.Trader.Code)
+            Next
+        End SyncLock
     End Sub
 
     ''' <summary>The main window, shown (Start_Load: settings, local store, port allocation).</summary>
@@ -64,6 +90,17 @@ Friend Module Exchange
         Return Reply
     End Function
 
+    ''' <summary>
+    ''' Closes the main window as Access > Exit does once logged off, so that the next MainWindow
+    ''' starts the program again (settings, local store, allocation).
+    ''' </summary>
+    Public Sub CloseMainWindow()
+        Dim Main As Start = MainWindow()
+        If Init.LogOnStatus = Init.eLogOnStatus.LOGGED_ON Then LogOff()
+        Main.ExitToolStripMenuItem.PerformClick()
+        Assert.True(Main.IsDisposed, "main window closed")
+    End Sub
+
     ''' <summary>Access > Log Off, confirmed in the log-off window.</summary>
     Public Sub LogOff()
         WhenShown(Of frmLogOff)(Function(Lf) True,
@@ -87,6 +124,24 @@ Friend Module Exchange
                                   Poll.Stop()
                                   Poll.Dispose()
                                   Action(Frm)
+                              End Sub
+        Poll.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Once a message box (MsgBox; under Mono a MessageBoxForm) is shown, hands its text to Said
+    ''' and closes it with the answer given.
+    ''' </summary>
+    Public Sub AnswerMessageBox(ByVal Answer As DialogResult, Optional ByVal Said As Action(Of String) = Nothing)
+        Dim Poll As New Timer With {.Interval = 50}
+        AddHandler Poll.Tick, Sub()
+                                  Dim Box As Form = Application.OpenForms.Cast(Of Form)().ToArray().FirstOrDefault(Function(F) F.Visible AndAlso F.GetType().Name = "MessageBoxForm")
+                                  If Box Is Nothing Then Return
+                                  Poll.Stop()
+                                  Poll.Dispose()
+                                  Dim Text As Reflection.FieldInfo = Box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                  If Said IsNot Nothing Then Said(If(Text Is Nothing, Box.Text, CStr(Text.GetValue(Box))))
+                                  Box.DialogResult = Answer
                               End Sub
         Poll.Start()
     End Sub

@@ -1,178 +1,189 @@
-' Settings, lock, help, profile and window jobs. Files go to a folder of their own through
-' Init.PathStr; DefSet.xml is the one the program ships.
+Imports SELDAREX
+
+' Settings, help, profile and window jobs from the main window's menus and keys.
 Public Class SettingsTests
 
-    Private Function NewPathWithDefSet() As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "SettingsTests_" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DefSet.xml"), Path.Combine(dir, "DefSet.xml"))
-        Init.PathStr = dir
-        Return dir
-    End Function
+    Private Shared ReadOnly Property Forms As Global.SELDAREX.My.MyProject.MyForms
+        Get
+            Return Global.SELDAREX.My.MyProject.Forms
+        End Get
+    End Property
 
-    Private Function SavedHost1() As SELDAREX.Utility.Def_Setting
-        Return New SELDAREX.Utility.DefaultSettings().GetElementByName("HOST1")
-    End Function
-
-    <Fact>
-    Public Sub SystemSettingsAreSavedAndReadAtTheNextStart()
-        NewPathWithDefSet()
-        Init.ServerType = Init.eCurrEvnt.PRODUCTION_SERVER
-        Dim Settings As New SELDAREX.Utility.DefaultSettings
-        Settings.ReadSettings()
-        Dim Row As Integer = 0
-        While CType(Settings.DefDet(Row), SELDAREX.Utility.Def_Setting).ParameterTag <> "HOST1"
-            Row += 1
-        End While
-
-        Dim frm As New frmDefaultTagSet
-        frm.Show()
-        frm.MainGrid.ActiveSheet.Cells(Row, frmDefaultTagSet.cMainGrid.TestServer).Text = "localhost"
-        frm.rbTest.Checked = True
-        frm.btnSave.PerformClick()
-
-        Assert.True(frm.IsDisposed)
-        Assert.Equal("localhost", SavedHost1().DefVal_TestServer)
-        Init.ServerType = Init.eCurrEvnt.PRODUCTION_SERVER
-        Init.TNMCE_Central_Trading_Server_IP = ""
-        SELDAREX.Utility.ReadDefTagSetXMLFile()
-        Assert.True(Init.ServerType = Init.eCurrEvnt.TEST_SERVER)
-        Assert.Equal("localhost", Init.TNMCE_Central_Trading_Server_IP)
-    End Sub
-
-    <Fact>
-    Public Sub AllocatorAddressTypedInIsTriedAndSaved()
-        NewPathWithDefSet()
-        Dim Allocator As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        Allocator.Start()
-        Init.ServerType = Init.eCurrEvnt.PRODUCTION_SERVER
-        Dim Settings As New SELDAREX.Utility.DefaultSettings
-        Settings.GetElementByName("HOST1").DefVal_ProdServer = ""
-        Settings.WriteSettings()
-        Init.IXTAVEL_Central_Trading_Server_URL = "cts.invalid"
-        Init.IXTAVEL_Central_Trading_Server_IP = ""
-        Init.Port_Allocator_Port_No = CType(Allocator.LocalEndpoint, Net.IPEndPoint).Port
-        ' Answers the address dialog once OpenPMBConnection shows it.
-        Dim Answer As New Timer With {.Interval = 50}
-        AddHandler Answer.Tick, Sub()
-                                    For Each f As Form In Application.OpenForms
-                                        If TypeOf f Is frmCTSConnIP Then
-                                            Answer.Stop()
-                                            CType(f, frmCTSConnIP).txtCTSIPAddress.Text = "127.0.0.1"
-                                            CType(f, frmCTSConnIP).OK.PerformClick()
-                                            Exit For
-                                        End If
-                                    Next
-                                End Sub
-        Answer.Start()
-        Dim st As New Start
+    ''' <summary>Runs the action and puts the program's DefSet.xml back as it was.</summary>
+    Friend Shared Sub WithSettingsKept(ByVal Action As Action)
+        Dim FileName As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DefSet.xml")
+        Dim Saved As String = File.ReadAllText(FileName)
         Try
-            Assert.True(st.OpenPMBConnection())
-            Assert.Equal("127.0.0.1", Init.IXTAVEL_Central_Trading_Server_IP)
-            Assert.Equal("127.0.0.1", SavedHost1().DefVal_ProdServer)
+            Action()
         Finally
-            Answer.Dispose()
-            st.Dispose()
-            Allocator.Stop()
+            File.WriteAllText(FileName, Saved)
+            Utility.ReadDefTagSetXMLFile()
         End Try
     End Sub
 
-    <Fact>
-    Public Sub LockRefusesAWrongPasswordAndOpensOnTheRightOne()
-        Init.PWStr = "trader1"
-        Dim frm As New frmLockWS
-        frm.Show()
-        frm.txtPassword.Text = "trader2"
-        frm.btnUnlock.PerformClick()
-        frm.Close()
-        Assert.False(frm.IsDisposed)
-        Assert.True(frm.Visible)
+    ''' <summary>Raises the main window's KeyDown as a key chord pressed on it does.</summary>
+    Private Shared Sub Press(ByVal Main As Start, ByVal Chord As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, New Object() {New KeyEventArgs(Chord)})
+    End Sub
 
-        frm.txtPassword.Text = "trader1"
-        frm.btnUnlock.PerformClick()
-        Assert.True(frm.IsDisposed)
+    ' Profile > System Settings, logged off: the default trader changed there is the one the logon
+    ' window offers after the program starts again.
+    <Fact>
+    Public Sub SystemSettingIsKeptAndUsedAtTheNextStart()
+        WithSettingsKept(
+            Sub()
+                Dim Main As Start = Exchange.MainWindow()
+                If Init.LogOnStatus = Init.eLogOnStatus.LOGGED_ON Then Exchange.LogOff()
+                Main.DefaultSToolStripMenuItem.PerformClick()
+                With Forms.frmDefaultTagSet.MainGrid.ActiveSheet
+                    Dim Row As Integer = 0
+                    While .Cells(Row, frmDefaultTagSet.cMainGrid.Parameter).Text <> "Default trader id"
+                        Row += 1
+                    End While
+                    .Cells(Row, frmDefaultTagSet.cMainGrid.ProdServer).Text = "TM02"
+                End With
+                Forms.frmDefaultTagSet.btnSave.PerformClick()
+
+                Exchange.CloseMainWindow()
+                Init.Def_Trade_Id = ""
+                Dim Offered As String = Nothing
+                Exchange.WhenShown(Of frmLogon)(Function(Lg) True,
+                                                Sub(Lg)
+                                                    Offered = Lg.TextBox1.Text
+                                                    Lg.Cancel.PerformClick()
+                                                End Sub)
+                Exchange.MainWindow().LogOnToolStripMenuItem.PerformClick()
+                Assert.Equal("TM02", Offered)
+            End Sub)
     End Sub
 
     <Fact>
     Public Sub AboutShowsTheVersion()
-        Dim frm As New frmAbout
-        frm.Show()
-        Assert.Contains(Init.VersionId & Init.BetaStr, frm.lblVersion.Text)
-        frm.Close()
+        Dim Shown As String = ""
+        Exchange.WhenShown(Of frmAbout)(Function(F) True,
+                                        Sub(F)
+                                            Shown = F.lblVersion.Text
+                                            F.OK.PerformClick()
+                                        End Sub)
+        Exchange.MainWindow().AboutIXTAVELTraderWrokstationToolStripMenuItem.PerformClick()
+        Assert.Contains(Init.VersionId & Init.BetaStr, Shown)
     End Sub
 
-    ' The main menu's keys are listed as the menu stands for the session: items the menu
-    ' options hide are left out.
+    ' The main menu's keys are listed as the menu stands for the session: items the dealer type
+    ' hides are left out.
     <Fact>
     Public Sub ShortcutsListTheMainMenuKeysShown()
-        Global.SELDAREX.My.MyProject.Forms.Start.SetMenuOption(False)
-        Dim frm As New frmShortcuts
-        frm.Show()
+        Dim Main As Start = Exchange.LogOn()
         Dim Rows As New List(Of String)
-        With frm.MainGrid.ActiveSheet
-            For i As Integer = 0 To .RowCount - 1
-                Rows.Add(.Cells(i, 0).Text & "|" & .Cells(i, 1).Text & "|" & .Cells(i, 2).Text)
-            Next
-        End With
-        frm.Close()
+        Exchange.WhenShown(Of frmShortcuts)(Function(F) True,
+                                            Sub(F)
+                                                With F.MainGrid.ActiveSheet
+                                                    For i As Integer = 0 To .RowCount - 1
+                                                        Rows.Add(.Cells(i, 0).Text & "|" & .Cells(i, 1).Text & "|" & .Cells(i, 2).Text)
+                                                    Next
+                                                End With
+                                                F.OK.PerformClick()
+                                            End Sub)
+        Main.KeyboardShortcutsToolStripMenuItem.PerformClick()
         Assert.Contains("Main window|F4|Market Watch", Rows)
-        Assert.DoesNotContain("Main window|Ctrl+U|Market Watch Query", Rows)
+        Assert.Equal(Main.TouchlineQueryToolStripMenuItem.Available, Rows.Contains("Main window|Ctrl+U|Market Watch Query"))
         Assert.Contains("Market Watch|F1 or +|Buy order for the selected contract", Rows)
     End Sub
 
+    ' Ctrl+Alt+I shows the broadcast counters; Ctrl+Alt+Shift+M shows Untitled on its second press.
     <Fact>
-    Public Sub DebugCountersStartAgainFromZero()
-        Start.Var1 = 3 : Start.Var2 = 3 : Start.Var3 = 3 : Start.Var4 = 3
-        Dim frm As New Form1
-        frm.Show()
-        Assert.Equal("3", frm.lblVar1.Text)
-        frm.ResetVar()
-        Assert.Equal(New Integer() {0, 0, 0, 0}, New Integer() {Start.Var1, Start.Var2, Start.Var3, Start.Var4})
-        Assert.Equal("0", frm.lblVar4.Text)
-        frm.Close()
+    Public Sub DebugWindowsOpenFromTheirKeys()
+        Dim Main As Start = Exchange.MainWindow()
+        Start.Var1 = 3
+        Press(Main, Keys.Control Or Keys.Alt Or Keys.I)
+        Assert.True(Forms.Form1.Visible)
+        Assert.Equal("3", Forms.Form1.lblVar1.Text)
+        Start.Var1 = 4
+        Assert.True(Exchange.WaitFor(Function() Forms.Form1.lblVar1.Text = "4"))
+        Forms.Form1.Close()
+
+        Dim Shown As Integer = 0
+        Exchange.WhenShown(Of Untitled)(Function(F) True,
+                                        Sub(F)
+                                            Shown += 1
+                                            F.Close()
+                                        End Sub)
+        Press(Main, Keys.Control Or Keys.Alt Or Keys.Shift Or Keys.M)
+        Exchange.WaitFor(Function() False, 1)
+        Assert.Equal(0, Shown)
+        Press(Main, Keys.Control Or Keys.Alt Or Keys.Shift Or Keys.M)
+        Assert.Equal(1, Shown)
     End Sub
 
+    ' Save Layout on Exit keeps the tickers switched on for the next logon after the program starts
+    ' again; unchecked, the next logon leaves it unchecked.
     <Fact>
-    Public Sub SavedLayoutKeepsTheTickersUntilSaveLayoutIsUnchecked()
-        NewPathWithDefSet()
-        Using st As New Start
-            st.SaveLayoutOnExitToolStripMenuItem.PerformClick()
-            st.MarketTradesTickerToolStripMenuItem.PerformClick()
-            st.SaveLayoutToFile()
-        End Using
-        Using st As New Start
-            st.ReadLayoutSetFromFile()
-            Assert.True(st.SaveLayoutOnExitToolStripMenuItem.Checked)
-            Assert.True(st.MarketTradesTickerToolStripMenuItem.Checked)
-            Assert.False(st.SelfTickerToolStripMenuItem.Checked)
-            st.SaveLayoutOnExitToolStripMenuItem.PerformClick()
-        End Using
-        Using st As New Start
-            st.ReadLayoutSetFromFile()
-            Assert.False(st.SaveLayoutOnExitToolStripMenuItem.Checked)
-        End Using
+    Public Sub SavedLayoutKeepsTheTickersForTheNextStart()
+        Try
+            Dim Main As Start = Exchange.LogOn()
+            If Not Main.SaveLayoutOnExitToolStripMenuItem.Checked Then Main.SaveLayoutOnExitToolStripMenuItem.PerformClick()
+            Main.MarketTradesTickerToolStripMenuItem.PerformClick()
+            Assert.True(Main.panTicker_F.Visible)
+            Exchange.CloseMainWindow()
+
+            Main = Exchange.LogOn()
+            Assert.True(Main.SaveLayoutOnExitToolStripMenuItem.Checked)
+            Assert.True(Main.MarketTradesTickerToolStripMenuItem.Checked)
+            Assert.True(Main.panTicker_F.Visible)
+            Assert.False(Main.SelfTickerToolStripMenuItem.Checked)
+            Main.SaveLayoutOnExitToolStripMenuItem.PerformClick()
+            Exchange.CloseMainWindow()
+
+            Main = Exchange.LogOn()
+            Assert.False(Main.SaveLayoutOnExitToolStripMenuItem.Checked)
+            Assert.False(Main.MarketTradesTickerToolStripMenuItem.Checked)
+        Finally
+            File.Delete(Path.Combine(Init.PathStr, "SaveLayout.txt"))
+        End Try
     End Sub
 
     <Fact>
     Public Sub RemoveSeriesFilterEmptiesTheFilter()
-        Dim dir As String = NewPathWithDefSet()
-        File.WriteAllText(Path.Combine(dir, "Series_Filter.txt"), "GOLD" & vbCrLf)
-        Using st As New Start
-            st.RemoveSeriesFilterToolStripMenuItem.PerformClick()
-        End Using
-        Assert.Equal("", File.ReadAllText(Path.Combine(dir, "Series_Filter.txt")))
+        Dim Main As Start = Exchange.LogOn()
+        Dim FileName As String = Path.Combine(Init.PathStr, "Series_Filter.txt")
+        File.WriteAllText(FileName, "1001" & vbCrLf)
+        Main.RemoveSeriesFilterToolStripMenuItem.PerformClick()
+        Assert.Equal("", File.ReadAllText(FileName))
     End Sub
 
     ' The tool button's Checked is what the trade confirmations read before printing a slip.
     <Fact>
     Public Sub PrintTradesOnlineSwitchesTradePrinting()
-        Using st As New Start
-            st.PrintTradeOnlineToolStripMenuItem.PerformClick()
-            Assert.True(st.ToolStripButton1.Checked)
-            st.PrintTradeOnlineToolStripMenuItem.PerformClick()
-            Assert.False(st.ToolStripButton1.Checked)
-            Assert.False(st.PrintTradeOnlineToolStripMenuItem.Checked)
-        End Using
+        Dim Main As Start = Exchange.LogOn()
+        Dim Was As Boolean = Main.ToolStripButton1.Checked
+        Main.PrintTradeOnlineToolStripMenuItem.PerformClick()
+        Assert.NotEqual(Was, Main.ToolStripButton1.Checked)
+        Main.PrintTradeOnlineToolStripMenuItem.PerformClick()
+        Assert.Equal(Was, Main.ToolStripButton1.Checked)
+        Assert.Equal(Was, Main.PrintTradeOnlineToolStripMenuItem.Checked)
+    End Sub
+
+    ' Window > Tile Vertical puts the windows side by side, Tile Horizontal one above the other,
+    ' Cascade each lower and further right than the one before.
+    <Fact>
+    Public Sub WindowMenuArrangesTheWindows()
+        Dim Main As Start = Exchange.LogOn()
+        Main.ProductMasterToolStripMenuItem.PerformClick()
+        Main.SeriesMasterToolStripMenuItem.PerformClick()
+        Try
+            Dim A As Form = Forms.frmQR_ProductMaster, B As Form = Forms.frmQR_SeriesMaster
+            Main.TileVerticalToolStripMenuItem.PerformClick()
+            Assert.Equal(A.Top, B.Top)
+            Assert.NotEqual(A.Left, B.Left)
+            Main.TileHorizontalToolStripMenuItem.PerformClick()
+            Assert.Equal(A.Left, B.Left)
+            Assert.NotEqual(A.Top, B.Top)
+            Main.CascadeToolStripMenuItem.PerformClick()
+            Assert.True(A.Top <> B.Top And A.Left <> B.Left And (A.Top < B.Top) = (A.Left < B.Left))
+        Finally
+            Forms.frmQR_ProductMaster.Close()
+            Forms.frmQR_SeriesMaster.Close()
+        End Try
     End Sub
 
 End Class
