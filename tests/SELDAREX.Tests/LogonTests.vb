@@ -118,9 +118,9 @@ Public Class LogonTests
     End Sub
 
     ' Logged on, Exit asks first: Cancel keeps the session; Log Off & Exit logs off in the log-off
-    ' window and then closes the main window.
+    ' window, and the program's message loop then ends with the main window.
     <Fact>
-    Public Sub ExitAsksAndLogsOffBeforeClosing()
+    Public Sub ExitAsksAndLogsOffBeforeTheProgramEnds()
         Dim Main As Start = Exchange.LogOn()
         Exchange.WhenShown(Of MyMsgBox_ExitDlg)(Function(D) True, Sub(D) D.btnCancel.PerformClick())
         Main.ExitToolStripMenuItem.PerformClick()
@@ -133,7 +133,22 @@ Public Class LogonTests
                                              Lf.PasswordTextBox.Text = "tm01"
                                              Lf.OK.PerformClick()
                                          End Sub)
-        Main.ExitToolStripMenuItem.PerformClick()
+        ' The program's own loop, as My.Application runs it; a loop left waiting for a quit message
+        ' that never comes is ended after a while.
+        Dim Program As New ApplicationContext(Main)
+        Dim Hung As Boolean = False
+        Dim Limit As New Timer With {.Interval = 20000}
+        AddHandler Limit.Tick, Sub()
+                                   Limit.Stop()
+                                   Hung = True
+                                   Program.MainForm = Nothing
+                                   Application.ExitThread()
+                               End Sub
+        Limit.Start()
+        Exchange.WhenShown(Of Start)(Function(M) True, Sub(M) M.ExitToolStripMenuItem.PerformClick())
+        Application.Run(Program)
+        Limit.Dispose()
+        Assert.False(Hung, "the program's message loop ended")
         Assert.Equal(Init.eLogOnStatus.LOGGED_OUT, Init.LogOnStatus)
         Assert.True(Main.IsDisposed)
     End Sub
