@@ -1,6 +1,6 @@
 ' Stand-in for the FarPoint Spread export and print parts: an Excel workbook (SpreadsheetML XML),
 ' delimited text, HTML and XML files of a sheet's cells, and printing a sheet (to a printer or
-' preview through System.Drawing.Printing, or to a PDF file) with the PrintInfo it holds.
+' preview drawn on page images that needs no printer, or to a PDF file) with the PrintInfo it holds.
 
 Namespace FarPoint.Excel
 
@@ -283,20 +283,47 @@ Namespace FarPoint.Win.Spread
                 SheetPrinter.WritePdf(s, pi)
                 Return
             End If
+            Dim printer As New SheetPrinter(s, pi, Font)
+            If pi.Preview Then
+                Using dlg As New PagePreview(printer.DrawPages(pi))
+                    dlg.ShowDialog(Me)
+                End Using
+                Return
+            End If
             Using doc As New PrintDocument
-                Dim printer As New SheetPrinter(s, pi, Font)
                 doc.DefaultPageSettings.Landscape = pi.Orientation = PrintOrientation.Landscape
                 doc.DefaultPageSettings.Margins = New Margins(pi.Margin.Left, pi.Margin.Right, pi.Margin.Top, pi.Margin.Bottom)
                 AddHandler doc.BeginPrint, Sub() printer.Page = 0
                 AddHandler doc.PrintPage, AddressOf printer.PrintPage
-                If pi.Preview Then
-                    Using dlg As New PrintPreviewDialog With {.Document = doc, .Width = 800, .Height = 600}
-                        dlg.ShowDialog(Me)
-                    End Using
-                Else
-                    doc.Print()
-                End If
+                doc.Print()
             End Using
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The print preview: the pages SheetPrinter draws for the printer, drawn on page images
+    ''' instead, one below the other. It needs no printer (a PrintDocument does, under Mono).
+    ''' </summary>
+    Friend Class PagePreview
+        Inherits Form
+
+        Public ReadOnly Pages As List(Of Bitmap)
+
+        Public Sub New(ByVal pages As List(Of Bitmap))
+            Me.Pages = pages
+            Text = "Print Preview"
+            Size = New Size(700, 800)
+            StartPosition = FormStartPosition.CenterParent
+            Dim panel As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .BackColor = Color.Gray}
+            For Each page As Bitmap In pages
+                panel.Controls.Add(New PictureBox With {.Image = page, .SizeMode = PictureBoxSizeMode.Zoom, .Size = New Size(page.Width * 3 \ 4, page.Height * 3 \ 4), .Margin = New Padding(10)})
+            Next
+            Controls.Add(panel)
+        End Sub
+
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing Then Pages.ForEach(Sub(p) p.Dispose())
+            MyBase.Dispose(disposing)
         End Sub
     End Class
 
@@ -411,6 +438,30 @@ Namespace FarPoint.Win.Spread
             End Using
             e.HasMorePages = _next < _rows.Count
         End Sub
+
+        ''' <summary>
+        ''' The pages as PrintPage draws them on A4 paper, one image a page at 100 dots an inch, the
+        ''' printer's hundredths of an inch.
+        ''' </summary>
+        Friend Function DrawPages(ByVal info As PrintInfo) As List(Of Bitmap)
+            Dim landscape As Boolean = info.Orientation = PrintOrientation.Landscape
+            Dim paper As New Rectangle(0, 0, If(landscape, 1169, 827), If(landscape, 827, 1169))
+            Dim bounds As New Rectangle(info.Margin.Left, info.Margin.Top, paper.Width - info.Margin.Left - info.Margin.Right, paper.Height - info.Margin.Top - info.Margin.Bottom)
+            Dim pages As New List(Of Bitmap)
+            Page = 0
+            Do
+                Dim image As New Bitmap(paper.Width, paper.Height)
+                image.SetResolution(100, 100)
+                Dim e As PrintPageEventArgs
+                Using g As Graphics = Graphics.FromImage(image)
+                    g.Clear(Color.White)
+                    e = New PrintPageEventArgs(g, bounds, paper, Nothing)
+                    PrintPage(Me, e)
+                End Using
+                pages.Add(image)
+                If Not e.HasMorePages Then Return pages
+            Loop
+        End Function
 
         ''' <summary>Writes the sheet's cells as a PDF file of text pages (Helvetica, with the header on each page).</summary>
         Friend Shared Sub WritePdf(ByVal sheet As SheetView, ByVal info As PrintInfo)
