@@ -1,0 +1,354 @@
+Imports SELDAREX
+Imports ExchangeServer
+
+''' <summary>
+''' The Query and Report menus' windows against the stand-in exchange: each opened as its menu item
+''' does it, showing what the stand-in answers from the orders and trades it holds; export and print.
+''' </summary>
+Public Class QueryTests
+
+    ''' <summary>
+    ''' The stand-in's day gains a trade, the day's last: the buyer's order for its client filled
+    ''' by the seller's.
+    ''' </summary>
+    Private Shared Sub AddTrade(ByVal Contract As Integer, ByVal Qty As Integer, ByVal Price As Integer,
+                                ByVal Buyer As String, ByVal BuyClient As String, ByVal Seller As String, ByVal SellClient As String)
+        Dim D As ExchangeData = TradingServer.Data
+        SyncLock D
+            Dim N As Integer = D.Trades.Count + 1
+            Dim Time As Date = D.Trades.Select(Function(T) T.Time).DefaultIfEmpty(Today).Max.AddSeconds(1)
+            For Each Side As String In {"B", "S"}
+                Dim Client As String = If(Side = "B", BuyClient, SellClient)
+                D.Orders.Add(New ExOrder With {.Id = "T" & N & Side, .Trader = If(Side = "B", Buyer, Seller), .ContractId = Contract, .Side = Side,
+                             .OrgQty = Qty, .Price = Price, .OrderType = "L", .Duration = "DAY", .ClientCode = Client,
+                             .ClientType = If(Client = "OWN", "O", "N"), .Status = "T", .Time = Time})
+            Next
+            D.Trades.Add(New ExTrade With {.Id = "TRD9" & N, .ContractId = Contract, .Qty = Qty, .Price = Price, .Time = Time,
+                         .Buyer = Buyer, .Seller = Seller, .BuyOrder = "T" & N & "B", .SellOrder = "T" & N & "S"})
+        End SyncLock
+    End Sub
+
+    Private Shared Function Status(ByVal F As Form) As String
+        Return F.Controls.Find("lblReplyText", True).Cast(Of Label).First.Text
+    End Function
+
+    ''' <summary>
+    ''' Clicks the menu item and waits for the window it opens to show the reply to its query.
+    ''' </summary>
+    Private Shared Function Open(Of T As Form)(ByVal Item As ToolStripMenuItem) As T
+        Item.PerformClick()
+        Dim F As T = Application.OpenForms.OfType(Of T)().First
+        Assert.True(Exchange.WaitFor(Function() Status(F) <> "" AndAlso Not Status(F).Contains("Waiting")), "reply")
+        Return F
+    End Function
+
+    ''' <summary>The grid row whose cells in the columns given hold the texts given.</summary>
+    Private Shared Function Row(ByVal F As Form, ByVal ParamArray ColText() As Object) As Integer
+        Dim Sheet = F.Controls.Find("MainGrid", True).Cast(Of FarPoint.Win.Spread.FpSpread).First.Sheets(0)
+        For R As Integer = 0 To Sheet.RowCount - 1
+            Dim RowNo As Integer = R
+            If Enumerable.Range(0, ColText.Length \ 2).All(Function(I) Sheet.GetText(RowNo, CInt(ColText(2 * I))).Trim = CStr(ColText(2 * I + 1))) Then Return R
+        Next
+        Return -1
+    End Function
+
+    Private Shared Function Cell(ByVal F As Form, ByVal R As Integer, ByVal C As Integer) As Object
+        Return F.Controls.Find("MainGrid", True).Cast(Of FarPoint.Win.Spread.FpSpread).First.Sheets(0).Cells(R, C).Value
+    End Function
+
+    Private Shared Function Rows(ByVal F As Form) As Integer
+        Return F.Controls.Find("MainGrid", True).Cast(Of FarPoint.Win.Spread.FpSpread).First.Sheets(0).RowCount
+    End Function
+
+    ''' <summary>
+    ''' Client CLI1 of TM01 buys 3 gold at 60010.00 from TM02's own account, then TM02 trades 1 with
+    ''' itself at 60050.00, the last price: CLI1 holds 3, marked up 3 x 40.00 x 10 = 1200.00.
+    ''' </summary>
+    Private Shared Function ClientBuysGold() As Start
+        Exchange.Reset()
+        AddTrade(1001, 3, 6001000, "TM01", "CLI1", "TM02", "OWN")
+        AddTrade(1001, 1, 6005000, "TM02", "OWN", "TM02", "OWN")
+        Return Exchange.LogOn()
+    End Function
+
+    <Fact>
+    Public Sub ClientwisePositionShowsWhatEachClientBoughtAndSold()
+        ClientBuysGold().ClientwisePositionToolStripMenuItem.PerformClick()
+        Dim F As frmQR_ClientwisePosition = Application.OpenForms.OfType(Of frmQR_ClientwisePosition).First
+        F.btnQuery.PerformClick()
+        Try
+            Dim R As Integer = Row(F, frmQR_ClientwisePosition.cMainGrid.ClientCode, "CLI1")
+            Assert.Equal({3, 0, 3}, {Cell(F, R, frmQR_ClientwisePosition.cMainGrid.TotBuyQuantity), Cell(F, R, frmQR_ClientwisePosition.cMainGrid.TotSellQuantity),
+                                     Cell(F, R, frmQR_ClientwisePosition.cMainGrid.NetQuantity)}.Select(Function(V) CInt(V)).ToArray)
+            ' The member's own account, both traders: 4 bought, 7 sold.
+            Assert.Equal(-3, CInt(Cell(F, Row(F, frmQR_ClientwisePosition.cMainGrid.ClientCode, "OWN", frmQR_ClientwisePosition.cMainGrid.SeriesId, "1001"),
+                                       frmQR_ClientwisePosition.cMainGrid.NetQuantity)))
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MarketSummaryShowsTheDayOfEachContract()
+        Exchange.Reset()
+        Dim F As frmQR_MarketSummary = Open(Of frmQR_MarketSummary)(Exchange.LogOn().MarketSummaryToolStripMenuItem)
+        Try
+            ' The stand-in's day in gold: 2 at 60010.00 and 1 at 60000.00, multiplier 10.
+            Dim R As Integer = Row(F, frmQR_MarketSummary.cMainGrid.SeriesCode, Init.SeriesArr(Utility.FindSeriesArrIndex(1001)).SeriesCode)
+            Assert.Equal({60010D, 60000D, 60000D, 3D, 2D, 1800200D},
+                         {frmQR_MarketSummary.cMainGrid.High, frmQR_MarketSummary.cMainGrid.Low, frmQR_MarketSummary.cMainGrid.Close,
+                          frmQR_MarketSummary.cMainGrid.Volume, frmQR_MarketSummary.cMainGrid.Trades, frmQR_MarketSummary.cMainGrid.Value}.Select(Function(C) CDec(Cell(F, R, C))).ToArray)
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DeliveryClientwisePositionShowsTheDeliveryContracts()
+        Exchange.Reset()
+        AddTrade(2001, 2, 6012000, "TM01", "CLI1", "TM02", "OWN")
+        Exchange.LogOn().ClientwisePositionToolStripMenuItem1.PerformClick()
+        Dim F As frmQR_ClientwisePosition_DC = Application.OpenForms.OfType(Of frmQR_ClientwisePosition_DC).First
+        F.btnQuery.PerformClick()
+        Try
+            Assert.Equal(2, Rows(F))
+            Assert.Equal(2, CInt(Cell(F, Row(F, frmQR_ClientwisePosition_DC.cMainGrid.ClientCode, "CLI1"), frmQR_ClientwisePosition_DC.cMainGrid.NetQuantity)))
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub IntegratedNetPositionMarksEachClientsTradesToTheMarket()
+        Dim F As frmMTM = Open(Of frmMTM)(ClientBuysGold().DailyMTMToolStripMenuItem)
+        Try
+            Dim R As Integer = Row(F, frmMTM.cMainGrid.TraderCode, "TM01", frmMTM.cMainGrid.ClientCode, "CLI1")
+            Assert.Equal({3D, 1800300D, 3D, -1800300D}, {frmMTM.cMainGrid.BuyQty, frmMTM.cMainGrid.BuyValue, frmMTM.cMainGrid.NetQty, frmMTM.cMainGrid.NetValue}.
+                         Select(Function(C) CDec(Cell(F, R, C))).ToArray)
+            Assert.Equal(-1800300D + 3 * CDec(Cell(F, R, frmMTM.cMainGrid.MktPrice)) * 10, CDec(Cell(F, R, frmMTM.cMainGrid.MTMGL)))
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MarginUtilizationShowsEachClientsMarginAndMTM()
+        Dim F As frmClientwiseMargin_MTM = Open(Of frmClientwiseMargin_MTM)(ClientBuysGold().MarginUtilizationMTMToolStripMenuItem)
+        Try
+            ' Initial margin 5% of 3 x 60050.00 x 10.
+            Dim R As Integer = Row(F, frmClientwiseMargin_MTM.cMainGrid.ClientCode, "CLI1")
+            Assert.Equal({60050D, 3D, 1200D, 90075D}, {frmClientwiseMargin_MTM.cMainGrid.AppliedClosePrice, frmClientwiseMargin_MTM.cMainGrid.OpenPosition,
+                                                       frmClientwiseMargin_MTM.cMainGrid.TotalMTM, frmClientwiseMargin_MTM.cMainGrid.IMAmt}.Select(Function(C) CDec(Cell(F, R, C))).ToArray)
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MarginReportFromAdminShowsEachClientsMTMAndInitialMargin()
+        Dim F As frmMarginCollRep = Open(Of frmMarginCollRep)(ClientBuysGold().MarginCollectingReportToolStripMenuItem)
+        Try
+            Dim R As Integer = Row(F, frmMarginCollRep.cMainGrid.ClientCode, "CLI1")
+            Assert.Equal({1200D, -90075D}, {CDec(Cell(F, R, frmMarginCollRep.cMainGrid.MTMmargin)), CDec(Cell(F, R, frmMarginCollRep.cMainGrid.InitialMargin))})
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TMsPendingOrdersListsTheMembersOrders()
+        Exchange.Reset()
+        Dim F As frmQR_MemberOrders = Open(Of frmQR_MemberOrders)(Exchange.LogOn().MembersOrdersToolStripMenuItem)
+        Try
+            ' The stand-in's book holds seven futures orders of the member's two traders.
+            Assert.Equal(7, Rows(F))
+            Dim R As Integer = Row(F, frmQR_MemberOrders.cMainGrid.OrderID, "ORD000004")
+            Assert.Equal({"TM01", "Sell", "2", "60040"}, {Cell(F, R, frmQR_MemberOrders.cMainGrid.Trader), Cell(F, R, frmQR_MemberOrders.cMainGrid.BuySell),
+                                                     Cell(F, R, frmQR_MemberOrders.cMainGrid.Quantity), Cell(F, R, frmQR_MemberOrders.cMainGrid.Price)}.Select(Function(V) CStr(V)).ToArray)
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TMsTradesListsBothSidesOfTheMembersTrades()
+        Exchange.Reset()
+        Dim F As frmQR_TMTrades = Open(Of frmQR_TMTrades)(Exchange.LogOn().TMsTradesToolStripMenuItem)
+        Try
+            Assert.Equal(6, Rows(F))
+            Dim R As Integer = Row(F, frmQR_TMTrades.cMainGrid.TradeId, "TRD000001", frmQR_TMTrades.cMainGrid.BuySale, "Sell")
+            Assert.Equal("TM02", CStr(Cell(F, R, frmQR_TMTrades.cMainGrid.TraderCd)).Trim)
+            Assert.Equal(60010D, CDec(Cell(F, R, frmQR_TMTrades.cMainGrid.Price)))
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NoTradesShowTheWindowsOwnMessage()
+        Exchange.Reset()
+        SyncLock TradingServer.Data
+            TradingServer.Data.Trades.Clear()
+        End SyncLock
+        Dim F As frmQR_TMTrades = Open(Of frmQR_TMTrades)(Exchange.LogOn().TMsTradesToolStripMenuItem)
+        Try
+            Assert.Equal("Get TM's Trades Query Processed!", Status(F))
+            Assert.Equal(0, Rows(F))
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MembersTradesListsTheTradesWithTheirTraders()
+        Exchange.Reset()
+        Dim F As frmQR_MemberTrades = Open(Of frmQR_MemberTrades)(Exchange.LogOn().MembersTradesToolStripMenuItem)
+        Try
+            Assert.Equal(6, Rows(F))
+            Dim R As Integer = Row(F, frmQR_MemberTrades.cMainGrid.TradeId, "1", frmQR_MemberTrades.cMainGrid.BuySell, "Buy")
+            Assert.Equal({"TM01", "2", "60010"}, {Cell(F, R, frmQR_MemberTrades.cMainGrid.Trader), Cell(F, R, frmQR_MemberTrades.cMainGrid.Quantity),
+                                               Cell(F, R, frmQR_MemberTrades.cMainGrid.Price)}.Select(Function(V) CStr(V)).ToArray)
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GroupTradesListOnlyTheTradesOfTheTradersGroup()
+        Exchange.Reset()
+        Dim F As frmQR_GroupTrades = Open(Of frmQR_GroupTrades)(Exchange.LogOn().GroupToolStripMenuItem)
+        Try
+            ' TM01 is alone in group 1: its side of each of the three trades.
+            Assert.Equal(3, Rows(F))
+            Assert.Equal(3, Enumerable.Range(0, 3).Count(Function(R) CStr(Cell(F, R, frmQR_GroupTrades.cMainGrid.Trader)) = "TM01"))
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ProductContractAndInstitutionMastersListTheDownloadedMasters()
+        Dim Main As Start = Exchange.LogOn()
+        Dim Product As frmQR_ProductMaster = Open(Of frmQR_ProductMaster)(Main.ProductMasterToolStripMenuItem)
+        Dim Contract As frmQR_SeriesMaster = Open(Of frmQR_SeriesMaster)(Main.SeriesMasterToolStripMenuItem)
+        Dim Inst As frmQR_InstMaster = Open(Of frmQR_InstMaster)(Main.InstMasterToolStripMenuItem)
+        Try
+            Assert.Equal(TradingServer.Data.Products.Count, Rows(Product))
+            Assert.Equal(TradingServer.Data.Contracts.FindAll(Function(C) Not C.Delivery).Count, Rows(Contract))
+            Assert.Equal("First Institution", CStr(Cell(Inst, Row(Inst, frmQR_InstMaster.cMainGrid.InstCode, "INST01"), frmQR_InstMaster.cMainGrid.InstName)))
+        Finally
+            Product.Close() : Contract.Close() : Inst.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PendingSessionTimingListsTheSessionsStillToEnd()
+        Exchange.Reset()
+        Dim F As frmQR_PendingSession = Open(Of frmQR_PendingSession)(Exchange.LogOn().PendingSessionToolStripMenuItem)
+        Try
+            Assert.Equal(TradingServer.Data.Sessions.FindAll(Function(S) S.EndTime > Now.TimeOfDay).Count, Rows(F))
+            ' End of day runs to midnight: no end time.
+            Assert.Equal({"23:50:00", "--"}, {CStr(Cell(F, Row(F, 0, "EoD"), 1)), CStr(Cell(F, Row(F, 0, "EoD"), 2))})
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExchangeCalendarListsTheHolidays()
+        Exchange.Reset()
+        Dim F As frmQR_ExchCalendar = Open(Of frmQR_ExchCalendar)(Exchange.LogOn().ExchangeCalendarToolStripMenuItem)
+        Try
+            Assert.Equal(3, Rows(F))
+            Dim R As Integer = Row(F, frmQR_ExchCalendar.cMainGrid.Occation, "Christmas")
+            Assert.Equal(#12/25/2025#, CDate(Cell(F, R, frmQR_ExchCalendar.cMainGrid.ODate)))
+            Assert.Equal("No", CStr(Cell(F, R, frmQR_ExchCalendar.cMainGrid.MarketOpen)))
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Once a visible window with the title is up, runs the action on it from the message loop
+    ''' (for the dialogs the program makes on the spot: the file dialog, the print preview).
+    ''' </summary>
+    Private Shared Sub WhenTitled(ByVal Title As String, ByVal Action As Action(Of Form))
+        WhenUp(Function(F) F.Text = Title, Action)
+    End Sub
+
+    Private Shared Sub WhenUp(ByVal Which As Func(Of Form, Boolean), ByVal Action As Action(Of Form))
+        Dim Poll As New Timer With {.Interval = 50}
+        AddHandler Poll.Tick, Sub()
+                                  Dim Frm As Form = Application.OpenForms.Cast(Of Form).ToArray.FirstOrDefault(Function(F) F.Visible AndAlso Which(F))
+                                  If Frm Is Nothing Then Return
+                                  Poll.Dispose()
+                                  Action(Frm)
+                              End Sub
+        Poll.Start()
+    End Sub
+
+    Private Shared Function All(Of T As Control)(ByVal Parent As Control) As IEnumerable(Of T)
+        Return Parent.Controls.Cast(Of Control).SelectMany(Function(C) If(TypeOf C Is T, {CType(C, T)}, All(Of T)(C)))
+    End Function
+
+    ''' <summary>
+    ''' Exports the window's grid through its context menu item and the export window, saving to
+    ''' File in the save dialog titled Title.
+    ''' </summary>
+    Private Shared Sub Export(ByVal Item As ToolStripMenuItem, ByVal Title As String, ByVal File As String)
+        IO.File.Delete(File)
+        WhenTitled(Title, Sub(Dlg)
+                              All(Of ComboBox)(Dlg).First(Function(C) Not C.Text.Contains("(*.")).Text = File
+                              All(Of Button)(Dlg).First(Function(B) B.Text.Replace("&", "") = "Save").PerformClick()
+                          End Sub)
+        Exchange.WhenShown(Of frmExport)(Function(E) True, Sub(E) E.btnExport.PerformClick())
+        Item.PerformClick()
+        Assert.True(IO.File.Exists(File), File)
+    End Sub
+
+    <Fact>
+    Public Sub ExportWritesTheRowsShownToExcelAndXml()
+        Exchange.Reset()
+        Dim F As frmQR_MarketSummary = Open(Of frmQR_MarketSummary)(Exchange.LogOn().MarketSummaryToolStripMenuItem)
+        Dim Dir As String = IO.Path.GetTempPath
+        Try
+            Dim Code As String = Init.SeriesArr(Utility.FindSeriesArrIndex(1001)).SeriesCode
+            Export(F.MnuExpToxlswithHD, "Save Formatted Excel with Headers", IO.Path.Combine(Dir, "summary.xls"))
+            Dim Book As XElement = XElement.Load(IO.Path.Combine(Dir, "summary.xls"))
+            Dim Cells = Book.Descendants.Where(Function(E) E.Name.LocalName = "Row").Select(Function(R) R.Descendants.Where(Function(E) E.Name.LocalName = "Data").Select(Function(D) D.Value).ToList).ToList
+            ' The header row (the bound table's columns), then the contracts shown, with their volume.
+            Assert.Equal("SeriesCode", Cells(0)(frmQR_MarketSummary.cMainGrid.SeriesCode))
+            Assert.Equal(Rows(F) + 1, Cells.Count)
+            Assert.Equal("3", Cells.First(Function(C) C(frmQR_MarketSummary.cMainGrid.SeriesCode) = Code)(frmQR_MarketSummary.cMainGrid.Volume))
+
+            Export(F.ExportToXmlToolStripMenuItem, "Save Formatted XML", IO.Path.Combine(Dir, "summary.xml"))
+            Dim Xml As XElement = XElement.Load(IO.Path.Combine(Dir, "summary.xml"))
+            Assert.Equal(Rows(F), Xml.Elements("fpRow").Count)
+            Assert.Equal("60010", Xml.Elements("fpRow").First(Function(R) R.Elements.Any(Function(E) E.Value = Code)).Elements.ElementAt(frmQR_MarketSummary.cMainGrid.High).Value)
+        Finally
+            F.Close()
+            IO.File.Delete(IO.Path.Combine(Dir, "summary.xls"))
+            IO.File.Delete(IO.Path.Combine(Dir, "summary.xml"))
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PrintShowsAPreviewOfTheGridsPages()
+        Exchange.Reset()
+        Dim F As frmQR_MemberTrades = Open(Of frmQR_MemberTrades)(Exchange.LogOn().MembersTradesToolStripMenuItem)
+        Dim Pages As Integer = 0
+        Try
+            F.BtnPrint.PerformClick()
+            WhenTitled("Print Preview", Sub(Preview)
+                                            Pages = All(Of PictureBox)(Preview).Count(Function(P) P.Image IsNot Nothing)
+                                            Preview.Close()
+                                        End Sub)
+            Global.SELDAREX.My.MyProject.Forms.printopts.btnPreview.PerformClick()
+            Assert.Equal(1, Pages)
+        Finally
+            Global.SELDAREX.My.MyProject.Forms.printopts.Close()
+            F.Close()
+        End Try
+    End Sub
+
+End Class
