@@ -261,8 +261,37 @@ Public Class QueryTests
         Try
             Assert.Equal(3, Rows(F))
             Dim R As Integer = Row(F, frmQR_ExchCalendar.cMainGrid.Occation, "Christmas")
-            Assert.Equal(#12/25/2025#, CDate(Cell(F, R, frmQR_ExchCalendar.cMainGrid.ODate)))
+            Assert.Equal("25 Dec, 2025", F.MainGrid.Sheets(0).GetText(R, frmQR_ExchCalendar.cMainGrid.ODate))
             Assert.Equal("No", CStr(Cell(F, R, frmQR_ExchCalendar.cMainGrid.MarketOpen)))
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReportPendingOrdersListTheTradersOrdersForPrintingOnly()
+        Exchange.Reset()
+        Exchange.LogOn().MnuRepPendOrd.PerformClick()
+        Dim F As frmPendingOrders = Application.OpenForms.OfType(Of frmPendingOrders).First
+        Try
+            ' TM01's one pending futures order in the stand-in's book, as the logon downloaded it.
+            Assert.True(Exchange.WaitFor(Function() Rows(F) = 1), "rows")
+            Assert.True(F.BtnPrint.Visible)
+            Assert.False(F.btnChange.Visible Or F.btnRemove.Visible Or F.btnRemoveAll.Visible)
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReportTradeBookListsTheTradersTrades()
+        Exchange.Reset()
+        Exchange.LogOn().MnuRepTradeBook.PerformClick()
+        Dim F As frmTradeBook = Application.OpenForms.OfType(Of frmTradeBook).First
+        Try
+            ' TM01's side of the stand-in's three trades.
+            Assert.True(Exchange.WaitFor(Function() Rows(F) = 3), "rows")
+            Assert.True(F.BtnPrint.Visible)
         Finally
             F.Close()
         End Try
@@ -349,6 +378,60 @@ Public Class QueryTests
             Global.SELDAREX.My.MyProject.Forms.printopts.Close()
             F.Close()
         End Try
+    End Sub
+
+    Private Shared Function ColumnNames(ParamArray names As String()) As DataTable
+        Dim t As New DataTable
+        t.Columns.Add(" ")
+        t.Columns.Add("ColName")
+        For Each n As String In names
+            t.Rows.Add(Nothing, n)
+        Next
+        Return t
+    End Function
+
+    <Fact>
+    Public Sub ExportKeepsOnlyTheTickedColumnsOfTheBoundTable()
+        Using f As New frmColumnSel, target As New FarPoint.Win.Spread.FpSpread
+            f.ExpGrid.Sheets(0).DataSource = ColumnNames("Occasion", "ODate", "Day")
+            f.ConfExpGrid()
+            f.ExpGrid.Sheets(0).Cells(0, 0).Value = True
+            f.ExpGrid.Sheets(0).Cells(1, 0).Value = False
+            f.ExpGrid.Sheets(0).Cells(2, 0).Value = True
+            Dim data As New DataTable
+            data.Columns.Add("Occasion")
+            data.Columns.Add("ODate", GetType(DateTime))
+            data.Columns.Add("Day")
+            data.Rows.Add("Diwali", #11/1/2024#, "Friday")
+            target.Sheets.Add(New FarPoint.Win.Spread.SheetView)
+            target.Sheets(0).DataSource = data
+
+            f.ExportGrid(target)
+
+            Assert.Equal({"Occasion", "Day"}, target.Sheets(0).Columns.Select(Function(c) c.DataField).ToArray)
+            Assert.Equal("Friday", target.Sheets(0).GetText(0, 1))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClearingTheSelectAllBoxClearsEveryColumn()
+        Using f As New frmExport
+            f.ExpGrid.Sheets(0).DataSource = ColumnNames("Occasion", "ODate", "Day")
+            f.Show()
+            Application.DoEvents()
+            For i As Integer = 1 To 3
+                f.ExpGrid.Sheets(0).Cells(i, 0).Value = True
+            Next
+
+            ' A click in the select-all row's box, the frozen first row under the hidden header.
+            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                Invoke(f.ExpGrid, {New MouseEventArgs(MouseButtons.Left, 1, 15, 15, 0)})
+
+            Assert.False(CBool(f.ExpGrid.Sheets(0).Cells(0, 0).Value))
+            For i As Integer = 1 To 3
+                Assert.False(CBool(f.ExpGrid.Sheets(0).Cells(i, 0).Value))
+            Next
+        End Using
     End Sub
 
 End Class
