@@ -274,8 +274,9 @@ Public Class QueryTests
         Exchange.LogOn().MnuRepPendOrd.PerformClick()
         Dim F As frmPendingOrders = Application.OpenForms.OfType(Of frmPendingOrders).First
         Try
-            ' TM01's one pending futures order in the stand-in's book, as the logon downloaded it.
-            Assert.True(Exchange.WaitFor(Function() Rows(F) = 1), "rows")
+            ' TM01's one pending futures order in the stand-in's book.
+            F.btnRefresh.PerformClick()
+            Assert.Equal(1, Rows(F))
             Assert.True(F.BtnPrint.Visible)
             Assert.False(F.btnChange.Visible Or F.btnRemove.Visible Or F.btnRemoveAll.Visible)
         Finally
@@ -290,7 +291,8 @@ Public Class QueryTests
         Dim F As frmTradeBook = Application.OpenForms.OfType(Of frmTradeBook).First
         Try
             ' TM01's side of the stand-in's three trades.
-            Assert.True(Exchange.WaitFor(Function() Rows(F) = 3), "rows")
+            F.btnRefresh.PerformClick()
+            Assert.Equal(3, Rows(F))
             Assert.True(F.BtnPrint.Visible)
         Finally
             F.Close()
