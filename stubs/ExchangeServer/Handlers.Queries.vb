@@ -216,6 +216,79 @@ Public Class QueryHandlers
         Answer(R, Rows, frmQR_MemberTrades.FldReply.PacketRepCount, frmQR_MemberTrades.FldReplyDet.TotSize, AddressOf WriteTradeRow)
     End Sub
 
+    ''' <summary>
+    ''' TM's trades for the single query of flat files (frmMELMEVIA): the member's trade row with
+    ''' the member at 71 and side, client type and order type moved to 78, five 84-byte rows.
+    ''' </summary>
+    <Answers(1471, 1571)>
+    Public Shared Sub TMTradesFile(ByVal R As Request)
+        If R.NotLoggedOn Then Exit Sub
+        Answer(R, MemberSides(R), frmMELMEVIA.TMTrades_FldReply.PacketRepCount, frmMELMEVIA.TMTrades_FldReplyDet.TotSize,
+               Sub(P, B, S)
+                   WriteTradeRow(P, B, S)
+                   B += frmMELMEVIA.TMTrades_FldReply.TotSize
+                   PutText(P, B + frmMELMEVIA.TMTrades_FldReplyDet.TMCode, R.Client.Trader.Member, 7)
+                   PutText(P, B + frmMELMEVIA.TMTrades_FldReplyDet.ByeSellFlag, S.Side, 1)
+                   PutText(P, B + frmMELMEVIA.TMTrades_FldReplyDet.ClientType, S.ClientType, 1)
+                   PutText(P, B + frmMELMEVIA.TMTrades_FldReplyDet.TransactType, "L", 1)
+               End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Member's orders for the single query of flat files: the member's pending orders, four
+    ''' 92-byte rows.
+    ''' </summary>
+    <Answers(1476, 1576)>
+    Public Shared Sub MemberOrdersFile(ByVal R As Request)
+        If R.NotLoggedOn Then Exit Sub
+        Dim Rows = Data.Orders.FindAll(Function(O) O.Status = "P" And O.PendQty > 0 AndAlso Data.Trader(O.Trader).Member = R.Client.Trader.Member AndAlso
+                                            Not Data.Contract(O.ContractId).Delivery)
+        Answer(R, Rows, frmMELMEVIA.MemOrders_FldReply.PacketRepCount, frmMELMEVIA.MemOrders_FldReplyDet.TotSize,
+               Sub(P, B, O)
+                   B += frmMELMEVIA.MemOrders_FldReply.TotSize
+                   PutNum(P, B + frmMELMEVIA.MemOrders_FldReplyDet.ProductId, Data.Contract(O.ContractId).Product.Id)
+                   PutNum(P, B + frmMELMEVIA.MemOrders_FldReplyDet.SeriresId, O.ContractId)
+                   PutNum(P, B + frmMELMEVIA.MemOrders_FldReplyDet.OrgQuantity, O.OrgQty)
+                   PutNum(P, B + frmMELMEVIA.MemOrders_FldReplyDet.PenQuantity, O.PendQty)
+                   PutNum(P, B + frmMELMEVIA.MemOrders_FldReplyDet.Price, O.Price)
+                   PutNum(P, B + frmMELMEVIA.MemOrders_FldReplyDet.GroupId, Data.Trader(O.Trader).GroupId)
+                   PutNum(P, B + frmMELMEVIA.MemOrders_FldReplyDet.NoOfDays, O.NoOfDays, 2)
+                   PutText(P, B + frmMELMEVIA.MemOrders_FldReplyDet.ByeSellFlag, O.Side, 1)
+                   PutText(P, B + frmMELMEVIA.MemOrders_FldReplyDet.TransType, O.OrderType, 1)
+                   PutText(P, B + frmMELMEVIA.MemOrders_FldReplyDet.ActionCd, "A", 1)
+                   PutText(P, B + frmMELMEVIA.MemOrders_FldReplyDet.OrderId, O.Id, 16)
+                   PutText(P, B + frmMELMEVIA.MemOrders_FldReplyDet.Duration, O.Duration, 3)
+                   PutText(P, B + frmMELMEVIA.MemOrders_FldReplyDet.ClientCode, O.ClientCode, 12)
+                   PutTime(P, B + frmMELMEVIA.MemOrders_FldReplyDet.TimeStamp, O.Time)
+                   PutText(P, B + frmMELMEVIA.MemOrders_FldReplyDet.ClientType, O.ClientType, 1)
+                   PutText(P, B + frmMELMEVIA.MemOrders_FldReplyDet.TraderCode, O.Trader, 7)
+               End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The trader's own trades for the single query of flat files, six 72-byte rows.
+    ''' </summary>
+    <Answers(1406, 1506)>
+    Public Shared Sub TradesFile(ByVal R As Request)
+        If R.NotLoggedOn Then Exit Sub
+        Answer(R, MemberSides(R).FindAll(Function(S) S.Trader = R.Client.Trader.Code), frmMELMEVIA.TradeFldReply.PacketRepCount, frmMELMEVIA.TradeFldReplyDet.TotSize,
+               Sub(P, B, S)
+                   B += frmMELMEVIA.TradeFldReply.TotSize
+                   PutNum(P, B + frmMELMEVIA.TradeFldReplyDet.SeriresId, S.Trade.ContractId)
+                   PutNum(P, B + frmMELMEVIA.TradeFldReplyDet.TradeId, Num(S.Trade.Id))
+                   PutNum(P, B + frmMELMEVIA.TradeFldReplyDet.Quantity, S.Trade.Qty)
+                   PutNum(P, B + frmMELMEVIA.TradeFldReplyDet.Price, S.Trade.Price)
+                   PutText(P, B + frmMELMEVIA.TradeFldReplyDet.TransactionId, S.OrderId, 16)
+                   PutTime(P, B + frmMELMEVIA.TradeFldReplyDet.TimeStamp, S.Trade.Time)
+                   PutTime(P, B + frmMELMEVIA.TradeFldReplyDet.OrderTimeStamp, S.OrderTime)
+                   PutText(P, B + frmMELMEVIA.TradeFldReplyDet.ClientCode, S.ClientCode, 12)
+                   PutText(P, B + frmMELMEVIA.TradeFldReplyDet.ClientType, S.ClientType, 1)
+                   PutText(P, B + frmMELMEVIA.TradeFldReplyDet.ByeSellFlag, S.Side, 1)
+                   PutText(P, B + frmMELMEVIA.TradeFldReplyDet.TransactType, "L", 1)
+                   PutText(P, B + frmMELMEVIA.TradeFldReplyDet.Status, "A", 1)
+               End Sub)
+    End Sub
+
 #End Region
 
 #Region "Positions, margin and MTM"
