@@ -51,7 +51,8 @@ Public Module TradingServer
     End Sub
 
     ''' <summary>
-    ''' Hands a request to its handler under the data lock; a type no handler answers gets code 99.
+    ''' Hands a request to its handler under the data lock; a type no handler answers gets code 99
+    ''' and the end of its reply, so a window waiting for that end stops waiting.
     ''' </summary>
     Public Sub Dispatch(ByVal C As Client, ByVal Msg() As Byte)
         Dim R As New Request(C, Msg)
@@ -59,6 +60,7 @@ Public Module TradingServer
         Console.WriteLine("{0:HH:mm:ss} {1}: request {2}", Date.Now, If(C.Trader Is Nothing, "-", C.Trader.Code), R.Id)
         If Not Handlers.TryGetValue(R.Id, Handler) Then
             R.Answer(99, "Request " & R.Id & " is not served")
+            R.EndReply()
             Exit Sub
         End If
         R.ReplyId = Handler.Key.ReplyId
