@@ -269,6 +269,33 @@ Public Class QueryTests
     End Sub
 
     <Fact>
+    Public Sub SingleQueryWritesTheFlatFilesInTheQuerySession()
+        Exchange.Reset()
+        Dim Main As Start = Exchange.LogOn()
+        Dim Session As Integer = Init.CurrSess
+        Dim Counts() As String = Nothing, Done As String = ""
+        Exchange.WhenShown(Of frmMELMEVIA)(Function(M) True,
+                                          Sub(M)
+                                              ' The session the exchange's status broadcast would have set.
+                                              Init.CurrSess = Init.eSessionTypes.eSession_QueryWS
+                                              M.btnQuery.PerformClick()
+                                              Done = M.lblReplyText.Text
+                                              Counts = {M.lblTMTrades_NO.Text, M.lblMemberTrades_NO.Text, M.lblGroupTrades_NO.Text, M.lblMemberOrders_NO.Text, M.lblTrades_No.Text}
+                                              M.btnClose.PerformClick()
+                                          End Sub)
+        Try
+            Main.SingleQueryForAllFlatFilesToolStripMenuItem.PerformClick()
+            Assert.Equal("Download Complete!", Done)
+            ' Both sides of the member's three trades, TM01's group's three, the member's seven
+            ' futures orders, TM01's own three trades.
+            Assert.Equal({"6", "6", "3", "7", "3"}, Counts)
+            Assert.True(IO.Directory.GetFiles(IO.Path.Combine(Init.PathStr, "EXPORT" & Now.Year)).Length >= 5)
+        Finally
+            Init.CurrSess = Session
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ReportPendingOrdersListTheTradersOrdersForPrintingOnly()
         Exchange.Reset()
         Exchange.LogOn().MnuRepPendOrd.PerformClick()
