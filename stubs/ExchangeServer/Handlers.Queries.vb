@@ -122,15 +122,21 @@ Public Class QueryHandlers
 #Region "Orders and trades"
 
     ''' <summary>
+    ''' The pending orders of the member's traders in the contracts that are not for delivery.
+    ''' </summary>
+    Private Shared Function MemberOrders(ByVal R As Request) As List(Of ExOrder)
+        Return Data.Orders.FindAll(Function(O) O.Status = "P" And O.PendQty > 0 AndAlso Data.Trader(O.Trader).Member = R.Client.Trader.Member AndAlso
+                                       Not Data.Contract(O.ContractId).Delivery)
+    End Function
+
+    ''' <summary>
     ''' TM's Pending Orders (frmQR_MemberOrders): the member's pending orders, four 104-byte rows to
     ''' a packet at eTMPendOrdReplyDet.
     ''' </summary>
     <Answers(2060, 2560)>
-    Public Shared Sub MemberOrders(ByVal R As Request)
+    Public Shared Sub TMPendingOrders(ByVal R As Request)
         If R.NotLoggedOn Then Exit Sub
-        Dim Rows = Data.Orders.FindAll(Function(O) O.Status = "P" And O.PendQty > 0 AndAlso Data.Trader(O.Trader).Member = R.Client.Trader.Member AndAlso
-                                            Not Data.Contract(O.ContractId).Delivery)
-        Answer(R, Rows, 4, frmQR_MemberOrders.eTMPendOrdReplyDet.TotalLen,
+        Answer(R, MemberOrders(R), 4, frmQR_MemberOrders.eTMPendOrdReplyDet.TotalLen,
                      Sub(P, B, O)
                          PutNum(P, B + frmQR_MemberOrders.eTMPendOrdReplyDet.ContractId, O.ContractId)
                          PutNum(P, B + frmQR_MemberOrders.eTMPendOrdReplyDet.OrgOrdQty, O.OrgQty)
@@ -241,9 +247,7 @@ Public Class QueryHandlers
     <Answers(1476, 1576)>
     Public Shared Sub MemberOrdersFile(ByVal R As Request)
         If R.NotLoggedOn Then Exit Sub
-        Dim Rows = Data.Orders.FindAll(Function(O) O.Status = "P" And O.PendQty > 0 AndAlso Data.Trader(O.Trader).Member = R.Client.Trader.Member AndAlso
-                                            Not Data.Contract(O.ContractId).Delivery)
-        Answer(R, Rows, frmMELMEVIA.MemOrders_FldReply.PacketRepCount, frmMELMEVIA.MemOrders_FldReplyDet.TotSize,
+        Answer(R, MemberOrders(R), frmMELMEVIA.MemOrders_FldReply.PacketRepCount, frmMELMEVIA.MemOrders_FldReplyDet.TotSize,
                Sub(P, B, O)
                    B += frmMELMEVIA.MemOrders_FldReply.TotSize
                    PutNum(P, B + frmMELMEVIA.MemOrders_FldReplyDet.ProductId, Data.Contract(O.ContractId).Product.Id)
