@@ -24,6 +24,8 @@ Friend Module Exchange
 
     ''' <summary>The culture Start_Load gives the program's thread; xunit starts each test without it.</summary>
     Private ProgramCulture As Globalization.CultureInfo
+    ''' <summary>The program's folder as Start_Load sets it; tests of settings point PathStr elsewhere.</summary>
+    Private ProgramPath As String
 
     ''' <summary>The main window, shown (Start_Load: settings, local store, port allocation).</summary>
     Public Function MainWindow() As Start
@@ -33,8 +35,10 @@ Friend Module Exchange
             Main.Show()
             Assert.True(WaitFor(Function() Main.PortAllocationFlag), "port allocation")
             ProgramCulture = Threading.Thread.CurrentThread.CurrentCulture
+            ProgramPath = Init.PathStr
         End If
         Threading.Thread.CurrentThread.CurrentCulture = ProgramCulture
+        Init.PathStr = ProgramPath
         Return Main
     End Function
 
