@@ -24,7 +24,7 @@ Friend Module Exchange
 
     ''' <summary>The culture Start_Load gives the program's thread; xunit starts each test without it.</summary>
     Private ProgramCulture As Globalization.CultureInfo
-    ''' <summary>The program's folder as Start_Load sets it; tests of settings point PathStr elsewhere.</summary>
+    ''' <summary>The program's folder as Start_Load sets it; tests of settings point PathStr elsewhere, LogOn sets it back.</summary>
     Private ProgramPath As String
 
     ''' <summary>The main window, shown (Start_Load: settings, local store, port allocation).</summary>
@@ -38,7 +38,6 @@ Friend Module Exchange
             ProgramPath = Init.PathStr
         End If
         Threading.Thread.CurrentThread.CurrentCulture = ProgramCulture
-        Init.PathStr = ProgramPath
         Return Main
     End Function
 
@@ -48,6 +47,7 @@ Friend Module Exchange
     ''' </summary>
     Public Function LogOn(Optional ByVal Trader As String = "TM01", Optional ByVal Password As String = "tm01") As Start
         Dim Main As Start = MainWindow()
+        Init.PathStr = ProgramPath
         If Init.LogOnStatus = Init.eLogOnStatus.LOGGED_ON Then
             If Init.TraderCd = Trader Then Return Main
             LogOff()
