@@ -6,25 +6,21 @@ Public Class InitUtilityTests
     Implements IDisposable
 
     Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "InitUtilityTests" & Guid.NewGuid.ToString("N"))
-    ''' <summary>The program's own folder, when a test before this one started it.</summary>
+    ' What a program started by an earlier test held, given back when the test ends.
     Private ReadOnly ProgramPath As String = PathStr
+    Private ReadOnly Products() As ProdDet = ProdArr, Series() As SeriesDet = SeriesArr, MarketWatch() As MWDet = MWArr
+    Private ReadOnly InstClients() As InstClientDet = InstClientArr, SpotPrices() As SpotPriceDet = SpotPriceArr, AlertSets() As AlertSetDet = AlertSetArr
 
     Public Sub New()
         Directory.CreateDirectory(Dir)
         PathStr = Dir
     End Sub
 
-    ''' <summary>
-    ''' Gives a program started by another test its folder and masters back.
-    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(Dir, True)
         PathStr = ProgramPath
-        If ProgramPath Is Nothing Then Return
-        Utility.FillProdArr()
-        Utility.FillSeriesArr()
-        Utility.FillInstClientArr()
-        Utility.FillMktWatchArr()
+        ProdArr = Products : SeriesArr = Series : MWArr = MarketWatch
+        InstClientArr = InstClients : SpotPriceArr = SpotPrices : AlertSetArr = AlertSets
     End Sub
 
     Private Sub WriteFile(ByVal Name As String, ByVal ParamArray Lines() As String)

@@ -23,8 +23,20 @@ Public Class LocalStoreTests
         If Init.SpreadMon Is Nothing Then Init.SpreadMon = New compSpreadMon
     End Sub
 
+    ' What a program started by an earlier test held, given back when the test ends.
+    Private ReadOnly Trader As String = Init.TraderCd, Member As String = Init.MemberCd
+    Private ReadOnly Series() As Init.SeriesDet = Init.SeriesArr, BaseSeries() As Integer = Init.BaseSeriesArr
+    Private ReadOnly SpreadSeries() As Init.SpreadSeriesDet = Init.SpreadSeriesArr
+    Private ReadOnly WasOpen As Boolean = Init.Cn.State = ConnectionState.Open
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Init.Cn.Close()
+        Init.TraderCd = Trader
+        Init.MemberCd = Member
+        Init.SeriesArr = Series
+        Init.BaseSeriesArr = BaseSeries
+        Init.SpreadSeriesArr = SpreadSeries
+        If WasOpen Then Init.Cn.Open()
     End Sub
 
     ' Places a spread order the way a trader does in frmOrderSpread and returns its status line.
