@@ -8,6 +8,15 @@ Imports SELDAREX
 ''' status readers of the replies. Needs a display (Xvfb): compTCP polls with a Windows Forms timer.
 ''' </summary>
 Public Class MsgBridgeTests
+    Implements IDisposable
+
+    ' The bridge of a program started by an earlier test, given back when the test ends.
+    Private ReadOnly ProgramBridge As MsgBridge = Init.NIML_MsgBridge
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Init.NIML_MsgBridge IsNot ProgramBridge Then Init.NIML_MsgBridge.DisConnectAll()
+        Init.NIML_MsgBridge = ProgramBridge
+    End Sub
 
     ''' <summary>
     ''' Accepts one connection on a free port of 127.0.0.1 and runs Serve on it in the background.
