@@ -86,10 +86,14 @@ Public Class ExchangeData
     Public Limits As New List(Of ExLimit)
     Public Sessions As New List(Of ExSession)
     Public Holidays As New List(Of KeyValuePair(Of Date, String))
+    ''' <summary>
+    ''' The data file as read, for the elements an area's handlers keep to themselves.
+    ''' </summary>
+    Public Xml As XElement
 
     Public Shared Function Load(ByVal FileName As String) As ExchangeData
         Dim X As XElement = XElement.Load(FileName)
-        Dim D As New ExchangeData
+        Dim D As New ExchangeData With {.Xml = X}
         Dim Today As Date = Date.Today
         Dim Members = X.Elements("Member").ToDictionary(Function(E) E.@Code, Function(E) E.@ClearingMember)
 

@@ -404,8 +404,9 @@ Public Class DownloadHandlers
         PutText(P, B + 273, OrderOf(Side), 25)
         PutTime(P, B + 298, T.Time)
         PutTime(P, B + 306, T.Time)
-        PutText(P, B + 314, "OWN", 25)
-        PutText(P, B + 339, "O", 1)
+        Dim S As TradeSide = BackOfficeHandlers.Side(T, Side.Value)
+        PutText(P, B + 314, S.Client, 25)
+        PutText(P, B + 339, S.ClientType, 1)
         PutText(P, B + 340, Side.Value, 1)
         PutText(P, B + 341, "N", 1)
     End Sub
@@ -424,7 +425,7 @@ Public Class DownloadHandlers
 
     ''' <summary>
     ''' The trader's pending and returned orders for institutional clients (savePendInstOrd,
-    ''' saveRetInstOrd) and the trades on them (saveInstTradesCM), in the GetSendArr layouts.
+    ''' saveRetInstOrd), in the GetSendArr layouts.
     ''' </summary>
     <Answers(1414, 1514)>
     Public Shared Sub PendingInstOrders(ByVal R As Request)
@@ -478,47 +479,6 @@ Public Class DownloadHandlers
     Private Shared Function InstOrders(ByVal R As Request, ByVal Status As String) As List(Of ExOrder)
         Return Data.Orders.FindAll(Function(O) O.Trader = Trader(R).Code And O.Status = Status And O.ClientType = "I")
     End Function
-
-    <Answers(1415, 1515)>
-    Public Shared Sub InstTrades(ByVal R As Request)
-        If R.NotLoggedOn Then Exit Sub
-        Dim Rows = TradeSides(R, False).FindAll(Function(S) Data.Orders.Exists(Function(O) O.ClientType = "I" And O.Id = OrderOf(S)))
-        R.AnswerRows(Rows, frmDownload.InstTradeCMFldReply.PacketRepCount, 84,
-                     Sub(P, B, S)
-                         Dim Ord As ExOrder = Data.Orders.Find(Function(O) O.Id = OrderOf(S))
-                         B += 72
-                         PutNum(P, B + 0, S.Key.ContractId)
-                         PutNum(P, B + 4, S.Key.Qty)
-                         PutNum(P, B + 8, S.Key.Price)
-                         PutText(P, B + 24, S.Value, 1)
-                         PutText(P, B + 27, Ord.ClientCode, 16)
-                         PutTime(P, B + 64, S.Key.Time)
-                         PutText(P, B + 72, S.Key.Id, 12)
-                     End Sub)
-    End Sub
-
-    ''' <summary>
-    ''' Error rectifications (saveErrRect): the member's trades made by error rectification orders
-    ''' (order type E).
-    ''' </summary>
-    <Answers(1420, 1520)>
-    Public Shared Sub ErrorRectifications(ByVal R As Request)
-        If R.NotLoggedOn Then Exit Sub
-        Dim Rows = TradeSides(R, False).FindAll(Function(S) Data.Orders.Exists(Function(O) O.OrderType = "E" And O.Id = OrderOf(S)))
-        R.AnswerRows(Rows, 6, 68,
-                     Sub(P, B, S)
-                         B += 72
-                         PutNum(P, B + 0, S.Key.ContractId)
-                         PutNum(P, B + 4, S.Key.Qty)
-                         PutNum(P, B + 8, S.Key.Price)
-                         PutText(P, B + 12, S.Key.Id, 16)
-                         PutText(P, B + 28, If(S.Value = "B", "OWN", ""), 12)
-                         PutText(P, B + 40, If(S.Value = "S", "OWN", ""), 12)
-                         PutTime(P, B + 52, S.Key.Time)
-                         PutText(P, B + 60, "P", 1)
-                         PutText(P, B + 62, "P", 1)
-                     End Sub)
-    End Sub
 
 #End Region
 
