@@ -51,7 +51,7 @@ Public Class frmSubPosXfer
         Quantity = 4 ' 4,...,7
         Price = 8 ' 8,...,11
         RequestId = 12 ' 12,...,27
-        ClientCode = 28 ' 28,...,39
+        ClientCode = 28 ' 28,...,29
         ConfirmFlag = 30 ' 30,...,30
         BuySell = 31 ' 31,...,31
         TotSize = 32
@@ -682,7 +682,7 @@ Public Class frmSubPosXfer
             ' Price arrives as a whole number of hundredths, so 12345 is shown as 123.45. Quantity
             ' is used as received.
             tmpRow("Price") = GetNumber(ReplyArr, temp + FldReplyDet.Price, 4) / 100
-            tmpRow("ClientCode") = GetTrimmedStr(Encoding.UTF8.GetString(ReplyArr, temp + FldReplyDet.ClientCode, 12))   ' added client , code and reauest id
+            tmpRow("ClientCode") = GetTrimmedStr(Encoding.UTF8.GetString(ReplyArr, temp + FldReplyDet.ClientCode, FldReplyDet.ConfirmFlag - FldReplyDet.ClientCode))   ' added client , code and reauest id
             tmpRow("RequestId") = GetTrimmedStr(Encoding.UTF8.GetString(ReplyArr, temp + FldReplyDet.RequestId, 16))
             tmpRow("ConfirmFlag") = GetTrimmedStr(Encoding.UTF8.GetString(ReplyArr, temp + FldReplyDet.ConfirmFlag, 1))
 
