@@ -8,7 +8,8 @@
 ' made afresh from the data file each time the data is loaded again.
 
 ''' <summary>
-''' One side of a trade: its trader, its order when the trade came from the book, and its client.
+''' One side of a trade: its trader, and the order it filled with that order's client (the
+''' trader's own when the server holds no order for it).
 ''' </summary>
 Public Class TradeSide
     Public Trade As ExTrade
@@ -45,15 +46,14 @@ Public Class ClientCodeModification
 End Class
 
 ''' <summary>
-''' The back office's state: limits from the data file's TradingLimit elements (rupees), the clients
-''' of the trades' sides (TradeClient), and what the windows submitted.
+''' The back office's state: limits from the data file's TradingLimit elements (rupees), and what
+''' the windows submitted.
 ''' </summary>
 Public Class BackOffice
     Public Data As ExchangeData
     Public ClearingLimits As New Dictionary(Of String, Double)
     Public MemberLimits As New Dictionary(Of String, Double)
     Public GroupLimits As New Dictionary(Of Integer, Double)
-    Public SideClients As New Dictionary(Of String, String)
     Public ErrRects As New List(Of ErrRect)
     Public PosXfers As New List(Of PosXfer)
     Public Modifications As New List(Of ClientCodeModification)
@@ -68,9 +68,6 @@ Public Class BackOffice
             If E.@ClearingMember IsNot Nothing Then ClearingLimits(E.@ClearingMember) = CDbl(E.@Limit)
             If E.@Member IsNot Nothing Then MemberLimits(E.@Member) = CDbl(E.@Limit)
             If E.@Group IsNot Nothing Then GroupLimits(CInt(E.@Group)) = CDbl(E.@Limit)
-        Next
-        For Each E In D.Xml.Elements("TradeClient")
-            SideClients(E.@Trade & E.@Side) = E.@Client
         Next
     End Sub
 
@@ -92,30 +89,13 @@ Public Class BackOfficeHandlers
 
 #Region "Trade sides, clients and values"
 
-    ''' <summary>
-    ''' A client code's type as the windows read it: O own, I institutional (a client of the data's
-    ''' Client list of type I), N normal.
-    ''' </summary>
-    Public Shared Function ClientType(ByVal Code As String) As String
-        If String.IsNullOrEmpty(Code) OrElse Code.ToUpper = "OWN" Then Return "O"
-        If Data.Clients.Exists(Function(C) C.Code = Code And C.Type = "I") Then Return "I"
-        Return "N"
-    End Function
-
-    ''' <summary>
-    ''' The side of a trade: its client is its order's when the trade came from the book, else the
-    ''' data file's TradeClient, else the trader's own.
-    ''' </summary>
-    Public Shared Function Side(ByVal T As ExTrade, ByVal BS As String) As TradeSide
-        Dim S As New TradeSide With {.Trade = T, .Side = BS, .Trader = If(BS = "B", T.Buyer, T.Seller)}
+    Private Shared Function Side(ByVal T As ExTrade, ByVal BS As String) As TradeSide
+        Dim S As New TradeSide With {.Trade = T, .Side = BS, .Trader = If(BS = "B", T.Buyer, T.Seller), .Client = "OWN", .ClientType = "O"}
         Dim OrderId As String = If(BS = "B", T.BuyOrder, T.SellOrder)
-        S.Order = If(OrderId Is Nothing, Nothing, Data.Orders.Find(Function(O) O.Id = OrderId))
+        S.Order = Data.Orders.Find(Function(O) OrderId IsNot Nothing AndAlso O.Id = OrderId)
         If S.Order IsNot Nothing Then
             S.Client = S.Order.ClientCode
             S.ClientType = S.Order.ClientType
-        Else
-            If Not BO().SideClients.TryGetValue(T.Id & BS, S.Client) Then S.Client = "OWN"
-            S.ClientType = ClientType(S.Client)
         End If
         Return S
     End Function
@@ -546,14 +526,14 @@ Public Class BackOfficeHandlers
 #Region "Institutional trades"
 
     Private Shared Function InstStatus(ByVal S As TradeSide) As String
-        Dim Status As String = "P"
-        BO().InstStatus.TryGetValue(S.Trade.Id & S.Side, Status)
-        Return Status
+        Dim Status As String = Nothing
+        Return If(BO().InstStatus.TryGetValue(S.Trade.Id & S.Side, Status), Status, "P")
     End Function
 
     ''' <summary>
     ''' The member's trades for institutional clients with their confirmation, in 84-byte records five
-    ''' to a packet (frmInstTrades_Pending and the download's saveInstTradesCM).
+    ''' to a packet (frmInstTrades_Pending and the download's saveInstTradesCM); all are normal (N)
+    ''' trades of the market.
     ''' </summary>
     <Answers(1415, 1515)>
     Public Shared Sub InstTrades(ByVal R As Request)
@@ -572,6 +552,7 @@ Public Class BackOfficeHandlers
                          PutNum(P, At + frmInstTrades_Pending.FldReplyDet.RejReason, Reason)
                          PutText(P, At + frmInstTrades_Pending.FldReplyDet.TradeStatus, InstStatus(S), 1)
                          PutText(P, At + frmInstTrades_Pending.FldReplyDet.BuySellFlag, S.Side, 1)
+                         PutText(P, At + frmInstTrades_Pending.FldReplyDet.TransactType, "N", 1)
                          PutText(P, At + frmInstTrades_Pending.FldReplyDet.TransactionId, If(S.Order Is Nothing, "", S.Order.Id), 16)
                          PutText(P, At + frmInstTrades_Pending.FldReplyDet.ClrMemberCode, T.ClearingMember, 7)
                          PutText(P, At + frmInstTrades_Pending.FldReplyDet.MemberCode, T.Member, 7)

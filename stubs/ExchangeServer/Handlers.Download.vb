@@ -404,9 +404,9 @@ Public Class DownloadHandlers
         PutText(P, B + 273, OrderOf(Side), 25)
         PutTime(P, B + 298, T.Time)
         PutTime(P, B + 306, T.Time)
-        Dim S As TradeSide = BackOfficeHandlers.Side(T, Side.Value)
-        PutText(P, B + 314, S.Client, 25)
-        PutText(P, B + 339, S.ClientType, 1)
+        Dim Ord As ExOrder = Data.Orders.Find(Function(O) O.Id = OrderOf(Side))
+        PutText(P, B + 314, If(Ord Is Nothing, "OWN", Ord.ClientCode), 25)
+        PutText(P, B + 339, If(Ord Is Nothing, "O", Ord.ClientType), 1)
         PutText(P, B + 340, Side.Value, 1)
         PutText(P, B + 341, "N", 1)
     End Sub
