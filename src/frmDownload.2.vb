@@ -39,6 +39,7 @@ Partial Public Class frmDownload
         DL_RetOrd_New()
         DL_RetSLOrd()
         DL_News()
+        DL_Groups()
         DL_DCContractList()
 
         If IsDCDayFlag Then
