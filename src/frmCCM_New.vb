@@ -1177,9 +1177,9 @@ Public Class frmCCM_New
                             btnok = True
 
                         End If
-                        ' The Status column shows 150 bytes from offset 63 of the reply, whatever
-                        ' the reply result.
-                        .Cells(i, cMainGrid.Status).Text = System.Text.Encoding.UTF8.GetString(tmpArr, 63, 150)
+                        ' The Status column shows the reply text (150 bytes from offset 63, less
+                        ' their padding), whatever the reply result.
+                        .Cells(i, cMainGrid.Status).Text = System.Text.Encoding.UTF8.GetString(tmpArr, 63, 150).Trim
                     Else
                         UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
                     End If
