@@ -6,14 +6,25 @@ Public Class InitUtilityTests
     Implements IDisposable
 
     Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "InitUtilityTests" & Guid.NewGuid.ToString("N"))
+    ''' <summary>The program's own folder, when a test before this one started it.</summary>
+    Private ReadOnly ProgramPath As String = PathStr
 
     Public Sub New()
         Directory.CreateDirectory(Dir)
         PathStr = Dir
     End Sub
 
+    ''' <summary>
+    ''' Gives a program started by another test its folder and masters back.
+    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(Dir, True)
+        PathStr = ProgramPath
+        If ProgramPath Is Nothing Then Return
+        Utility.FillProdArr()
+        Utility.FillSeriesArr()
+        Utility.FillInstClientArr()
+        Utility.FillMktWatchArr()
     End Sub
 
     Private Sub WriteFile(ByVal Name As String, ByVal ParamArray Lines() As String)
