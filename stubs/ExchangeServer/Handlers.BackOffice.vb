@@ -397,38 +397,6 @@ Public Class BackOfficeHandlers
 #Region "Error rectification"
 
     ''' <summary>
-    ''' The trades of the trader's group, a side a row, in 76-byte records five to a packet from 72
-    ''' (frmErrTradeBook, frmErrTradeBook_New, frmQR_GroupTrades): +0 group, +4 contract, +8 trade
-    ''' number, +12 quantity, +16 price, +20 order, +36 trader, +43 trade time, +51 order time,
-    ''' +59 client, +71 side, +72 client type, +73 order type.
-    ''' </summary>
-    <Answers(1469, 1569)>
-    Public Shared Sub GroupTrades(ByVal R As Request)
-        If R.NotLoggedOn Then Exit Sub
-        Dim T As ExTrader = R.Client.Trader
-        Dim Traders = TradersOf(T.Member, T.GroupId)
-        R.AnswerRows(Sides().FindAll(Function(S) Traders.Contains(S.Trader)), 5, 76,
-                     Sub(P, Slot, S)
-                         Dim At As Integer = 72 + Slot
-                         PutNum(P, At + 0, T.GroupId)
-                         PutNum(P, At + 4, S.Trade.ContractId)
-                         PutNum(P, At + 8, S.TradeNo)
-                         PutNum(P, At + 12, S.Trade.Qty)
-                         PutNum(P, At + 16, S.Trade.Price)
-                         PutText(P, At + 36, S.Trader, 7)
-                         PutTime(P, At + 43, S.Trade.Time)
-                         PutTime(P, At + 51, If(S.Order Is Nothing, S.Trade.Time, S.Order.Time))
-                         PutText(P, At + 59, S.Client, 12)
-                         PutText(P, At + 71, S.Side, 1)
-                         PutText(P, At + 72, S.ClientType, 1)
-                         If S.Order IsNot Nothing Then
-                             PutText(P, At + 20, S.Order.Id, 16)
-                             PutText(P, At + 73, S.Order.OrderType, 1)
-                         End If
-                     End Sub)
-    End Sub
-
-    ''' <summary>
     ''' An error rectification, cSendArrOffset +0 contract, +4 quantity, +8 price, +12 buy and +24
     ''' sell client (12 each), +36 and +37 their types, +38 and +39 their statuses, +40 the side,
     ''' +41 the trade number, +45 the kind: A gives the trade's side the client in that side's slot
