@@ -6,6 +6,10 @@ Public Class InitUtilityTests
     Implements IDisposable
 
     Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "InitUtilityTests" & Guid.NewGuid.ToString("N"))
+    ' What a program started by an earlier test held, given back when the test ends.
+    Private ReadOnly ProgramPath As String = PathStr
+    Private ReadOnly Products() As ProdDet = ProdArr, Series() As SeriesDet = SeriesArr, MarketWatch() As MWDet = MWArr
+    Private ReadOnly InstClients() As InstClientDet = InstClientArr, SpotPrices() As SpotPriceDet = SpotPriceArr, AlertSets() As AlertSetDet = AlertSetArr
 
     Public Sub New()
         Directory.CreateDirectory(Dir)
@@ -14,6 +18,9 @@ Public Class InitUtilityTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(Dir, True)
+        PathStr = ProgramPath
+        ProdArr = Products : SeriesArr = Series : MWArr = MarketWatch
+        InstClientArr = InstClients : SpotPriceArr = SpotPrices : AlertSetArr = AlertSets
     End Sub
 
     Private Sub WriteFile(ByVal Name As String, ByVal ParamArray Lines() As String)
