@@ -22,19 +22,27 @@ Friend Module Exchange
     ''' <summary>
     ''' The runner unloads the tests' domain at the end, and Mono then finalizes every object left,
     ''' the program's hidden modal windows too. A form's finalizer lays out the form that showed it
-    ''' modally, whose fonts may already be finalized: GDI+ throws on the finalizer thread and the
-    ''' run fails. Forms nothing holds are finalized here first, while all is alive; the forms the
-    ''' program holds are then left out of the finalization.
+    ''' modally (a message box the form that showed it), whose fonts may already be finalized: GDI+
+    ''' throws on the finalizer thread and the run fails. Forms nothing holds are finalized here
+    ''' first, while all is alive; the forms the program holds, and the windows they own, are then
+    ''' left out of the finalization.
     ''' </summary>
     Private Sub KeepFormsFromTheFinalizer(ByVal sender As Object, ByVal e As EventArgs)
         GC.Collect()
         GC.WaitForPendingFinalizers()
         Dim Held As Object = Global.SELDAREX.My.MyProject.Forms
         For Each Field As Reflection.FieldInfo In Held.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
-            If GetType(Form).IsAssignableFrom(Field.FieldType) AndAlso Field.GetValue(Held) IsNot Nothing Then GC.SuppressFinalize(Field.GetValue(Held))
+            If GetType(Form).IsAssignableFrom(Field.FieldType) AndAlso Field.GetValue(Held) IsNot Nothing Then KeepFromTheFinalizer(CType(Field.GetValue(Held), Form))
         Next
         For Each Frm As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-            GC.SuppressFinalize(Frm)
+            KeepFromTheFinalizer(Frm)
+        Next
+    End Sub
+
+    Private Sub KeepFromTheFinalizer(ByVal Frm As Form)
+        GC.SuppressFinalize(Frm)
+        For Each Owned As Form In Frm.OwnedForms
+            KeepFromTheFinalizer(Owned)
         Next
     End Sub
 

@@ -98,8 +98,9 @@ Public Class SettingsTests
         Press(Main, Keys.Control Or Keys.Alt Or Keys.I)
         Assert.True(Forms.Form1.Visible)
         Assert.Equal("3", Forms.Form1.lblVar1.Text)
+        ' Logged on, each market picture received counts on.
         Start.Var1 = 4
-        Assert.True(Exchange.WaitFor(Function() Forms.Form1.lblVar1.Text = "4"))
+        Assert.True(Exchange.WaitFor(Function() Forms.Form1.lblVar1.Text = Start.Var1.ToString))
         Forms.Form1.Close()
 
         Dim Shown As Integer = 0
