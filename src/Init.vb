@@ -305,7 +305,11 @@ Partial Public Module Init
     Public gSquareOffFlag As Boolean
     Public gSpreadAttemptOnce As Boolean
     Public ExceedFlag As Boolean
-    Public EnableSpreadFlag As Boolean
+    ''' <summary>
+    ''' Spread contracts are on from the start, as every news download (frmDownload.saveNews) leaves
+    ''' them: FillMktWatchArr builds SpreadSeriesArr before the news is downloaded.
+    ''' </summary>
+    Public EnableSpreadFlag As Boolean = True
     Public EnableSpreadOrdFlag As Boolean
     Public AltSetFlag As String = "N"
     Public InstAlertFlag As Boolean

@@ -14,7 +14,8 @@ Public Module Broadcast
     Private Sock As Socket
     Private Group As IPAddress
     Private Interfaces As New List(Of IPAddress) From {IPAddress.Loopback}
-    Private TickerNext As Integer
+    Private TickerNext, Rounds As Integer
+    Private LastSent As New Dictionary(Of Integer, Byte())
 
     Public Sub Start()
         Sock = New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
@@ -44,9 +45,12 @@ Public Module Broadcast
     End Sub
 
     ''' <summary>
-    ''' One round: the server's time (1708), the session (1705), every contract's market picture
-    ''' (1707), the spot prices (1718) and, on the ticker, the last trade of the next contract that
-    ''' has one (1709).
+    ''' One round: the server's time (1708); the session (1705) and each contract's market picture
+    ''' (1707) when they changed since they were last sent; the spot prices (1718) and the asset
+    ''' values (1716) in turn; and, on the ticker, the last trade of the next contract that has one
+    ''' (1709). The workstation takes one broadcast every half second (Start.BCastFetchTimer), so a
+    ''' round sends no more than it takes in the meantime; what it shows at logon comes from the
+    ''' downloads.
     ''' </summary>
     Private Sub Cycle()
         Dim TimeMsg(15) As Byte
@@ -58,18 +62,29 @@ Public Module Broadcast
         PutNumLE(SessionMsg, 0, 1705)
         PutNumLE(SessionMsg, 8, Data.CurrentSession)
         PutText(SessionMsg, 12, "A", 1)
-        Send(Data.MarketPicturePort, SessionMsg)
+        SendChanged(Data.MarketPicturePort, 0, SessionMsg)
 
         For Each C As ExContract In Data.Contracts
-            Send(Data.MarketPicturePort, Picture(C))
+            SendChanged(Data.MarketPicturePort, C.Id, Picture(C))
         Next
-        Send(Data.SpotPort, SpotPrices())
+        Rounds += 1
+        If Rounds Mod 2 = 0 Then Send(Data.SpotPort, SpotPrices()) Else Send(Data.MarketPicturePort, AssetValues())
 
         Dim Traded = Data.Contracts.FindAll(Function(C) Data.Trades.Exists(Function(T) T.ContractId = C.Id))
         If Traded.Count > 0 Then
             TickerNext = (TickerNext + 1) Mod Traded.Count
             Tick(Data.Trades.FindLast(Function(T) T.ContractId = Traded(TickerNext).Id))
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Sends the message of a contract (the session under 0) unless it is the one last sent.
+    ''' </summary>
+    Private Sub SendChanged(ByVal Port As Integer, ByVal Key As Integer, ByVal Msg() As Byte)
+        Dim Last() As Byte = Nothing
+        If LastSent.TryGetValue(Key, Last) AndAlso Last.SequenceEqual(Msg) Then Exit Sub
+        LastSent(Key) = Msg
+        Send(Port, Msg)
     End Sub
 
     ''' <summary>
@@ -143,6 +158,22 @@ Public Module Broadcast
             End With
             Offset += 44
             If (i + 1) Mod 10 = 0 Then Offset += 20
+        Next
+        Return Msg
+    End Function
+
+    ''' <summary>
+    ''' The assets' values (1716), as Utility.UpdateAssetViewArr reads them: the count at 8, then
+    ''' 16-byte records from 12, the asset id, its spot price and its code.
+    ''' </summary>
+    Public Function AssetValues() As Byte()
+        Dim Msg(12 + Data.Assets.Count * 16 - 1) As Byte
+        PutNumLE(Msg, 0, 1716)
+        PutNumLE(Msg, 8, Data.Assets.Count)
+        For i As Integer = 0 To Data.Assets.Count - 1
+            PutNumLE(Msg, 12 + i * 16, Data.Assets(i).Id)
+            PutNumLE(Msg, 16 + i * 16, Data.Assets(i).SpotPrice)
+            PutText(Msg, 20 + i * 16, Data.Assets(i).Code, 8)
         Next
         Return Msg
     End Function

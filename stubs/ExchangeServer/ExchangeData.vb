@@ -151,6 +151,7 @@ Public Class ExchangeData
                 C.Month = Format(C.Expiry, "MMMyy").ToUpper
                 C.Code = C.Product.Code & C.Month
                 C.Name = C.Product.Code & " " & Format(C.Expiry, "MMM yyyy")
+                If E.@Near IsNot Nothing Then C.NearId = CInt(E.@Near)
             End If
             D.Contracts.Add(C)
         Next
