@@ -14,8 +14,15 @@ Public Module Broadcast
     Private Sock As Socket
     Private Group As IPAddress
     Private Interfaces As New List(Of IPAddress) From {IPAddress.Loopback}
-    Private TickerNext, Rounds As Integer
+    Private TickerNext As Integer
     Private LastSent As New Dictionary(Of Integer, Byte())
+    ''' <summary>
+    ''' The messages of a round, sent one every TakenEvery milliseconds: the workstation takes one
+    ''' broadcast each 500 ms tick of Start.BCastFetchTimer, whichever port it came on, so a faster
+    ''' pace would only grow its queue; the margin covers a late tick.
+    ''' </summary>
+    Private Round As New List(Of KeyValuePair(Of Integer, Byte()))
+    Private Const TakenEvery As Integer = 600
 
     Public Sub Start()
         Sock = New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
@@ -28,16 +35,27 @@ Public Module Broadcast
         Console.WriteLine("Broadcast to {0}, ports {1} {2} {3}, every {4} s, on {5}", Group, Data.MarketPicturePort, Data.SpotPort, Data.TickPort, Data.BroadcastSeconds, String.Join(" ", Interfaces))
         Dim T As New Threading.Thread(Sub()
                                          Do
+                                             Dim Started As Date = Date.Now
                                              SyncLock Data
                                                  Cycle()
                                              End SyncLock
-                                             Threading.Thread.Sleep(Data.BroadcastSeconds * 1000)
+                                             For Each M As KeyValuePair(Of Integer, Byte()) In Round
+                                                 SendNow(M.Key, M.Value)
+                                                 Threading.Thread.Sleep(TakenEvery)
+                                             Next
+                                             Round.Clear()
+                                             Threading.Thread.Sleep(CInt(Math.Max(0, Data.BroadcastSeconds * 1000 - (Date.Now - Started).TotalMilliseconds)))
                                          Loop
                                      End Sub) With {.IsBackground = True}
         T.Start()
     End Sub
 
+    ''' <summary>Puts a message in the round, sent after the ones ahead of it.</summary>
     Private Sub Send(ByVal Port As Integer, ByVal Msg() As Byte)
+        Round.Add(New KeyValuePair(Of Integer, Byte())(Port, Msg))
+    End Sub
+
+    Private Sub SendNow(ByVal Port As Integer, ByVal Msg() As Byte)
         For Each A As IPAddress In Interfaces
             Sock.SetSocketOption(SocketOptionLevel.IP, SocketOptionName.MulticastInterface, A.GetAddressBytes)
             Sock.SendTo(Msg, New IPEndPoint(Group, Port))
@@ -46,11 +64,9 @@ Public Module Broadcast
 
     ''' <summary>
     ''' One round: the server's time (1708); the session (1705) and each contract's market picture
-    ''' (1707) when they changed since they were last sent; the spot prices (1718) and the asset
-    ''' values (1716) in turn; and, on the ticker, the last trade of the next contract that has one
-    ''' (1709). The workstation takes one broadcast every half second (Start.BCastFetchTimer), so a
-    ''' round sends no more than it takes in the meantime; what it shows at logon comes from the
-    ''' downloads.
+    ''' (1707) when they changed since they were last sent (what the workstation shows at logon
+    ''' comes from the downloads); the spot prices (1718); the asset values (1716); and, on the
+    ''' ticker, the last trade of the next contract that has one (1709).
     ''' </summary>
     Private Sub Cycle()
         Dim TimeMsg(15) As Byte
@@ -67,8 +83,8 @@ Public Module Broadcast
         For Each C As ExContract In Data.Contracts
             SendChanged(Data.MarketPicturePort, C.Id, Picture(C))
         Next
-        Rounds += 1
-        If Rounds Mod 2 = 0 Then Send(Data.SpotPort, SpotPrices()) Else Send(Data.MarketPicturePort, AssetValues())
+        Send(Data.SpotPort, SpotPrices())
+        Send(Data.MarketPicturePort, AssetValues())
 
         Dim Traded = Data.Contracts.FindAll(Function(C) Data.Trades.Exists(Function(T) T.ContractId = C.Id))
         If Traded.Count > 0 Then
