@@ -74,24 +74,6 @@ Public Class MarketWatchTests
         End SyncLock
     End Sub
 
-    ''' <summary>
-    ''' Once a message box (MsgBox; under Mono a MessageBoxForm) is shown, hands its text to Said
-    ''' and closes it with the answer given.
-    ''' </summary>
-    Private Shared Sub AnswerMessageBox(ByVal Answer As DialogResult, Optional ByVal Said As Action(Of String) = Nothing)
-        Dim Poll As New Timer With {.Interval = 50}
-        AddHandler Poll.Tick, Sub()
-                                  Dim Box As Form = Application.OpenForms.Cast(Of Form)().ToArray().FirstOrDefault(Function(F) F.Visible AndAlso F.GetType().Name = "MessageBoxForm")
-                                  If Box Is Nothing Then Return
-                                  Poll.Stop()
-                                  Poll.Dispose()
-                                  Dim Text As Reflection.FieldInfo = Box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                  If Said IsNot Nothing Then Said(If(Text Is Nothing, Box.Text, CStr(Text.GetValue(Box))))
-                                  Box.DialogResult = Answer
-                              End Sub
-        Poll.Start()
-    End Sub
-
     Private Shared Function Row(ByVal Sheet As SheetView, ByVal Column As Integer, ByVal Text As String) As Integer
         For i As Integer = 0 To Sheet.RowCount - 1
             If Sheet.Cells(i, Column).Text = Text Then Return i
@@ -177,7 +159,7 @@ Public Class MarketWatchTests
     Public Sub CreateRefusesANameAlreadySaved()
         Dim Main As Start = Exchange.LogOn()
         Dim Said As String = ""
-        AnswerMessageBox(DialogResult.OK, Sub(Text) Said = Text)
+        Exchange.AnswerMessageBox(DialogResult.OK, Sub(Text) Said = Text)
         CreateMarketWatch(Main, "WELLAFEN Default")
 
         Assert.Equal("Setting Name Alredy Exists.", Said)
@@ -235,7 +217,7 @@ Public Class MarketWatchTests
         Exchange.WhenShown(Of frmWMConfig)(Function(F) F.ExpGrid.Sheets(0).RowCount > 0,
                                            Sub(F)
                                                F.ExpGrid.Sheets(0).Cells(Row(F.ExpGrid.Sheets(0), frmWMConfig.cExpGrid.ColCode, "ContractName"), frmWMConfig.cExpGrid.SelFlag).Value = False
-                                               AnswerMessageBox(DialogResult.OK)
+                                               Exchange.AnswerMessageBox(DialogResult.OK)
                                                F.btnConfirm.PerformClick()
                                            End Sub)
         Mw.mnuColumnSel.PerformClick()
@@ -312,7 +294,7 @@ Public Class MarketWatchTests
         Exchange.WhenShown(Of frmWMDCConfig)(Function(F) F.SeriesGrid.Sheets(0).RowCount > 0,
                                              Sub(F)
                                                  F.txtMWName.Text = "Delivery Gold"
-                                                 AnswerMessageBox(DialogResult.OK)
+                                                 Exchange.AnswerMessageBox(DialogResult.OK)
                                                  F.btnConfirm.PerformClick()
                                              End Sub)
         Main.ToolStripMenuItem2.PerformClick()
