@@ -596,9 +596,9 @@ Public Class frmAssignedOptions
             End If
             ' Settlement price also arrives in hundredths: 12345 is stored as the Decimal 123.45.
             NewRow.Item("SettPrice") = (GetNumber(ReplyArr, Pos + FldReplyDet.SettPrice, 4) / 100)
-            ' Position quantity comes from the AllocPos field and exercise quantity from ShortPos.
-            NewRow.Item("PosQty") = GetNumber(ReplyArr, Pos + FldReplyDet.AllocPos, 4)
-            NewRow.Item("ExeQty") = GetNumber(ReplyArr, Pos + FldReplyDet.ShortPos, 4)
+            ' Position quantity comes from the ShortPos field and exercise quantity from AllocPos.
+            NewRow.Item("PosQty") = GetNumber(ReplyArr, Pos + FldReplyDet.ShortPos, 4)
+            NewRow.Item("ExeQty") = GetNumber(ReplyArr, Pos + FldReplyDet.AllocPos, 4)
 
             tmpTable.Rows.Add(NewRow)
             Pos += FldReplyDet.TotSize

@@ -32,6 +32,9 @@ Public Class ExContract
     Public Id, NearId, FarId, ClosePrice, DPR As Integer
     Public Product As ExProduct
     Public Type As String
+    ''' <summary>An option's C (call) or P (put) and its strike price; empty and 0 for the others.</summary>
+    Public CallPut As String
+    Public Strike As Integer
     Public Delivery As Boolean
     Public StartDate, Expiry As Date
     Public Code, Name, Month As String
@@ -137,7 +140,8 @@ Public Class ExchangeData
         Next
         For Each E In X.Elements("Contract")
             Dim C As New ExContract With {.Id = CInt(E.@Id), .Type = E.@Type, .Delivery = (E.@Delivery = "Y"),
-                .ClosePrice = CInt(E.@ClosePrice), .DPR = CInt(E.@DPR), .StartDate = Today.AddDays(1 - Today.Day)}
+                .ClosePrice = CInt(E.@ClosePrice), .DPR = CInt(E.@DPR), .StartDate = Today.AddDays(1 - Today.Day),
+                .CallPut = If(E.@CallPut, ""), .Strike = CInt(If(E.@Strike, "0"))}
             C.Product = D.Products.Find(Function(P) P.Id = CInt(E.@Product))
             If C.Type = "S" Then
                 Dim Near As ExContract = D.Contract(CInt(E.@Near)), Far As ExContract = D.Contract(CInt(E.@Far))

@@ -40,7 +40,7 @@ Public Class BackOfficeTests
     End Sub
 
     ''' <summary>
-    ''' Logs on afresh; TM01 then trades for its clients (TRD000004 to 6): C001 (normal) buys 2 gold,
+    ''' Logs on afresh; TM01 then trades for its clients (TRD000005 to 7): C001 (normal) buys 2 gold,
     ''' INST01 sells 1 gold and INST02 1 silver (institutional).
     ''' </summary>
     Private Shared Function LogOnWithClientTrades() As Start
@@ -230,7 +230,7 @@ Public Class BackOfficeTests
     Public Sub MemberTurnoverGivesTheClientsQuantitiesAndFees()
         Dim F As frmMemberTurnOver = Opened(Of frmMemberTurnOver)(LogOnWithClientTrades().MemberTurnoverToolStripMenuItem)
         ' Own, normal and institutional clients by contract and group, and the member's totals below.
-        Assert.Equal(7, F.MainGrid.Sheets(0).RowCount)
+        Assert.Equal(9, F.MainGrid.Sheets(0).RowCount)
         Assert.Equal("TM01", F.SubGrid.Sheets(0).GetText(0, frmMemberTurnOver.cSubGrid.MemberCode))
         ' INST01 sold 1 gold at 60000.00, 6,00,000 rupees: unconfirmed, fees of 250 and 100 a crore.
         Dim R As Integer = Array.IndexOf(Column(F.MainGrid, frmMemberTurnOver.cMainGrid.ClientCode), "INST01")
@@ -239,15 +239,28 @@ Public Class BackOfficeTests
         Close(F)
     End Sub
 
+    ''' <summary>The option rows a window lists: group, client, call or put and the position quantity.</summary>
+    Private Shared Function OptionRows(ByVal Grid As FarPoint.Win.Spread.FpSpread) As String()
+        Return Enumerable.Range(0, Grid.Sheets(0).RowCount).Select(Function(R) String.Join(" ", {0, 1, 5, 8}.Select(Function(C) Grid.Sheets(0).GetText(R, C)))).ToArray
+    End Function
+
     <Fact>
-    Public Sub OptionWindowsAnswerThatNoOptionsAreHeld()
+    Public Sub OptionExerciseListsTheLongOptionPositions()
+        ' TM01 (group 1) bought the 3 gold calls of the stand-in's data, struck at 60000.00.
+        Dim F As frmOptionExercise = Opened(Of frmOptionExercise)(LogOnAfresh().OptExeToolStripMenuItem)
+        Assert.Equal({"Group01 OWN Call 3"}, OptionRows(F.MainGrid))
+        Assert.Equal("60000.0000", F.MainGrid.Sheets(0).GetText(0, frmOptionExercise.cMainGrid.StrikePrice))
+        Close(F)
+    End Sub
+
+    <Fact>
+    Public Sub AssignedOptionsListTheShortOptionPositions()
+        ' TM02 (group 2) wrote them; TM01 then sells 1 more for its client C001, bought by TM02.
         Dim Main As Start = LogOnAfresh()
-        Dim E As frmOptionExercise = Opened(Of frmOptionExercise)(Main.OptExeToolStripMenuItem)
-        Assert.Equal("No Data Found", StatusLine(E).Text)
-        Close(E)
-        Dim A As frmAssignedOptions = Opened(Of frmAssignedOptions)(Main.AssOptToolStripMenuItem)
-        Assert.Equal("No Data Found", StatusLine(A).Text)
-        Close(A)
+        AddTrade(3001, "S", 1, 86000, "C001", "N")
+        Dim F As frmAssignedOptions = Opened(Of frmAssignedOptions)(Main.AssOptToolStripMenuItem)
+        Assert.Equal({"Group01 C001 Call 1", "Group02 OWN Call 2"}, OptionRows(F.MainGrid).OrderBy(Function(R) R).ToArray)
+        Close(F)
     End Sub
 
 #End Region
@@ -306,19 +319,19 @@ Public Class BackOfficeTests
     <Fact>
     Public Sub ErrorRectificationPrepareWritesTheNewClientToTheBatch()
         Dim F As frmErrTradeBook = Opened(Of frmErrTradeBook)(LogOnWithoutBatches().PrepareToolStripMenuItem)
-        ' The trades of TM01's group for normal clients: it bought 2 gold for C001 (TRD000004).
+        ' The trades of TM01's group for normal clients: it bought 2 gold for C001 (TRD000005).
         Assert.Equal({"C001"}, Column(F.MainGrid, frmErrTradeBook.cMainGrid.Client))
         F.MainGrid.Sheets(0).SetActiveCell(0, frmErrTradeBook.cMainGrid.NewClient)
         TypeIn(F.MainGrid, "C009")
         Assert.Equal("Err. Rect. Submitted to Batch Successfully !", NextAnswer(F, Sub() F.btnSubmit.PerformClick()))
-        Assert.Equal("1001|2|60010|C009|C001|4|ORD9000004|B", IO.File.ReadAllText(BatchFile("Daily")).Trim)
+        Assert.Equal("1001|2|60010|C009|C001|5|ORD9000005|B", IO.File.ReadAllText(BatchFile("Daily")).Trim)
         Close(F)
     End Sub
 
     <Fact>
     Public Sub ErrorRectificationSubmitSendsTheDaysBatch()
         Dim Main As Start = LogOnWithoutBatches()
-        IO.File.WriteAllText(BatchFile("Daily"), "1001|2|60010|C009|C001|4|ORD9000004|B" & vbCrLf)
+        IO.File.WriteAllText(BatchFile("Daily"), "1001|2|60010|C009|C001|5|ORD9000005|B" & vbCrLf)
         Dim Submit = Function()
                          Main.SubmitToolStripMenuItem.PerformClick()
                          Dim F As frmErrDailySubmit = Application.OpenForms.OfType(Of frmErrDailySubmit).First
@@ -329,7 +342,7 @@ Public Class BackOfficeTests
         Assert.Equal("Error Rectification ER000001 Accepted", Submit())
         Assert.Equal("", IO.File.ReadAllText(BatchFile("Daily")))
         ' Sent again, the same trade side is refused and stays in the batch.
-        IO.File.WriteAllText(BatchFile("Daily"), "1001|2|60010|C008|C001|4|ORD9000004|B" & vbCrLf)
+        IO.File.WriteAllText(BatchFile("Daily"), "1001|2|60010|C008|C001|5|ORD9000005|B" & vbCrLf)
         Assert.Equal("Already submitted for this trade", Submit())
         Assert.StartsWith("1001|2|60010|C008|", IO.File.ReadAllText(BatchFile("Daily")))
     End Sub

@@ -175,7 +175,7 @@ Public Class QueryTests
         Exchange.Reset()
         Dim F As frmQR_TMTrades = Open(Of frmQR_TMTrades)(Exchange.LogOn().TMsTradesToolStripMenuItem)
         Try
-            Assert.Equal(6, Rows(F))
+            Assert.Equal(8, Rows(F))
             Dim R As Integer = Row(F, frmQR_TMTrades.cMainGrid.TradeId, "TRD000001", frmQR_TMTrades.cMainGrid.BuySale, "Sell")
             Assert.Equal("TM02", CStr(Cell(F, R, frmQR_TMTrades.cMainGrid.TraderCd)).Trim)
             Assert.Equal(60010D, CDec(Cell(F, R, frmQR_TMTrades.cMainGrid.Price)))
@@ -204,7 +204,7 @@ Public Class QueryTests
         Exchange.Reset()
         Dim F As frmQR_MemberTrades = Open(Of frmQR_MemberTrades)(Exchange.LogOn().MembersTradesToolStripMenuItem)
         Try
-            Assert.Equal(6, Rows(F))
+            Assert.Equal(8, Rows(F))
             Dim R As Integer = Row(F, frmQR_MemberTrades.cMainGrid.TradeId, "1", frmQR_MemberTrades.cMainGrid.BuySell, "Buy")
             Assert.Equal({"TM01", "2", "60010"}, {Cell(F, R, frmQR_MemberTrades.cMainGrid.Trader), Cell(F, R, frmQR_MemberTrades.cMainGrid.Quantity),
                                                Cell(F, R, frmQR_MemberTrades.cMainGrid.Price)}.Select(Function(V) CStr(V)).ToArray)
@@ -218,9 +218,9 @@ Public Class QueryTests
         Exchange.Reset()
         Dim F As frmQR_GroupTrades = Open(Of frmQR_GroupTrades)(Exchange.LogOn().GroupToolStripMenuItem)
         Try
-            ' TM01 is alone in group 1: its side of each of the three trades.
-            Assert.Equal(3, Rows(F))
-            Assert.Equal(3, Enumerable.Range(0, 3).Count(Function(R) CStr(Cell(F, R, frmQR_GroupTrades.cMainGrid.Trader)) = "TM01"))
+            ' TM01 is alone in group 1: its side of each of the four trades.
+            Assert.Equal(4, Rows(F))
+            Assert.Equal(4, Enumerable.Range(0, 4).Count(Function(R) CStr(Cell(F, R, frmQR_GroupTrades.cMainGrid.Trader)) = "TM01"))
         Finally
             F.Close()
         End Try
@@ -286,9 +286,9 @@ Public Class QueryTests
         Try
             Main.SingleQueryForAllFlatFilesToolStripMenuItem.PerformClick()
             Assert.Equal("Download Complete!", Done)
-            ' Both sides of the member's three trades, TM01's group's three, the member's seven
-            ' futures orders, TM01's own three trades.
-            Assert.Equal({"6", "6", "3", "7", "3"}, Counts)
+            ' Both sides of the member's four trades, TM01's group's four, the member's seven
+            ' futures orders, TM01's own four trades.
+            Assert.Equal({"8", "8", "4", "7", "4"}, Counts)
             Assert.True(IO.Directory.GetFiles(IO.Path.Combine(Init.PathStr, "EXPORT" & Now.Year)).Length >= 5)
         Finally
             Init.CurrSess = Session
@@ -317,9 +317,9 @@ Public Class QueryTests
         Exchange.LogOn().MnuRepTradeBook.PerformClick()
         Dim F As frmTradeBook = Application.OpenForms.OfType(Of frmTradeBook).First
         Try
-            ' TM01's side of the stand-in's three trades.
+            ' TM01's side of the stand-in's four trades.
             F.btnRefresh.PerformClick()
-            Assert.Equal(3, Rows(F))
+            Assert.Equal(4, Rows(F))
             Assert.True(F.BtnPrint.Visible)
         Finally
             F.Close()
