@@ -8,23 +8,6 @@
 ' made afresh from the data file each time the data is loaded again.
 
 ''' <summary>
-''' One side of a trade: its trader, and the order it filled with that order's client (the
-''' trader's own when the server holds no order for it).
-''' </summary>
-Public Class TradeSide
-    Public Trade As ExTrade
-    Public Side, Trader, Client, ClientType As String
-    Public Order As ExOrder
-
-    ''' <summary>The trade's number, the digits of its id, as the GetSendArr layouts carry it.</summary>
-    Public ReadOnly Property TradeNo As Integer
-        Get
-            Return CInt(Val(New String(Trade.Id.Where(AddressOf Char.IsDigit).ToArray)))
-        End Get
-    End Property
-End Class
-
-''' <summary>
 ''' An error rectification (1225): a trade side given to another client (kind A), or a position
 ''' moved from one client to another (kind E).
 ''' </summary>
@@ -89,27 +72,6 @@ Public Class BackOfficeHandlers
 
 #Region "Trade sides, clients and values"
 
-    Private Shared Function Side(ByVal T As ExTrade, ByVal BS As String) As TradeSide
-        Dim S As New TradeSide With {.Trade = T, .Side = BS, .Trader = If(BS = "B", T.Buyer, T.Seller), .Client = "OWN", .ClientType = "O"}
-        Dim OrderId As String = If(BS = "B", T.BuyOrder, T.SellOrder)
-        S.Order = Data.Orders.Find(Function(O) OrderId IsNot Nothing AndAlso O.Id = OrderId)
-        If S.Order IsNot Nothing Then
-            S.Client = S.Order.ClientCode
-            S.ClientType = S.Order.ClientType
-        End If
-        Return S
-    End Function
-
-    ''' <summary>Both sides of every trade of the day.</summary>
-    Private Shared Function Sides() As List(Of TradeSide)
-        Return Data.Trades.SelectMany(Function(T) {Side(T, "B"), Side(T, "S")}).ToList
-    End Function
-
-    ''' <summary>The sides traded by the traders of a member.</summary>
-    Private Shared Function MemberSides(ByVal Member As String) As List(Of TradeSide)
-        Return Sides().FindAll(Function(S) Data.Trader(S.Trader) IsNot Nothing AndAlso Data.Trader(S.Trader).Member = Member)
-    End Function
-
     ''' <summary>Rupees: the quantity at the price (in hundredths) times the contract's multiplier.</summary>
     Private Shared Function Value(ByVal ContractId As Integer, ByVal Qty As Integer, ByVal Price As Integer) As Double
         Return CDbl(Qty) * Price / 100 * Data.Contract(ContractId).Product.Multiplier
@@ -117,7 +79,7 @@ Public Class BackOfficeHandlers
 
     ''' <summary>What traders have used of a limit: the value of their trades and of their pending orders.</summary>
     Private Shared Function Used(ByVal Traders As IEnumerable(Of String)) As Double
-        Return Sides().Where(Function(S) Traders.Contains(S.Trader)).Sum(Function(S) Value(S.Trade.ContractId, S.Trade.Qty, S.Trade.Price)) +
+        Return QueryHandlers.Sides().Where(Function(S) Traders.Contains(S.Trader)).Sum(Function(S) Value(S.Trade.ContractId, S.Trade.Qty, S.Trade.Price)) +
             Data.Orders.Where(Function(O) O.Status = "P" And Traders.Contains(O.Trader)).Sum(Function(O) Value(O.ContractId, O.PendQty, O.Price))
     End Function
 
@@ -411,7 +373,7 @@ Public Class BackOfficeHandlers
             .BuyClient = GetText(R.Msg, O + 12, 12), .SellClient = GetText(R.Msg, O + 24, 12),
             .BuyType = Letter(R, O + 36), .SellType = Letter(R, O + 37), .BuyStatus = Letter(R, O + 38), .SellStatus = Letter(R, O + 39),
             .Side = Letter(R, O + 40), .TradeNo = Num(R, O + 41), .Kind = Letter(R, O + 45)}
-        Dim S As TradeSide = MemberSides(E.Member).Find(Function(X) X.TradeNo = E.TradeNo And X.Side = E.Side And X.Trade.ContractId = E.ContractId)
+        Dim S As TradeSide = QueryHandlers.MemberSides(E.Member).Find(Function(X) X.TradeNo = E.TradeNo And X.Side = E.Side And X.Trade.ContractId = E.ContractId)
         If Data.Contract(E.ContractId) Is Nothing Then
             R.Answer(9, "Invalid Contract")
         ElseIf E.Qty <= 0 Then
@@ -424,7 +386,7 @@ Public Class BackOfficeHandlers
             R.Answer(26, "Buy & Sell Client Codes cannot be same")
         ElseIf E.Kind = "A" AndAlso S Is Nothing Then
             R.Answer(27, "Trade not found")
-        ElseIf E.Kind = "A" AndAlso If(E.Side = "B", E.SellClient, E.BuyClient) <> S.Client Then
+        ElseIf E.Kind = "A" AndAlso If(E.Side = "B", E.SellClient, E.BuyClient) <> S.ClientCode Then
             R.Answer(28, "Client Code does not match the trade")
         ElseIf E.Kind = "A" AndAlso BO().ErrRects.Exists(Function(X) X.Kind = "A" And X.TradeNo = E.TradeNo And X.Side = E.Side) Then
             R.Answer(14, "Already submitted for this trade")
@@ -475,9 +437,9 @@ Public Class BackOfficeHandlers
         Dim Client As String = GetText(R.Msg, O + If(Own, 5, 12), 12)
         Dim Member As String = R.Client.Trader.Member
         R.Kind = Request.Layout.Old
-        Dim Rows = MemberSides(Member).Where(Function(S) S.ClientType = Type And (Client = "ALL" Or S.Client.ToUpper = Client.ToUpper) And
+        Dim Rows = QueryHandlers.MemberSides(Member).Where(Function(S) S.ClientType = Type And (Client = "ALL" Or S.ClientCode.ToUpper = Client.ToUpper) And
                                                  (GroupId = -1 Or Data.Trader(S.Trader).GroupId = GroupId)).
-            GroupBy(Function(S) New With {Key S.Client, Key S.Trade.ContractId, Key Data.Trader(S.Trader).GroupId}).ToList
+            GroupBy(Function(S) New With {Key S.ClientCode, Key S.Trade.ContractId, Key Data.Trader(S.Trader).GroupId}).ToList
         R.AnswerRows(Rows, 15, 28,
                      Sub(P, Slot, G)
                          Dim At As Integer = 72 + Slot
@@ -485,7 +447,7 @@ Public Class BackOfficeHandlers
                          PutNum(P, At + 4, G.Where(Function(S) S.Side = "S").Sum(Function(S) S.Trade.Qty))
                          PutNum(P, At + 8, G.Where(Function(S) S.Side = "B").Sum(Function(S) S.Trade.Qty))
                          PutNum(P, At + 12, G.Key.GroupId)
-                         PutText(P, At + 16, G.Key.Client, 12)
+                         PutText(P, At + 16, G.Key.ClientCode, 12)
                      End Sub)
     End Sub
 
@@ -506,7 +468,7 @@ Public Class BackOfficeHandlers
     <Answers(1415, 1515)>
     Public Shared Sub InstTrades(ByVal R As Request)
         If R.NotLoggedOn Then Exit Sub
-        R.AnswerRows(MemberSides(R.Client.Trader.Member).FindAll(Function(S) S.ClientType = "I"), frmInstTrades_Pending.FldReply.PacketRepCount, frmInstTrades_Pending.FldReplyDet.TotSize,
+        R.AnswerRows(QueryHandlers.MemberSides(R.Client.Trader.Member).FindAll(Function(S) S.ClientType = "I"), frmInstTrades_Pending.FldReply.PacketRepCount, frmInstTrades_Pending.FldReplyDet.TotSize,
                      Sub(P, Slot, S)
                          Dim At As Integer = frmInstTrades_Pending.FldReply.TotSize + Slot
                          Dim T As ExTrader = Data.Trader(S.Trader)
@@ -521,12 +483,12 @@ Public Class BackOfficeHandlers
                          PutText(P, At + frmInstTrades_Pending.FldReplyDet.TradeStatus, InstStatus(S), 1)
                          PutText(P, At + frmInstTrades_Pending.FldReplyDet.BuySellFlag, S.Side, 1)
                          PutText(P, At + frmInstTrades_Pending.FldReplyDet.TransactType, "N", 1)
-                         PutText(P, At + frmInstTrades_Pending.FldReplyDet.TransactionId, If(S.Order Is Nothing, "", S.Order.Id), 16)
+                         PutText(P, At + frmInstTrades_Pending.FldReplyDet.TransactionId, S.OrderId, 16)
                          PutText(P, At + frmInstTrades_Pending.FldReplyDet.ClrMemberCode, T.ClearingMember, 7)
                          PutText(P, At + frmInstTrades_Pending.FldReplyDet.MemberCode, T.Member, 7)
                          PutText(P, At + frmInstTrades_Pending.FldReplyDet.TraderCode, T.Code, 7)
                          PutTime(P, At + frmInstTrades_Pending.FldReplyDet.OrderTimeStamp, S.Trade.Time)
-                         PutText(P, At + frmInstTrades_Pending.FldReplyDet.ClientCode, S.Client, 12)
+                         PutText(P, At + frmInstTrades_Pending.FldReplyDet.ClientCode, S.ClientCode, 12)
                      End Sub)
     End Sub
 
@@ -539,7 +501,7 @@ Public Class BackOfficeHandlers
     Public Shared Sub ConfirmInstTrade(ByVal R As Request)
         If R.NotLoggedOn Then Exit Sub
         Dim O As Integer = Init.cSendArrOffset
-        Dim S As TradeSide = MemberSides(R.Client.Trader.Member).Find(Function(X) X.ClientType = "I" And X.Trade.ContractId = Num(R, O) And
+        Dim S As TradeSide = QueryHandlers.MemberSides(R.Client.Trader.Member).Find(Function(X) X.ClientType = "I" And X.Trade.ContractId = Num(R, O) And
                                                                           X.TradeNo = Num(R, O + 4) And X.Side = Letter(R, O + 40))
         Dim Reject As Boolean = (R.Id = 1251)
         If S Is Nothing Then
@@ -569,14 +531,14 @@ Public Class BackOfficeHandlers
         Dim M As New ClientCodeModification With {.Member = R.Client.Trader.Member, .Trader = R.Client.Trader.Code, .Time = Date.Now, .Status = "P",
             .ContractId = Num(R, 70), .TradeId = GetText(R.Msg, 74, 25), .Side = Letter(R, 99),
             .OldClient = GetText(R.Msg, 100, 25), .NewClient = GetText(R.Msg, 125, 25)}
-        Dim S As TradeSide = Sides().Find(Function(X) X.Trade.Id = M.TradeId And X.Side = M.Side And X.Trader = M.Trader And X.Trade.ContractId = M.ContractId)
+        Dim S As TradeSide = QueryHandlers.Sides().Find(Function(X) X.Trade.Id = M.TradeId And X.Side = M.Side And X.Trader = M.Trader And X.Trade.ContractId = M.ContractId)
         If S Is Nothing Then
             R.Answer(27, "Trade not found")
         ElseIf M.NewClient = "" Then
             R.Answer(24, "Client Code cannot be empty")
         ElseIf M.NewClient = M.OldClient Then
             R.Answer(26, "New Client Code must differ from the Client Code")
-        ElseIf M.OldClient <> S.Client Then
+        ElseIf M.OldClient <> S.ClientCode Then
             R.Answer(28, "Client Code does not match the trade")
         ElseIf BO().Modifications.Exists(Function(X) X.TradeId = M.TradeId And X.Side = M.Side) Then
             R.Answer(14, "Already submitted for this trade")
@@ -617,8 +579,8 @@ Public Class BackOfficeHandlers
         If R.NotLoggedOn Then Exit Sub
         Dim Member As String = R.Client.Trader.Member
         Dim Fees As XElement = Data.Xml.Element("Fees")
-        Dim Rows = MemberSides(Member).GroupBy(Function(S) New With {Key S.Client, Key S.ClientType, Key S.Trade.ContractId, Key Data.Trader(S.Trader).GroupId}).
-            Select(Function(G) New With {G.Key.Client, G.Key.ClientType, G.Key.ContractId, G.Key.GroupId,
+        Dim Rows = QueryHandlers.MemberSides(Member).GroupBy(Function(S) New With {Key S.ClientCode, Key S.ClientType, Key S.Trade.ContractId, Key Data.Trader(S.Trader).GroupId}).
+            Select(Function(G) New With {.Client = G.Key.ClientCode, G.Key.ClientType, G.Key.ContractId, G.Key.GroupId,
                 .Conf = G.Where(Function(S) InstStatus(S) = "C").Sum(Function(S) S.Trade.Qty),
                 .Qty = G.Sum(Function(S) S.Trade.Qty),
                 .Closed = Math.Min(G.Where(Function(S) S.Side = "B").Sum(Function(S) S.Trade.Qty), G.Where(Function(S) S.Side = "S").Sum(Function(S) S.Trade.Qty)),
@@ -672,9 +634,9 @@ Public Class BackOfficeHandlers
     Public Shared Sub OptionPositions(ByVal R As Request)
         If R.NotLoggedOn Then Exit Sub
         Dim Sign As Integer = If(R.Id = 1473, 1, -1)
-        Dim Rows = MemberSides(R.Client.Trader.Member).Where(Function(S) Data.Contract(S.Trade.ContractId).Product.Type = "CO").
-            GroupBy(Function(S) New With {Key S.Client, Key S.ClientType, Key S.Trade.ContractId, Key Data.Trader(S.Trader).GroupId}).
-            Select(Function(G) New With {G.Key.Client, G.Key.ClientType, G.Key.ContractId, G.Key.GroupId,
+        Dim Rows = QueryHandlers.MemberSides(R.Client.Trader.Member).Where(Function(S) Data.Contract(S.Trade.ContractId).Product.Type = "CO").
+            GroupBy(Function(S) New With {Key S.ClientCode, Key S.ClientType, Key S.Trade.ContractId, Key Data.Trader(S.Trader).GroupId}).
+            Select(Function(G) New With {.Client = G.Key.ClientCode, G.Key.ClientType, G.Key.ContractId, G.Key.GroupId,
                 .Net = Sign * G.Sum(Function(S) If(S.Side = "B", S.Trade.Qty, -S.Trade.Qty))}).Where(Function(X) X.Net > 0).ToList
         R.AnswerRows(Rows, frmOptionExercise.FldReply.PacketRepCount, frmOptionExercise.FldReplyDet.TotSize,
                      Sub(P, Slot, X)

@@ -2,36 +2,37 @@
 ' trades and data the server holds, each in the packets, rows per packet and offsets its window
 ' reads (the window's FldReply / FldReplyDet enums and FillGridData).
 
+''' <summary>
+''' One side of a trade: the trader, the side, the order it filled and that order's client (OWN
+''' when the server holds no order for it).
+''' </summary>
+Public Class TradeSide
+    Public Trade As ExTrade
+    Public Side, Trader, ClientCode, ClientType, OrderId As String
+    Public OrderTime As Date
+
+    Public Function Value(ByVal C As ExContract) As Long
+        Return CLng(Trade.Qty) * Trade.Price * C.Product.Multiplier
+    End Function
+
+    ''' <summary>The trade's number, as the replies that carry ids as numbers give it.</summary>
+    Public ReadOnly Property TradeNo As Integer
+        Get
+            Return QueryHandlers.Num(Trade.Id)
+        End Get
+    End Property
+End Class
+
 Public Class QueryHandlers
 
-    ''' <summary>
-    ''' One side of a trade as its trader's member sees it: the trader, the side, the order it
-    ''' filled and that order's client (OWN when the server holds no order for it).
-    ''' </summary>
-    Public Class TradeSide
-        Public Trade As ExTrade
-        Public Side, Trader, ClientCode, ClientType, OrderId As String
-        Public OrderTime As Date
-
-        Public Function Value(ByVal C As ExContract) As Long
-            Return CLng(Trade.Qty) * Trade.Price * C.Product.Multiplier
-        End Function
-    End Class
-
-    ''' <summary>
-    ''' The sides of the day's trades made by traders of the requesting trader's member, in the
-    ''' delivery contracts or in the others.
-    ''' </summary>
-    Public Shared Function MemberSides(ByVal R As Request, Optional ByVal Delivery As Boolean = False) As List(Of TradeSide)
+    ''' <summary>Both sides of every trade of the day.</summary>
+    Public Shared Function Sides() As List(Of TradeSide)
         Dim Rows As New List(Of TradeSide)
-        For Each T As ExTrade In Data.Trades.Where(Function(X) Data.Contract(X.ContractId).Delivery = Delivery)
+        For Each T As ExTrade In Data.Trades
             For Each S As String In {"B", "S"}
-                Dim Code As String = If(S = "B", T.Buyer, T.Seller)
-                Dim Tr As ExTrader = Data.Trader(Code)
-                If Tr Is Nothing OrElse Tr.Member <> R.Client.Trader.Member Then Continue For
                 Dim OrdId As String = If(S = "B", T.BuyOrder, T.SellOrder)
                 Dim Ord As ExOrder = Data.Orders.Find(Function(O) O.Id = OrdId)
-                Rows.Add(New TradeSide With {.Trade = T, .Side = S, .Trader = Code, .OrderId = If(OrdId, ""),
+                Rows.Add(New TradeSide With {.Trade = T, .Side = S, .Trader = If(S = "B", T.Buyer, T.Seller), .OrderId = If(OrdId, ""),
                          .ClientCode = If(Ord Is Nothing, "OWN", Ord.ClientCode), .ClientType = If(Ord Is Nothing, "O", Ord.ClientType),
                          .OrderTime = If(Ord Is Nothing, T.Time, Ord.Time)})
             Next
@@ -39,10 +40,23 @@ Public Class QueryHandlers
         Return Rows
     End Function
 
+    ''' <summary>The sides traded by the traders of a member.</summary>
+    Public Shared Function MemberSides(ByVal Member As String) As List(Of TradeSide)
+        Return Sides().FindAll(Function(S) Data.Trader(S.Trader) IsNot Nothing AndAlso Data.Trader(S.Trader).Member = Member)
+    End Function
+
+    ''' <summary>
+    ''' The sides of the day's trades made by traders of the requesting trader's member, in the
+    ''' delivery contracts or in the others.
+    ''' </summary>
+    Public Shared Function MemberSides(ByVal R As Request, Optional ByVal Delivery As Boolean = False) As List(Of TradeSide)
+        Return MemberSides(R.Client.Trader.Member).FindAll(Function(S) Data.Contract(S.Trade.ContractId).Delivery = Delivery)
+    End Function
+
     ''' <summary>
     ''' The number in an id such as TRD000012, for the replies that carry ids as numbers.
     ''' </summary>
-    Private Shared Function Num(ByVal Id As String) As Integer
+    Friend Shared Function Num(ByVal Id As String) As Integer
         Dim Digits As String = New String(If(Id, "").Where(Function(Ch) Char.IsDigit(Ch)).ToArray)
         Return If(Digits = "", 0, CInt(Right(Digits, 9)))
     End Function

@@ -20,39 +20,19 @@ Public Class BackOfficeTests
     End Function
 
     ''' <summary>
-    ''' The stand-in's day gains a trade of TM01's order for a client, filled by TM02's own order.
-    ''' </summary>
-    Private Shared Sub AddTrade(ByVal Contract As Integer, ByVal Side As String, ByVal Qty As Integer, ByVal Price As Integer,
-                                ByVal Client As String, ByVal ClientType As String)
-        Dim D As ExchangeServer.ExchangeData = ExchangeServer.TradingServer.Data
-        SyncLock D
-            Dim N As String = Format(D.Trades.Count + 1, "000000")
-            For Each S As String In {"B", "S"}
-                Dim Mine As Boolean = (S = Side)
-                D.Orders.Add(New ExchangeServer.ExOrder With {.Id = If(Mine, "ORD9", "ORD8") & N, .Trader = If(Mine, "TM01", "TM02"), .ContractId = Contract,
-                             .Side = S, .OrgQty = Qty, .Price = Price, .OrderType = "L", .Duration = "DAY", .ClientCode = If(Mine, Client, "OWN"),
-                             .ClientType = If(Mine, ClientType, "O"), .Status = "T", .Time = Now})
-            Next
-            D.Trades.Add(New ExchangeServer.ExTrade With {.Id = "TRD" & N, .ContractId = Contract, .Qty = Qty, .Price = Price, .Time = Now,
-                         .Buyer = If(Side = "B", "TM01", "TM02"), .Seller = If(Side = "S", "TM01", "TM02"),
-                         .BuyOrder = If(Side = "B", "ORD9", "ORD8") & N, .SellOrder = If(Side = "S", "ORD9", "ORD8") & N})
-        End SyncLock
-    End Sub
-
-    ''' <summary>
-    ''' Logs on afresh; TM01 then trades for its clients (TRD000005 to 7): C001 (normal) buys 2 gold,
+    ''' Logs on afresh; TM01 then trades for its clients (TRD95 to 97): C001 (normal) buys 2 gold,
     ''' INST01 sells 1 gold and INST02 1 silver (institutional).
     ''' </summary>
     Private Shared Function LogOnWithClientTrades() As Start
         Dim Main As Start = LogOnAfresh()
-        AddTrade(1001, "B", 2, 6001000, "C001", "N")
-        AddTrade(1001, "S", 1, 6000000, "INST01", "I")
-        AddTrade(1003, "S", 1, 7205000, "INST02", "I")
+        QueryTests.AddTrade(1001, 2, 6001000, "TM01", "C001", "TM02", "OWN")
+        QueryTests.AddTrade(1001, 1, 6000000, "TM02", "OWN", "TM01", "INST01", "I")
+        QueryTests.AddTrade(1003, 1, 7205000, "TM02", "OWN", "TM01", "INST02", "I")
         Return Main
     End Function
 
     ''' <summary>The window the menu item opened, once its status line shows the answer.</summary>
-    Private Shared Function Opened(Of T As Form)(ByVal Item As ToolStripMenuItem) As T
+    Friend Shared Function Opened(Of T As Form)(ByVal Item As ToolStripMenuItem) As T
         Item.PerformClick()
         Dim F As T = Nothing
         Assert.True(Exchange.WaitFor(Function()
@@ -68,7 +48,7 @@ Public Class BackOfficeTests
         Return Status.Text <> "" AndAlso Not Status.Text.Contains("Waiting")
     End Function
 
-    Private Shared Function StatusLine(ByVal F As Form) As Label
+    Friend Shared Function StatusLine(ByVal F As Form) As Label
         Return F.Controls.Find("lblReplyText", True).OfType(Of Label).First
     End Function
 
@@ -257,7 +237,7 @@ Public Class BackOfficeTests
     Public Sub AssignedOptionsListTheShortOptionPositions()
         ' TM02 (group 2) wrote them; TM01 then sells 1 more for its client C001, bought by TM02.
         Dim Main As Start = LogOnAfresh()
-        AddTrade(3001, "S", 1, 86000, "C001", "N")
+        QueryTests.AddTrade(3001, 1, 86000, "TM02", "OWN", "TM01", "C001")
         Dim F As frmAssignedOptions = Opened(Of frmAssignedOptions)(Main.AssOptToolStripMenuItem)
         Assert.Equal({"Group01 C001 Call 1", "Group02 OWN Call 2"}, OptionRows(F.MainGrid).OrderBy(Function(R) R).ToArray)
         Close(F)
@@ -319,19 +299,19 @@ Public Class BackOfficeTests
     <Fact>
     Public Sub ErrorRectificationPrepareWritesTheNewClientToTheBatch()
         Dim F As frmErrTradeBook = Opened(Of frmErrTradeBook)(LogOnWithoutBatches().PrepareToolStripMenuItem)
-        ' The trades of TM01's group for normal clients: it bought 2 gold for C001 (TRD000005).
+        ' The trades of TM01's group for normal clients: it bought 2 gold for C001 (TRD95).
         Assert.Equal({"C001"}, Column(F.MainGrid, frmErrTradeBook.cMainGrid.Client))
         F.MainGrid.Sheets(0).SetActiveCell(0, frmErrTradeBook.cMainGrid.NewClient)
         TypeIn(F.MainGrid, "C009")
         Assert.Equal("Err. Rect. Submitted to Batch Successfully !", NextAnswer(F, Sub() F.btnSubmit.PerformClick()))
-        Assert.Equal("1001|2|60010|C009|C001|5|ORD9000005|B", IO.File.ReadAllText(BatchFile("Daily")).Trim)
+        Assert.Equal("1001|2|60010|C009|C001|95|T5B|B", IO.File.ReadAllText(BatchFile("Daily")).Trim)
         Close(F)
     End Sub
 
     <Fact>
     Public Sub ErrorRectificationSubmitSendsTheDaysBatch()
         Dim Main As Start = LogOnWithoutBatches()
-        IO.File.WriteAllText(BatchFile("Daily"), "1001|2|60010|C009|C001|5|ORD9000005|B" & vbCrLf)
+        IO.File.WriteAllText(BatchFile("Daily"), "1001|2|60010|C009|C001|95|T5B|B" & vbCrLf)
         Dim Submit = Function()
                          Main.SubmitToolStripMenuItem.PerformClick()
                          Dim F As frmErrDailySubmit = Application.OpenForms.OfType(Of frmErrDailySubmit).First
@@ -342,7 +322,7 @@ Public Class BackOfficeTests
         Assert.Equal("Error Rectification ER000001 Accepted", Submit())
         Assert.Equal("", IO.File.ReadAllText(BatchFile("Daily")))
         ' Sent again, the same trade side is refused and stays in the batch.
-        IO.File.WriteAllText(BatchFile("Daily"), "1001|2|60010|C008|C001|5|ORD9000005|B" & vbCrLf)
+        IO.File.WriteAllText(BatchFile("Daily"), "1001|2|60010|C008|C001|95|T5B|B" & vbCrLf)
         Assert.Equal("Already submitted for this trade", Submit())
         Assert.StartsWith("1001|2|60010|C008|", IO.File.ReadAllText(BatchFile("Daily")))
     End Sub

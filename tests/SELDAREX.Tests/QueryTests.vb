@@ -9,10 +9,11 @@ Public Class QueryTests
 
     ''' <summary>
     ''' The stand-in's day gains a trade, the day's last: the buyer's order for its client filled
-    ''' by the seller's.
+    ''' by the seller's; a client other than OWN is of the type given.
     ''' </summary>
-    Private Shared Sub AddTrade(ByVal Contract As Integer, ByVal Qty As Integer, ByVal Price As Integer,
-                                ByVal Buyer As String, ByVal BuyClient As String, ByVal Seller As String, ByVal SellClient As String)
+    Friend Shared Sub AddTrade(ByVal Contract As Integer, ByVal Qty As Integer, ByVal Price As Integer,
+                               ByVal Buyer As String, ByVal BuyClient As String, ByVal Seller As String, ByVal SellClient As String,
+                               Optional ByVal ClientType As String = "N")
         Dim D As ExchangeData = TradingServer.Data
         SyncLock D
             Dim N As Integer = D.Trades.Count + 1
@@ -21,26 +22,12 @@ Public Class QueryTests
                 Dim Client As String = If(Side = "B", BuyClient, SellClient)
                 D.Orders.Add(New ExOrder With {.Id = "T" & N & Side, .Trader = If(Side = "B", Buyer, Seller), .ContractId = Contract, .Side = Side,
                              .OrgQty = Qty, .Price = Price, .OrderType = "L", .Duration = "DAY", .ClientCode = Client,
-                             .ClientType = If(Client = "OWN", "O", "N"), .Status = "T", .Time = Time})
+                             .ClientType = If(Client = "OWN", "O", ClientType), .Status = "T", .Time = Time})
             Next
             D.Trades.Add(New ExTrade With {.Id = "TRD9" & N, .ContractId = Contract, .Qty = Qty, .Price = Price, .Time = Time,
                          .Buyer = Buyer, .Seller = Seller, .BuyOrder = "T" & N & "B", .SellOrder = "T" & N & "S"})
         End SyncLock
     End Sub
-
-    Private Shared Function Status(ByVal F As Form) As String
-        Return F.Controls.Find("lblReplyText", True).Cast(Of Label).First.Text
-    End Function
-
-    ''' <summary>
-    ''' Clicks the menu item and waits for the window it opens to show the reply to its query.
-    ''' </summary>
-    Private Shared Function Open(Of T As Form)(ByVal Item As ToolStripMenuItem) As T
-        Item.PerformClick()
-        Dim F As T = Application.OpenForms.OfType(Of T)().First
-        Assert.True(Exchange.WaitFor(Function() Status(F) <> "" AndAlso Not Status(F).Contains("Waiting")), "reply")
-        Return F
-    End Function
 
     ''' <summary>The grid row whose cells in the columns given hold the texts given.</summary>
     Private Shared Function Row(ByVal F As Form, ByVal ParamArray ColText() As Object) As Integer
@@ -91,7 +78,7 @@ Public Class QueryTests
     <Fact>
     Public Sub MarketSummaryShowsTheDayOfEachContract()
         Exchange.Reset()
-        Dim F As frmQR_MarketSummary = Open(Of frmQR_MarketSummary)(Exchange.LogOn().MarketSummaryToolStripMenuItem)
+        Dim F As frmQR_MarketSummary = BackOfficeTests.Opened(Of frmQR_MarketSummary)(Exchange.LogOn().MarketSummaryToolStripMenuItem)
         Try
             ' The stand-in's day in gold: 2 at 60010.00 and 1 at 60000.00, multiplier 10.
             Dim R As Integer = Row(F, frmQR_MarketSummary.cMainGrid.SeriesCode, Init.SeriesArr(Utility.FindSeriesArrIndex(1001)).SeriesCode)
@@ -120,7 +107,7 @@ Public Class QueryTests
 
     <Fact>
     Public Sub IntegratedNetPositionMarksEachClientsTradesToTheMarket()
-        Dim F As frmMTM = Open(Of frmMTM)(ClientBuysGold().DailyMTMToolStripMenuItem)
+        Dim F As frmMTM = BackOfficeTests.Opened(Of frmMTM)(ClientBuysGold().DailyMTMToolStripMenuItem)
         Try
             Dim R As Integer = Row(F, frmMTM.cMainGrid.TraderCode, "TM01", frmMTM.cMainGrid.ClientCode, "CLI1")
             Assert.Equal({3D, 1800300D, 3D, -1800300D}, {frmMTM.cMainGrid.BuyQty, frmMTM.cMainGrid.BuyValue, frmMTM.cMainGrid.NetQty, frmMTM.cMainGrid.NetValue}.
@@ -133,7 +120,7 @@ Public Class QueryTests
 
     <Fact>
     Public Sub MarginUtilizationShowsEachClientsMarginAndMTM()
-        Dim F As frmClientwiseMargin_MTM = Open(Of frmClientwiseMargin_MTM)(ClientBuysGold().MarginUtilizationMTMToolStripMenuItem)
+        Dim F As frmClientwiseMargin_MTM = BackOfficeTests.Opened(Of frmClientwiseMargin_MTM)(ClientBuysGold().MarginUtilizationMTMToolStripMenuItem)
         Try
             ' Initial margin 5% of 3 x 60050.00 x 10.
             Dim R As Integer = Row(F, frmClientwiseMargin_MTM.cMainGrid.ClientCode, "CLI1")
@@ -146,7 +133,7 @@ Public Class QueryTests
 
     <Fact>
     Public Sub MarginReportFromAdminShowsEachClientsMTMAndInitialMargin()
-        Dim F As frmMarginCollRep = Open(Of frmMarginCollRep)(ClientBuysGold().MarginCollectingReportToolStripMenuItem)
+        Dim F As frmMarginCollRep = BackOfficeTests.Opened(Of frmMarginCollRep)(ClientBuysGold().MarginCollectingReportToolStripMenuItem)
         Try
             Dim R As Integer = Row(F, frmMarginCollRep.cMainGrid.ClientCode, "CLI1")
             Assert.Equal({1200D, -90075D}, {CDec(Cell(F, R, frmMarginCollRep.cMainGrid.MTMmargin)), CDec(Cell(F, R, frmMarginCollRep.cMainGrid.InitialMargin))})
@@ -158,7 +145,7 @@ Public Class QueryTests
     <Fact>
     Public Sub TMsPendingOrdersListsTheMembersOrders()
         Exchange.Reset()
-        Dim F As frmQR_MemberOrders = Open(Of frmQR_MemberOrders)(Exchange.LogOn().MembersOrdersToolStripMenuItem)
+        Dim F As frmQR_MemberOrders = BackOfficeTests.Opened(Of frmQR_MemberOrders)(Exchange.LogOn().MembersOrdersToolStripMenuItem)
         Try
             ' The stand-in's book holds seven futures orders of the member's two traders.
             Assert.Equal(7, Rows(F))
@@ -173,7 +160,7 @@ Public Class QueryTests
     <Fact>
     Public Sub TMsTradesListsBothSidesOfTheMembersTrades()
         Exchange.Reset()
-        Dim F As frmQR_TMTrades = Open(Of frmQR_TMTrades)(Exchange.LogOn().TMsTradesToolStripMenuItem)
+        Dim F As frmQR_TMTrades = BackOfficeTests.Opened(Of frmQR_TMTrades)(Exchange.LogOn().TMsTradesToolStripMenuItem)
         Try
             Assert.Equal(8, Rows(F))
             Dim R As Integer = Row(F, frmQR_TMTrades.cMainGrid.TradeId, "TRD000001", frmQR_TMTrades.cMainGrid.BuySale, "Sell")
@@ -190,9 +177,9 @@ Public Class QueryTests
         SyncLock TradingServer.Data
             TradingServer.Data.Trades.Clear()
         End SyncLock
-        Dim F As frmQR_TMTrades = Open(Of frmQR_TMTrades)(Exchange.LogOn().TMsTradesToolStripMenuItem)
+        Dim F As frmQR_TMTrades = BackOfficeTests.Opened(Of frmQR_TMTrades)(Exchange.LogOn().TMsTradesToolStripMenuItem)
         Try
-            Assert.Equal("Get TM's Trades Query Processed!", Status(F))
+            Assert.Equal("Get TM's Trades Query Processed!", BackOfficeTests.StatusLine(F).Text)
             Assert.Equal(0, Rows(F))
         Finally
             F.Close()
@@ -202,7 +189,7 @@ Public Class QueryTests
     <Fact>
     Public Sub MembersTradesListsTheTradesWithTheirTraders()
         Exchange.Reset()
-        Dim F As frmQR_MemberTrades = Open(Of frmQR_MemberTrades)(Exchange.LogOn().MembersTradesToolStripMenuItem)
+        Dim F As frmQR_MemberTrades = BackOfficeTests.Opened(Of frmQR_MemberTrades)(Exchange.LogOn().MembersTradesToolStripMenuItem)
         Try
             Assert.Equal(8, Rows(F))
             Dim R As Integer = Row(F, frmQR_MemberTrades.cMainGrid.TradeId, "1", frmQR_MemberTrades.cMainGrid.BuySell, "Buy")
@@ -216,7 +203,7 @@ Public Class QueryTests
     <Fact>
     Public Sub GroupTradesListOnlyTheTradesOfTheTradersGroup()
         Exchange.Reset()
-        Dim F As frmQR_GroupTrades = Open(Of frmQR_GroupTrades)(Exchange.LogOn().GroupToolStripMenuItem)
+        Dim F As frmQR_GroupTrades = BackOfficeTests.Opened(Of frmQR_GroupTrades)(Exchange.LogOn().GroupToolStripMenuItem)
         Try
             ' TM01 is alone in group 1: its side of each of the four trades.
             Assert.Equal(4, Rows(F))
@@ -229,9 +216,9 @@ Public Class QueryTests
     <Fact>
     Public Sub ProductContractAndInstitutionMastersListTheDownloadedMasters()
         Dim Main As Start = Exchange.LogOn()
-        Dim Product As frmQR_ProductMaster = Open(Of frmQR_ProductMaster)(Main.ProductMasterToolStripMenuItem)
-        Dim Contract As frmQR_SeriesMaster = Open(Of frmQR_SeriesMaster)(Main.SeriesMasterToolStripMenuItem)
-        Dim Inst As frmQR_InstMaster = Open(Of frmQR_InstMaster)(Main.InstMasterToolStripMenuItem)
+        Dim Product As frmQR_ProductMaster = BackOfficeTests.Opened(Of frmQR_ProductMaster)(Main.ProductMasterToolStripMenuItem)
+        Dim Contract As frmQR_SeriesMaster = BackOfficeTests.Opened(Of frmQR_SeriesMaster)(Main.SeriesMasterToolStripMenuItem)
+        Dim Inst As frmQR_InstMaster = BackOfficeTests.Opened(Of frmQR_InstMaster)(Main.InstMasterToolStripMenuItem)
         Try
             Assert.Equal(TradingServer.Data.Products.Count, Rows(Product))
             Assert.Equal(TradingServer.Data.Contracts.FindAll(Function(C) Not C.Delivery).Count, Rows(Contract))
@@ -244,7 +231,7 @@ Public Class QueryTests
     <Fact>
     Public Sub PendingSessionTimingListsTheSessionsStillToEnd()
         Exchange.Reset()
-        Dim F As frmQR_PendingSession = Open(Of frmQR_PendingSession)(Exchange.LogOn().PendingSessionToolStripMenuItem)
+        Dim F As frmQR_PendingSession = BackOfficeTests.Opened(Of frmQR_PendingSession)(Exchange.LogOn().PendingSessionToolStripMenuItem)
         Try
             Assert.Equal(TradingServer.Data.Sessions.FindAll(Function(S) S.EndTime > Now.TimeOfDay).Count, Rows(F))
             ' End of day runs to midnight: no end time.
@@ -257,7 +244,7 @@ Public Class QueryTests
     <Fact>
     Public Sub ExchangeCalendarListsTheHolidays()
         Exchange.Reset()
-        Dim F As frmQR_ExchCalendar = Open(Of frmQR_ExchCalendar)(Exchange.LogOn().ExchangeCalendarToolStripMenuItem)
+        Dim F As frmQR_ExchCalendar = BackOfficeTests.Opened(Of frmQR_ExchCalendar)(Exchange.LogOn().ExchangeCalendarToolStripMenuItem)
         Try
             Assert.Equal(3, Rows(F))
             Dim R As Integer = Row(F, frmQR_ExchCalendar.cMainGrid.Occation, "Christmas")
@@ -367,7 +354,7 @@ Public Class QueryTests
     <Fact>
     Public Sub ExportWritesTheRowsShownToExcelAndXml()
         Exchange.Reset()
-        Dim F As frmQR_MarketSummary = Open(Of frmQR_MarketSummary)(Exchange.LogOn().MarketSummaryToolStripMenuItem)
+        Dim F As frmQR_MarketSummary = BackOfficeTests.Opened(Of frmQR_MarketSummary)(Exchange.LogOn().MarketSummaryToolStripMenuItem)
         Dim Dir As String = IO.Path.GetTempPath
         Try
             Dim Code As String = Init.SeriesArr(Utility.FindSeriesArrIndex(1001)).SeriesCode
@@ -393,7 +380,7 @@ Public Class QueryTests
     <Fact>
     Public Sub PrintShowsAPreviewOfTheGridsPages()
         Exchange.Reset()
-        Dim F As frmQR_MemberTrades = Open(Of frmQR_MemberTrades)(Exchange.LogOn().MembersTradesToolStripMenuItem)
+        Dim F As frmQR_MemberTrades = BackOfficeTests.Opened(Of frmQR_MemberTrades)(Exchange.LogOn().MembersTradesToolStripMenuItem)
         Dim Pages As Integer = 0
         Try
             F.BtnPrint.PerformClick()
