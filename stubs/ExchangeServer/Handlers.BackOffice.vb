@@ -627,7 +627,8 @@ Public Class BackOfficeHandlers
 
     ''' <summary>
     ''' The member's open positions by client in option contracts (product type CO), long ones to
-    ''' exercise (1473) or short ones assigned (1475), in 36-byte records twelve to a packet.
+    ''' exercise (1473) or short ones assigned (1475), in 36-byte records twelve to a packet; the
+    ''' quantity exercised or assigned (+12) stays 0, as no window sends an exercise.
     ''' </summary>
     <Answers(1473, 1573)>
     <Answers(1475, 1575)>
