@@ -15,6 +15,14 @@ Public Module Broadcast
     Private Group As IPAddress
     Private Interfaces As New List(Of IPAddress) From {IPAddress.Loopback}
     Private TickerNext As Integer
+    Private LastSent As New Dictionary(Of Integer, Byte())
+    ''' <summary>
+    ''' The messages of a round, sent one every TakenEvery milliseconds: the workstation takes one
+    ''' broadcast each 500 ms tick of Start.BCastFetchTimer, whichever port it came on, so a faster
+    ''' pace would only grow its queue; the margin covers a late tick.
+    ''' </summary>
+    Private Round As New List(Of KeyValuePair(Of Integer, Byte()))
+    Private Const TakenEvery As Integer = 600
 
     Public Sub Start()
         Sock = New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
@@ -27,16 +35,27 @@ Public Module Broadcast
         Console.WriteLine("Broadcast to {0}, ports {1} {2} {3}, every {4} s, on {5}", Group, Data.MarketPicturePort, Data.SpotPort, Data.TickPort, Data.BroadcastSeconds, String.Join(" ", Interfaces))
         Dim T As New Threading.Thread(Sub()
                                          Do
+                                             Dim Started As Date = Date.Now
                                              SyncLock Data
                                                  Cycle()
                                              End SyncLock
-                                             Threading.Thread.Sleep(Data.BroadcastSeconds * 1000)
+                                             For Each M As KeyValuePair(Of Integer, Byte()) In Round
+                                                 SendNow(M.Key, M.Value)
+                                                 Threading.Thread.Sleep(TakenEvery)
+                                             Next
+                                             Round.Clear()
+                                             Threading.Thread.Sleep(CInt(Math.Max(0, Data.BroadcastSeconds * 1000 - (Date.Now - Started).TotalMilliseconds)))
                                          Loop
                                      End Sub) With {.IsBackground = True}
         T.Start()
     End Sub
 
+    ''' <summary>Puts a message in the round, sent after the ones ahead of it.</summary>
     Private Sub Send(ByVal Port As Integer, ByVal Msg() As Byte)
+        Round.Add(New KeyValuePair(Of Integer, Byte())(Port, Msg))
+    End Sub
+
+    Private Sub SendNow(ByVal Port As Integer, ByVal Msg() As Byte)
         For Each A As IPAddress In Interfaces
             Sock.SetSocketOption(SocketOptionLevel.IP, SocketOptionName.MulticastInterface, A.GetAddressBytes)
             Sock.SendTo(Msg, New IPEndPoint(Group, Port))
@@ -44,9 +63,10 @@ Public Module Broadcast
     End Sub
 
     ''' <summary>
-    ''' One round: the server's time (1708), the session (1705), every contract's market picture
-    ''' (1707), the spot prices (1718) and, on the ticker, the last trade of the next contract that
-    ''' has one (1709).
+    ''' One round: the server's time (1708); the session (1705) and each contract's market picture
+    ''' (1707) when they changed since they were last sent (what the workstation shows at logon
+    ''' comes from the downloads); the spot prices (1718); the asset values (1716); and, on the
+    ''' ticker, the last trade of the next contract that has one (1709).
     ''' </summary>
     Private Sub Cycle()
         Dim TimeMsg(15) As Byte
@@ -58,18 +78,29 @@ Public Module Broadcast
         PutNumLE(SessionMsg, 0, 1705)
         PutNumLE(SessionMsg, 8, Data.CurrentSession)
         PutText(SessionMsg, 12, "A", 1)
-        Send(Data.MarketPicturePort, SessionMsg)
+        SendChanged(Data.MarketPicturePort, 0, SessionMsg)
 
         For Each C As ExContract In Data.Contracts
-            Send(Data.MarketPicturePort, Picture(C))
+            SendChanged(Data.MarketPicturePort, C.Id, Picture(C))
         Next
         Send(Data.SpotPort, SpotPrices())
+        Send(Data.MarketPicturePort, AssetValues())
 
         Dim Traded = Data.Contracts.FindAll(Function(C) Data.Trades.Exists(Function(T) T.ContractId = C.Id))
         If Traded.Count > 0 Then
             TickerNext = (TickerNext + 1) Mod Traded.Count
             Tick(Data.Trades.FindLast(Function(T) T.ContractId = Traded(TickerNext).Id))
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Sends the message of a contract (the session under 0) unless it is the one last sent.
+    ''' </summary>
+    Private Sub SendChanged(ByVal Port As Integer, ByVal Key As Integer, ByVal Msg() As Byte)
+        Dim Last() As Byte = Nothing
+        If LastSent.TryGetValue(Key, Last) AndAlso Last.SequenceEqual(Msg) Then Exit Sub
+        LastSent(Key) = Msg
+        Send(Port, Msg)
     End Sub
 
     ''' <summary>
@@ -143,6 +174,22 @@ Public Module Broadcast
             End With
             Offset += 44
             If (i + 1) Mod 10 = 0 Then Offset += 20
+        Next
+        Return Msg
+    End Function
+
+    ''' <summary>
+    ''' The assets' values (1716), as Utility.UpdateAssetViewArr reads them: the count at 8, then
+    ''' 16-byte records from 12, the asset id, its spot price and its code.
+    ''' </summary>
+    Public Function AssetValues() As Byte()
+        Dim Msg(12 + Data.Assets.Count * 16 - 1) As Byte
+        PutNumLE(Msg, 0, 1716)
+        PutNumLE(Msg, 8, Data.Assets.Count)
+        For i As Integer = 0 To Data.Assets.Count - 1
+            PutNumLE(Msg, 12 + i * 16, Data.Assets(i).Id)
+            PutNumLE(Msg, 16 + i * 16, Data.Assets(i).SpotPrice)
+            PutText(Msg, 20 + i * 16, Data.Assets(i).Code, 8)
         Next
         Return Msg
     End Function
