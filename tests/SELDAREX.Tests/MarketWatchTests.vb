@@ -135,7 +135,7 @@ Public Class MarketWatchTests
         Dim Sheet As SheetView = OpenMarketWatch(Main).MainGrid.Sheets(0)
         Dim Gold As Integer = Row(Sheet, Col("ContractCode"), "GOLDMJAN27")
 
-        Assert.Equal(7, Sheet.RowCount)
+        Assert.Equal(8, Sheet.RowCount)
         Assert.Equal("GOLDM", Sheet.Cells(Gold, Col("ProductCode")).Text)
         Trade(1001, 6050000)
         Assert.True(Exchange.WaitFor(Function() Sheet.Cells(Gold, Col("LastTrdPrice")).Text = "60500.0000"), "last price from the broadcast")
