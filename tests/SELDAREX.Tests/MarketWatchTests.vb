@@ -374,7 +374,7 @@ Public Class MarketWatchTests
         Dim View As frmMarginView = Shown(Of frmMarginView)()
         Dim Sheet As SheetView = View.MainGrid.Sheets(0)
 
-        Assert.True(Exchange.WaitFor(Function() Sheet.RowCount = 6), View.lblReplyText.Text)
+        Assert.True(Exchange.WaitFor(Function() Sheet.RowCount = 7), View.lblReplyText.Text)
         Dim Silver As Integer = Row(Sheet, frmMarginView.cMainGrid.Series, "SILVERMJAN27")
         Assert.Equal("72050", Sheet.Cells(Silver, frmMarginView.cMainGrid.Price).Text)
         Assert.Equal("6", Sheet.Cells(Silver, frmMarginView.cMainGrid.AppliedIM).Text)
