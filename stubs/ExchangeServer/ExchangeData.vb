@@ -152,7 +152,7 @@ Public Class ExchangeData
         Next
         For Each E In X.Elements("Order")
             D.Orders.Add(New ExOrder With {.Id = E.@Id, .Trader = E.@Trader, .ContractId = CInt(E.@Contract), .Side = E.@Side,
-                .OrgQty = CInt(E.@Qty), .PendQty = CInt(E.@Qty), .Price = CInt(E.@Price), .OrderType = "L", .Duration = "DAY",
+                .OrgQty = CInt(E.@Qty), .PendQty = CInt(E.@Qty), .Price = CInt(E.@Price), .OrderType = "L", .Duration = "GFD",
                 .ClientCode = "OWN", .ClientType = "O", .Status = "P", .Time = Today + TimeSpan.Parse(E.@Time)})
         Next
         For Each E In X.Elements("Trade")
@@ -199,10 +199,11 @@ Public Class ExchangeData
     End Function
 
     ''' <summary>
-    ''' The contract's resting orders on one side, best price first, then oldest first.
+    ''' The contract's resting orders on one side, best price first, then oldest first; a stop-loss
+    ''' order (N) rests out of the book until it is triggered.
     ''' </summary>
     Public Function Book(ByVal ContractId As Integer, ByVal Side As String) As List(Of ExOrder)
-        Dim Resting = Orders.Where(Function(O) O.ContractId = ContractId And O.Side = Side And O.Status = "P" And O.PendQty > 0)
+        Dim Resting = Orders.Where(Function(O) O.ContractId = ContractId And O.Side = Side And O.Status = "P" And O.PendQty > 0 And O.OrderType <> "N")
         If Side = "B" Then Return Resting.OrderByDescending(Function(O) O.Price).ThenBy(Function(O) O.Time).ToList
         Return Resting.OrderBy(Function(O) O.Price).ThenBy(Function(O) O.Time).ToList
     End Function
