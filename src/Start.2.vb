@@ -136,7 +136,7 @@ Partial Public Class Start
         CultureUK.NumberFormat.NumberGroupSeparator = ","
         CultureUK.NumberFormat.NumberGroupSizes = New Integer() {3, 2}
         ' This applies to the UI thread, so it must be set before any form formats numbers.
-        Application.CurrentCulture = CultureUK
+        Threading.Thread.CurrentThread.CurrentCulture = CultureUK
 
         ' Byte(1) allocates two bytes, indexes 0 and 1.
         SocketRcvArr = New Byte(1) {}

@@ -22,6 +22,9 @@ Friend Module Exchange
         ExchangeServer.TradingServer.Data = ExchangeServer.ExchangeData.Load(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ExchangeData.xml"))
     End Sub
 
+    ''' <summary>The culture Start_Load gives the program's thread; xunit starts each test without it.</summary>
+    Private ProgramCulture As Globalization.CultureInfo
+
     ''' <summary>The main window, shown (Start_Load: settings, local store, port allocation).</summary>
     Public Function MainWindow() As Start
         StartServer()
@@ -29,7 +32,9 @@ Friend Module Exchange
         If Not Main.Visible Then
             Main.Show()
             Assert.True(WaitFor(Function() Main.PortAllocationFlag), "port allocation")
+            ProgramCulture = Threading.Thread.CurrentThread.CurrentCulture
         End If
+        Threading.Thread.CurrentThread.CurrentCulture = ProgramCulture
         Return Main
     End Function
 
