@@ -39,16 +39,19 @@ Partial Public Class Start
             CmdCode = Utility.GetNumber(ReplyArr, 0, 4)
             ' The ranges are tested in order, so 1600–1800 must stay ahead of 1500–1999. If it
             ' moved below, those broadcasts would be sized at 700 instead of 512. For example,
-            ' 1604 gives 512 (then replaced below), 1501 gives 700, 2001 gives 300 and 1001 gives
-            ' 200.
+            ' 1604 gives 512 (then replaced below), 1501 and 4501 give 700, and the requests
+            ' (2001, 1001, 4001), all built by GetSendArr or GetSendArr_New, give ReqPacketSize.
             If ((CmdCode >= 1600 And CmdCode <= 1800) Or (CmdCode >= 1100 And CmdCode <= 1199) Or (CmdCode >= 1300 And CmdCode <= 1399)) Then 'For broadcast area by cashier
                 ReplyLen = 512
-            ElseIf ((CmdCode >= 1500 And CmdCode <= 1999) Or (CmdCode >= 2500 And CmdCode <= 2999) Or (CmdCode >= 3500 And CmdCode <= 3999)) Then 'For user response packets
+            ElseIf ((CmdCode >= 1500 And CmdCode <= 1999) Or (CmdCode >= 2500 And CmdCode <= 2999) Or (CmdCode >= 3500 And CmdCode <= 3999) Or (CmdCode >= 4500 And CmdCode <= 4999)) Then 'For user response packets
                 ReplyLen = 700
             ElseIf ((CmdCode >= 2001 And CmdCode <= 2003) Or (CmdCode >= 2030 And CmdCode <= 2032)) Then 'Limit Order
                 ReplyLen = 300
+            ElseIf CmdCode < 1000 Then
+                ' A message that starts with its own length, as compSpreadMon posts them.
+                ReplyLen = CmdCode + 4
             Else
-                ReplyLen = 200
+                ReplyLen = ReqPacketSize
             End If
 
             ' Any code of 1600 or above with 1604 at offset 4 uses RepPacketSize_New. This
