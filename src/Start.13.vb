@@ -218,10 +218,10 @@ ExitProc1:
                                 ' widened to Int64 before multiplying so the product cannot
                                 ' overflow Int32. For example, 10 at raw 123450 with multiplier 1
                                 ' adds 1,234,500.
-                                MWDCArr(iTemp).TotBuyVal += CLng(GetNumber(ByteArr, 32, 4)) * CLng(GetNumberBoth(ByteArr, 36, 4)) * Convert.ToInt64(MWDCArr(iTemp).Multiplier)
+                                MWDCArr(iTemp).TotBuyVal += CLng(GetNumber(ByteArr, 32, 4)) * CLng(BitConverter.ToInt32(ByteArr, 36)) * Convert.ToInt64(MWDCArr(iTemp).Multiplier)
                             Else
                                 MWDCArr(iTemp).TotSellQty += GetNumber(ByteArr, 32, 4)
-                                MWDCArr(iTemp).TotSellVal += CLng(GetNumber(ByteArr, 32, 4)) * CLng(GetNumberBoth(ByteArr, 36, 4)) * Convert.ToInt64(MWDCArr(iTemp).Multiplier)
+                                MWDCArr(iTemp).TotSellVal += CLng(GetNumber(ByteArr, 32, 4)) * CLng(BitConverter.ToInt32(ByteArr, 36)) * Convert.ToInt64(MWDCArr(iTemp).Multiplier)
                             End If
                         End If
                         If AlertBeepSound = True Then aBeep(900, 250)
@@ -248,10 +248,10 @@ ExitProc1:
                                 MWArr(iTemp).TotBuyQty += GetNumber(ByteArr, 32, 4)
                                 ' The same Int64 rule applies here: 10 at raw 123450 with
                                 ' multiplier 1 adds 1,234,500 to TotBuyVal.
-                                MWArr(iTemp).TotBuyVal += CLng(GetNumber(ByteArr, 32, 4)) * CLng(GetNumberBoth(ByteArr, 36, 4)) * Convert.ToInt64(MWArr(iTemp).Multiplier)
+                                MWArr(iTemp).TotBuyVal += CLng(GetNumber(ByteArr, 32, 4)) * CLng(BitConverter.ToInt32(ByteArr, 36)) * Convert.ToInt64(MWArr(iTemp).Multiplier)
                             Else
                                 MWArr(iTemp).TotSellQty += GetNumber(ByteArr, 32, 4)
-                                MWArr(iTemp).TotSellVal += CLng(GetNumber(ByteArr, 32, 4)) * CLng(GetNumberBoth(ByteArr, 36, 4)) * Convert.ToInt64(MWArr(iTemp).Multiplier)
+                                MWArr(iTemp).TotSellVal += CLng(GetNumber(ByteArr, 32, 4)) * CLng(BitConverter.ToInt32(ByteArr, 36)) * Convert.ToInt64(MWArr(iTemp).Multiplier)
                             End If
                         End If
 
