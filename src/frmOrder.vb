@@ -564,10 +564,12 @@ Partial Public Class frmOrder
             If Init.NIML_MsgBridge.DispatchMsg(SendArr, ReqId, ReqId + 500, Me, True, False) = SendArr.Length Then
                 lblReplyText.Text = "Add " & OrdDuration & " Order Request Sent!, Waiting for Reply ...."
                 ExitFlag = False
-                ' Ends when Tag becomes the reply, or when FormClosing sets ExitFlag.
+                ' Ends when Tag becomes the reply, or when FormClosing sets ExitFlag. No message is
+                ' handled after the reply, so the order is in the pending file before the UMS timer
+                ' takes the trade messages that follow it.
                 While ExitFlag = False
-                    ExitFlag = Me.Tag.GetType.IsArray
                     Application.DoEvents()
+                    ExitFlag = ExitFlag Or Me.Tag.GetType.IsArray
                 End While
                 UMSArr = TryCast(Me.Tag, Byte())
                 Me.Tag = Nothing
