@@ -434,9 +434,10 @@ Public Class frmOrdGenerator
         OrdIdx = 0
         NoOrders = ipNoOrd.Value
 
-        ' The interval is in milliseconds. Elapsed is raised on a thread-pool thread because no
-        ' SynchronizingObject is set.
+        ' The interval is in milliseconds. Elapsed is raised on this window's thread, as the
+        ' orders are read from its grid and their replies written back to it.
         Order_Push_Timer = New System.Timers.Timer(ipOrdInt.Value)
+        Order_Push_Timer.SynchronizingObject = Me
         Order_Push_Timer.Stop()
         AddHandler Order_Push_Timer.Elapsed, AddressOf Order_Push_Timer_Tick
         Order_Push_Timer.Start()
