@@ -1,0 +1,240 @@
+Imports SELDAREX
+Imports System.Text.RegularExpressions
+
+Public Class OrderTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' Each test starts from the stand-in's data file with TM01 logged on afresh, so the
+    ''' workstation's books are downloaded from it; the data is loaded again at the end.
+    ''' </summary>
+    Public Sub New()
+        Exchange.Reset()
+        If Init.LogOnStatus = Init.eLogOnStatus.LOGGED_ON Then Exchange.LogOff()
+        Exchange.LogOn()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Exchange.Reset()
+    End Sub
+
+    ''' <summary>
+    ''' Places an order of the contract the order window offers first (crude oil of the next month,
+    ''' close 6500.00, 6 percent price range, one resting sell of TM02 at 6510.00) through Place
+    ''' Buy (or Sell) Orders and returns the window's status line once the reply is in.
+    ''' </summary>
+    Private Function PlaceOrder(ByVal Buy As Boolean, ByVal Qty As Integer, ByVal Price As Decimal, Optional ByVal ToBatch As Boolean = False) As String
+        Dim Main As Start = Exchange.MainWindow()
+        If Buy Then Main.PlaceBuyOrdersToolStripMenuItem.PerformClick() Else Main.PlaceSellOrdersToolStripMenuItem.PerformClick()
+        Dim Frm As frmOrder = Global.SELDAREX.My.MyProject.Forms.frmOrder
+        Assert.True(Exchange.WaitFor(Function() Frm.ConfFlag), "order window ready")
+        Frm.cmbClientType.SelectedItem = "O"
+        Frm.chkSubmit2Batch.Checked = ToBatch
+        Frm.ipOrdQty.Value = Qty
+        Frm.ipOrdPrice.Value = Price
+        Frm.btnLimit.PerformClick()
+        Dim Reply As String = Frm.lblReplyText.Text
+        Frm.Close()
+        Return Reply
+    End Function
+
+    ''' <summary>
+    ''' The cells of one column of a book window's grid, row by row.
+    ''' </summary>
+    Private Function Column(ByVal Grid As FarPoint.Win.Spread.FpSpread, ByVal Col As Integer) As List(Of String)
+        Dim Cells As New List(Of String)
+        For i As Integer = 0 To Grid.Sheets(0).RowCount - 1
+            Cells.Add(Grid.Sheets(0).Cells(i, Col).Text)
+        Next
+        Return Cells
+    End Function
+
+    ''' <summary>
+    ''' Answers the next message box the program shows (MsgBox) with Yes.
+    ''' </summary>
+    Private Sub AnswerMessageBox()
+        Dim Poll As New Timer With {.Interval = 50}
+        AddHandler Poll.Tick, Sub()
+                                  Dim Box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(F) F.Visible AndAlso F.GetType.Name.Contains("MessageBox"))
+                                  If Box Is Nothing Then Return
+                                  Poll.Stop()
+                                  Poll.Dispose()
+                                  Box.DialogResult = DialogResult.Yes
+                              End Sub
+        Poll.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Logs on as the trader with the password the stand-in holds; a trader asked for a new
+    ''' password at the first logon gives one in the change password window.
+    ''' </summary>
+    Private Sub LogOnAs(ByVal Trader As String)
+        Dim T As ExchangeServer.ExTrader = ExchangeServer.TradingServer.Data.Trader(Trader)
+        If Init.TraderCd <> Trader And T.ChangePassword = "Y" Then
+            Dim OldPW As String = T.Password
+            Exchange.WhenShown(Of frmChangePW)(Function(F) True,
+                                                Sub(F)
+                                                    AnswerMessageBox()
+                                                    F.txtOldPW.Text = OldPW
+                                                    F.txtNewPW.Text = OldPW & "x"
+                                                    F.txtReNewPW.Text = OldPW & "x"
+                                                    F.OK.PerformClick()
+                                                End Sub)
+        End If
+        Exchange.LogOn(Trader, T.Password)
+        ' The dialog is disposed here, on the window's thread, rather than by the finalizer.
+        Global.SELDAREX.My.MyProject.Forms.frmChangePW = Nothing
+    End Sub
+
+    Private Function OrderIdOf(ByVal Reply As String) As String
+        Return Regex.Match(Reply, "ORD\d+").Value
+    End Function
+
+    Private Function PendingBook() As frmPendingOrders
+        Exchange.MainWindow().PendingOrderToolStripMenuItem.PerformClick()
+        Dim Frm As frmPendingOrders = Global.SELDAREX.My.MyProject.Forms.frmPendingOrders
+        Exchange.WaitFor(Function() Frm.Visible)
+        Return Frm
+    End Function
+
+    Private Function TradeBook() As frmTradeBook
+        Exchange.MainWindow().TradeToolStripMenuItem.PerformClick()
+        Dim Frm As frmTradeBook = Global.SELDAREX.My.MyProject.Forms.frmTradeBook
+        Exchange.WaitFor(Function() Frm.Visible)
+        Return Frm
+    End Function
+
+    <Fact>
+    Public Sub AnOrderPlacedShowsInThePendingBook()
+        Dim Reply As String = PlaceOrder(True, 2, 6490D)
+        Assert.Matches("Order ORD\d+ Accepted", Reply)
+        Dim Book As frmPendingOrders = PendingBook()
+        Dim Row As Integer = Column(Book.MainGrid, frmPendingOrders.cMainGrid.OrderId).IndexOf(OrderIdOf(Reply))
+        Assert.True(Row >= 0, "order in the book")
+        Assert.Equal("6490.00", Book.MainGrid.Sheets(0).Cells(Row, frmPendingOrders.cMainGrid.Price).Text)
+        Book.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CrossingOrdersTradeIntoBothTradeBooks()
+        Dim Bought As String = OrderIdOf(PlaceOrder(True, 1, 6500D))
+        LogOnAs("TM02")
+        Dim Sold As String = OrderIdOf(PlaceOrder(False, 1, 6495D))
+        Assert.NotEqual("", Sold)
+        Dim Book As frmTradeBook = TradeBook()
+        Assert.True(Exchange.WaitFor(Function() Column(Book.MainGrid, frmTradeBook.cMainGrid.OrderId).Contains(Sold)), "trade of TM02")
+        Book.Close()
+        Exchange.LogOn()
+        Book = TradeBook()
+        Dim Row As Integer = Column(Book.MainGrid, frmTradeBook.cMainGrid.OrderId).IndexOf(Bought)
+        Assert.True(Row >= 0, "trade of TM01")
+        Assert.Equal("6500.00", Book.MainGrid.Sheets(0).Cells(Row, frmTradeBook.cMainGrid.Price).Text)
+        Book.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AnOrderOutsideThePriceRangeShowsInTheReturnedBookWithItsReason()
+        Dim Reply As String = PlaceOrder(True, 1, 7000D)
+        Assert.Equal("Order Price is out of Daily Price Range", Reply)
+        Exchange.MainWindow().RetToolStripMenuItem.PerformClick()
+        Dim Book As frmReturnedOrders = Global.SELDAREX.My.MyProject.Forms.frmReturnedOrders
+        Book.btnRefresh.PerformClick()
+        Dim Reasons As List(Of String) = Column(Book.MainGrid, frmReturnedOrders.cMainGrid.ReasonId)
+        Assert.Contains("Order Price is out of Daily Price Range", Reasons)
+        Book.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AChangeAndACancelChangeThePendingBook()
+        Dim Id As String = OrderIdOf(PlaceOrder(False, 3, 6550D))
+        Dim Book As frmPendingOrders = PendingBook()
+        Book.MainGrid.Sheets(0).ActiveRowIndex = Column(Book.MainGrid, frmPendingOrders.cMainGrid.OrderId).IndexOf(Id)
+        Book.btnChange.PerformClick()
+        Dim Change As frmOrderMod = Global.SELDAREX.My.MyProject.Forms.frmOrderMod
+        Change.ipOrdQty.Value = 5
+        Change.ipOrdPrice.Value = 6560D
+        Change.btnLimit.PerformClick()
+        Book.btnRefresh.PerformClick()
+        Dim Row As Integer = Column(Book.MainGrid, frmPendingOrders.cMainGrid.OrderId).IndexOf(Id)
+        Assert.Equal("5", Book.MainGrid.Sheets(0).Cells(Row, frmPendingOrders.cMainGrid.Quantity).Text)
+        Assert.Equal("6560.00", Book.MainGrid.Sheets(0).Cells(Row, frmPendingOrders.cMainGrid.Price).Text)
+
+        Book.MainGrid.Sheets(0).ActiveRowIndex = Row
+        AnswerMessageBox()
+        Book.btnRemove.PerformClick()
+        Book.btnRefresh.PerformClick()
+        Assert.DoesNotContain(Id, Column(Book.MainGrid, frmPendingOrders.cMainGrid.OrderId))
+        Book.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AZeroQuantityOrPriceIsRefusedWithTheWindowsOwnMessage()
+        Assert.Equal("Quantity must be more than zero", PlaceOrder(True, 0, 6490D))
+        Assert.Equal("Limit Order cannot have zero price!!", PlaceOrder(True, 1, 0D))
+    End Sub
+
+    <Fact>
+    Public Sub AnOrderCrossingTheTradersOwnOrderIsReturnedBySelfMatchPrevention()
+        PlaceOrder(True, 1, 6490D)
+        Dim Id As String = OrderIdOf(PlaceOrder(False, 1, 6480D))
+        Assert.True(Exchange.WaitFor(Function() Application.OpenForms.OfType(Of MyMsgBox)().Any(Function(M) M.TitleStr = "Self Match Trade Prevention..."), 30), "self-match message")
+        Exchange.MainWindow().RetToolStripMenuItem.PerformClick()
+        Dim Book As frmReturnedOrders = Global.SELDAREX.My.MyProject.Forms.frmReturnedOrders
+        Dim Row As Integer = Column(Book.MainGrid, frmReturnedOrders.cMainGrid.OrderId).IndexOf(Id)
+        Assert.True(Row >= 0, "order in the returned book")
+        Assert.Equal("Order Fully rejected due to Self Match Trade Prevention", Book.MainGrid.Sheets(0).Cells(Row, frmReturnedOrders.cMainGrid.ReasonId).Text)
+        Book.Close()
+        For Each Box As MyMsgBox In Application.OpenForms.OfType(Of MyMsgBox)().ToList
+            Box.Close()
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub BatchOrdersAreSubmittedTogetherIntoThePendingBook()
+        Assert.Equal("Limit Order added to Batch !", PlaceOrder(True, 1, 6480D, True))
+        Assert.Equal("Limit Order added to Batch !", PlaceOrder(True, 2, 6470D, True))
+        Exchange.MainWindow().BatchEntryToolStripMenuItem.PerformClick()
+        Dim Batch As frmBatchEntry = Global.SELDAREX.My.MyProject.Forms.frmBatchEntry
+        Batch.btnSubmit.PerformClick()
+        Assert.Equal("2 of 2 Batch Order(s) Accepted.", Batch.lblReplyText.Text)
+        Dim Ids As List(Of String) = Column(Batch.MainGrid, frmBatchEntry.cMainGrid.ReplyText).Select(Function(T) OrderIdOf(T)).ToList
+        Batch.Close()
+        Dim Book As frmPendingOrders = PendingBook()
+        Assert.All(Ids, Sub(Id) Assert.Contains(Id, Column(Book.MainGrid, frmPendingOrders.cMainGrid.OrderId)))
+        Book.Close()
+    End Sub
+
+    <Fact>
+    Public Sub TheOrderGeneratorPushesItsOrdersAndShowsEachReply()
+        Exchange.MainWindow().OrderGenratorToolStripMenuItem.PerformClick()
+        Dim Gen As frmOrdGenerator = Global.SELDAREX.My.MyProject.Forms.frmOrdGenerator
+        Gen.ipNoOrd.Value = 3
+        Gen.cmbOrdType.SelectedIndex = 1
+        Gen.cmbBuySell.SelectedIndex = 0
+        Gen.btnGen.PerformClick()
+        AnswerMessageBox()
+        Gen.btnPushOrder.PerformClick()
+        Assert.True(Exchange.WaitFor(Function() Column(Gen.MainGrid, frmOrdGenerator.cMainGrid.ReplyText).All(Function(T) T.Contains("Accepted"))), "replies")
+        Gen.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ATradeShowsOnTheMarketTradesAndSelfTickers()
+        Dim Main As Start = Exchange.MainWindow()
+        If Not Main.MarketTradesTickerToolStripMenuItem.Checked Then Main.MarketTradesTickerToolStripMenuItem.PerformClick()
+        If Not Main.SelfTickerToolStripMenuItem.Checked Then Main.SelfTickerToolStripMenuItem.PerformClick()
+        Assert.True(Main.panTicker_F.Visible And Main.panTicker_SE.Visible)
+        PlaceOrder(True, 1, 6520D)
+        Assert.True(Exchange.WaitFor(Function() Main.rtbTicker_SE.Text.Contains("CRUDEOIL") And Main.rtbTicker_SE.Text.Contains("1 @6510.0000")), "self ticker")
+        Assert.True(Exchange.WaitFor(Function() Main.rtbTicker_F.Text.Contains("CRUDEOIL")), "market trades ticker")
+    End Sub
+
+    <Fact>
+    Public Sub TheSpotTickerShowsTheSpotPrices()
+        Dim Main As Start = Exchange.MainWindow()
+        If Not Main.SpotTickerToolStripMenuItem.Checked Then Main.SpotTickerToolStripMenuItem.PerformClick()
+        Assert.True(Main.panTicker_SP.Visible)
+        Assert.True(Exchange.WaitFor(Function() Main.rtbTicker_SP.Text.Contains("GOLD")), "spot ticker")
+    End Sub
+
+End Class
