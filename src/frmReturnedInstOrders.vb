@@ -1313,7 +1313,7 @@ Public Class frmReturnedInstOrders
             TempStr = TempStr & Utility.GetNumberBoth(ReplyArr, LastCol + frmReturnedInstOrders.FldReplyDet.Price, 4).ToString & "|"         '"Price"
             TempStr = TempStr & Utility.GetNumber(ReplyArr, LastCol + frmReturnedInstOrders.FldReplyDet.Protection, 4).ToString & "|"        '"Protection"
             TempStr = TempStr & Utility.GetNumber(ReplyArr, LastCol + frmReturnedInstOrders.FldReplyDet.ReasonId, 4).ToString & "|"          '"ReasonId"
-            TempStr = TempStr & Utility.GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, LastCol + frmReturnedInstOrders.FldReplyDet.Duration, 4)) & "|"      '"Retention"
+            TempStr = TempStr & Utility.GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, LastCol + frmReturnedInstOrders.FldReplyDet.Duration, 3)) & "|"      '"Retention"
             TempStr = TempStr & Utility.GetNumber(ReplyArr, LastCol + frmReturnedInstOrders.FldReplyDet.NoofDays, 2).ToString & "|"          '"Days
             TempStr = TempStr & Utility.GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, LastCol + frmReturnedInstOrders.FldReplyDet.TransactionId, 16)) & "|"   '"OrderId
             TempStr = TempStr & Utility.GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, LastCol + frmReturnedInstOrders.FldReplyDet.Transtype, 1)) & "|"   '"Transtype" 'buy-sale field
