@@ -128,7 +128,7 @@ Public Class OrderHandlers
         O.NoOfDays = GetNum(R.Msg, frmPendingOrders.eOrderModReq.OrdDays, 2)
         O.Time = Date.Now
         R.Answer(0, "Order " & O.Id & " Modified", Sub(P) PutText(P, 234, O.Id, 25))
-        Match(O)
+        If O.OrderType <> "N" Then Match(O)
     End Sub
 
     ''' <summary>
