@@ -23,13 +23,17 @@ Public Class OrderTests
     ''' close 6500.00, 6 percent price range, one resting sell of TM02 at 6510.00) through Place
     ''' Buy (or Sell) Orders and returns the window's status line once the reply is in.
     ''' </summary>
-    Private Function PlaceOrder(ByVal Buy As Boolean, ByVal Qty As Integer, ByVal Price As Decimal, Optional ByVal ToBatch As Boolean = False) As String
+    Private Function PlaceOrder(ByVal Buy As Boolean, ByVal Qty As Integer, ByVal Price As Decimal, Optional ByVal ToBatch As Boolean = False, Optional ByVal Trigger As Decimal = 0) As String
         Dim Main As Start = Exchange.MainWindow()
         If Buy Then Main.PlaceBuyOrdersToolStripMenuItem.PerformClick() Else Main.PlaceSellOrdersToolStripMenuItem.PerformClick()
         Dim Frm As frmOrder = Global.SELDAREX.My.MyProject.Forms.frmOrder
         Assert.True(Exchange.WaitFor(Function() Frm.ConfFlag), "order window ready")
         Frm.cmbClientType.SelectedItem = "O"
         Frm.chkSubmit2Batch.Checked = ToBatch
+        If Trigger > 0 Then
+            Frm.cmbTranType.SelectedIndex = frmOrder.eOrderType.SL
+            Frm.ipProtPrice.Value = Trigger
+        End If
         Frm.ipOrdQty.Value = Qty
         Frm.ipOrdPrice.Value = Price
         Frm.btnLimit.PerformClick()
@@ -84,6 +88,15 @@ Public Class OrderTests
         Exchange.LogOn(Trader, T.Password)
         ' The dialog is disposed here, on the window's thread, rather than by the finalizer.
         Global.SELDAREX.My.MyProject.Forms.frmChangePW = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Closes the message windows (MyMsgBox) the order messages opened.
+    ''' </summary>
+    Private Sub CloseMessageBoxes()
+        For Each Box As MyMsgBox In Application.OpenForms.OfType(Of MyMsgBox)().ToList
+            Box.Close()
+        Next
     End Sub
 
     Private Function OrderIdOf(ByVal Reply As String) As String
@@ -184,9 +197,7 @@ Public Class OrderTests
         Assert.True(Row >= 0, "order in the returned book")
         Assert.Equal("Order Fully rejected due to Self Match Trade Prevention", Book.MainGrid.Sheets(0).Cells(Row, frmReturnedOrders.cMainGrid.ReasonId).Text)
         Book.Close()
-        For Each Box As MyMsgBox In Application.OpenForms.OfType(Of MyMsgBox)().ToList
-            Box.Close()
-        Next
+        CloseMessageBoxes()
     End Sub
 
     <Fact>
@@ -235,6 +246,89 @@ Public Class OrderTests
         If Not Main.SpotTickerToolStripMenuItem.Checked Then Main.SpotTickerToolStripMenuItem.PerformClick()
         Assert.True(Main.panTicker_SP.Visible)
         Assert.True(Exchange.WaitFor(Function() Main.rtbTicker_SP.Text.Contains("GOLD")), "spot ticker")
+    End Sub
+
+    <Fact>
+    Public Sub AStopLossOrderWaitsForItsTriggerAndIsChanged()
+        Dim Id As String = OrderIdOf(PlaceOrder(True, 1, 6520D, Trigger:=6515D))
+        Dim Book As frmPendingOrders = PendingBook()
+        Dim Row As Integer = Column(Book.MainGrid, frmPendingOrders.cMainGrid.OrderId).IndexOf(Id)
+        Assert.Equal({"SL-N", "6515.00"}, {Book.MainGrid.Sheets(0).Cells(Row, frmPendingOrders.cMainGrid.OrderType).Text, Book.MainGrid.Sheets(0).Cells(Row, frmPendingOrders.cMainGrid.Protection).Text})
+        Book.MainGrid.Sheets(0).ActiveRowIndex = Row
+        Book.btnChange.PerformClick()
+        Dim Change As frmOrderMod = Global.SELDAREX.My.MyProject.Forms.frmOrderMod
+        Change.ipProtPrice.Value = 6505D
+        Change.btnLimit.PerformClick()
+        Book.btnRefresh.PerformClick()
+        Row = Column(Book.MainGrid, frmPendingOrders.cMainGrid.OrderId).IndexOf(Id)
+        Assert.Equal("6505.00", Book.MainGrid.Sheets(0).Cells(Row, frmPendingOrders.cMainGrid.Protection).Text)
+        Book.Close()
+
+        ' A trade at 6510.00 reaches the trigger: the order joins the book and buys at 6510.00.
+        PlaceOrder(True, 1, 6510D)
+        Dim Trades As frmTradeBook = TradeBook()
+        Assert.True(Exchange.WaitFor(Function() Column(Trades.MainGrid, frmTradeBook.cMainGrid.OrderId).Contains(Id), 30), "stop-loss trade")
+        Trades.Close()
+        CloseMessageBoxes()
+    End Sub
+
+    ''' <summary>
+    ''' A pending order of TM01 for the institutional client INST01: crude oil, sell 2 at 6550.00.
+    ''' </summary>
+    Private Function AddInstitutionalOrder() As String
+        Dim D As ExchangeServer.ExchangeData = ExchangeServer.TradingServer.Data
+        SyncLock D
+            D.Orders.Add(New ExchangeServer.ExOrder With {.Id = "INS000001", .Trader = "TM01", .ContractId = 1005, .Side = "S", .OrgQty = 2, .PendQty = 2,
+                         .Price = 655000, .OrderType = "L", .Duration = "GFD", .ClientCode = "INST01", .ClientType = "I", .Status = "P", .Time = Now})
+        End SyncLock
+        Return "INS000001"
+    End Function
+
+    Private Function InstitutionalBook() As frmPendingInstOrders
+        Exchange.MainWindow().tsPendInstOrd.PerformClick()
+        Dim Book As frmPendingInstOrders = Global.SELDAREX.My.MyProject.Forms.frmPendingInstOrders
+        Book.btnRefresh.PerformClick()
+        Return Book
+    End Function
+
+    <Fact>
+    Public Sub AnInstitutionalOrderShowsInItsBookAndIsChanged()
+        Dim Id As String = AddInstitutionalOrder()
+        Dim Book As frmPendingInstOrders = InstitutionalBook()
+        Book.MainGrid.Sheets(0).ActiveRowIndex = Column(Book.MainGrid, frmPendingInstOrders.cMainGrid.OrderId).IndexOf(Id)
+        Book.BtnChange.PerformClick()
+        Dim Change As frmOrderMod = Global.SELDAREX.My.MyProject.Forms.frmOrderMod
+        Change.ipOrdQty.Value = 3
+        Change.ipOrdPrice.Value = 6540D
+        Change.btnLimit.PerformClick()
+        Book.btnRefresh.PerformClick()
+        Dim Row As Integer = Column(Book.MainGrid, frmPendingInstOrders.cMainGrid.OrderId).IndexOf(Id)
+        Assert.Equal({"3", "6540.00", "INST01"}, {Book.MainGrid.Sheets(0).Cells(Row, frmPendingInstOrders.cMainGrid.Quantity).Text,
+                     Book.MainGrid.Sheets(0).Cells(Row, frmPendingInstOrders.cMainGrid.Price).Text, Book.MainGrid.Sheets(0).Cells(Row, frmPendingInstOrders.cMainGrid.ClientCode).Text})
+        Book.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AnInstitutionalOrderChangedToCrossTheTradersOwnOrderShowsInTheReturnedInstitutionalBook()
+        Dim Id As String = AddInstitutionalOrder()
+        PlaceOrder(True, 1, 6490D)
+        Dim Book As frmPendingInstOrders = InstitutionalBook()
+        Book.MainGrid.Sheets(0).ActiveRowIndex = Column(Book.MainGrid, frmPendingInstOrders.cMainGrid.OrderId).IndexOf(Id)
+        Book.BtnChange.PerformClick()
+        Dim Change As frmOrderMod = Global.SELDAREX.My.MyProject.Forms.frmOrderMod
+        Change.ipOrdPrice.Value = 6490D
+        Change.btnLimit.PerformClick()
+        Book.btnRefresh.PerformClick()
+        Assert.DoesNotContain(Id, Column(Book.MainGrid, frmPendingInstOrders.cMainGrid.OrderId))
+        Book.Close()
+        Exchange.MainWindow().tsRetInstOrd.PerformClick()
+        Dim Returned As frmReturnedInstOrders = Global.SELDAREX.My.MyProject.Forms.frmReturnedInstOrders
+        Returned.btnRefresh.PerformClick()
+        Dim Row As Integer = Column(Returned.MainGrid, frmReturnedInstOrders.cMainGrid.OrderId).IndexOf(Id)
+        Assert.True(Row >= 0, "order in the returned book")
+        Assert.Equal("Order Fully rejected due to Self Match Trade Prevention", Returned.MainGrid.Sheets(0).Cells(Row, frmReturnedInstOrders.cMainGrid.ReasonId).Text)
+        Returned.Close()
+        CloseMessageBoxes()
     End Sub
 
 End Class
