@@ -331,4 +331,35 @@ Public Class OrderTests
         CloseMessageBoxes()
     End Sub
 
+    ''' <summary>
+    ''' Order Book (Pending) of the delivery contracts with the order as its active row.
+    ''' </summary>
+    Private Function DeliveryBook(ByVal Id As String) As frmPendingOrdersDC
+        Exchange.MainWindow().DCOrderBookPendingToolStripMenuItem.PerformClick()
+        Dim Book As frmPendingOrdersDC = Global.SELDAREX.My.MyProject.Forms.frmPendingOrdersDC
+        Assert.True(Exchange.WaitFor(Function() Column(Book.MainGrid, frmPendingOrdersDC.cMainGrid.OrderId).Contains(Id)), "order in the delivery book")
+        Book.MainGrid.Sheets(0).ActiveRowIndex = Column(Book.MainGrid, frmPendingOrdersDC.cMainGrid.OrderId).IndexOf(Id)
+        Return Book
+    End Function
+
+    ''' <summary>
+    ''' TM01's buy of gold for delivery (ORD000008, 1 at 60050.00) changed to the price of TM02's
+    ''' sell (1 at 60150.00).
+    ''' </summary>
+    <Fact>
+    Public Sub ADeliveryOrderChangedToCrossAnotherTradersShowsInTheDeliveryTradeBook()
+        Dim Book As frmPendingOrdersDC = DeliveryBook("ORD000008")
+        Book.btnChange.PerformClick()
+        Dim Change As frmOrderDCMod = Global.SELDAREX.My.MyProject.Forms.frmOrderDCMod
+        Change.ipOrdPrice.Value = 60150D
+        Change.btnLimit.PerformClick()
+        Book.Close()
+        Exchange.MainWindow().DCTradeBookToolStripMenuItem1.PerformClick()
+        Dim Trades As frmTradeBookDC = Global.SELDAREX.My.MyProject.Forms.frmTradeBookDC
+        Assert.True(Exchange.WaitFor(Function() Column(Trades.MainGrid, frmTradeBookDC.cMainGrid.OrderId).Contains("ORD000008")), "delivery trade")
+        Assert.Equal("60150.00", Trades.MainGrid.Sheets(0).Cells(Column(Trades.MainGrid, frmTradeBookDC.cMainGrid.OrderId).IndexOf("ORD000008"), frmTradeBookDC.cMainGrid.Price).Text)
+        Trades.Close()
+        CloseMessageBoxes()
+    End Sub
+
 End Class
