@@ -36,14 +36,17 @@ Public Module Broadcast
         Dim T As New Threading.Thread(Sub()
                                          Do
                                              Dim Started As Date = Date.Now
+                                             Dim Taken As List(Of KeyValuePair(Of Integer, Byte()))
+                                             ' The round is taken under the lock, as a trade's tick joins it from a request's thread.
                                              SyncLock Data
                                                  Cycle()
+                                                 Taken = New List(Of KeyValuePair(Of Integer, Byte()))(Round)
+                                                 Round.Clear()
                                              End SyncLock
-                                             For Each M As KeyValuePair(Of Integer, Byte()) In Round
+                                             For Each M As KeyValuePair(Of Integer, Byte()) In Taken
                                                  SendNow(M.Key, M.Value)
                                                  Threading.Thread.Sleep(TakenEvery)
                                              Next
-                                             Round.Clear()
                                              Threading.Thread.Sleep(CInt(Math.Max(0, Data.BroadcastSeconds * 1000 - (Date.Now - Started).TotalMilliseconds)))
                                          Loop
                                      End Sub) With {.IsBackground = True}
