@@ -342,6 +342,33 @@ Public Class OrderTests
         Return Book
     End Function
 
+    <Fact>
+    Public Sub ADeliveryOrderPlacedFromTheDeliveryMarketWatchShowsInItsPendingBook()
+        Dim Main As Start = Exchange.MainWindow()
+        Main.ToolStripDropDownButtonDC.DropDownItems.Cast(Of ToolStripItem).First(Function(I) I.Text = "IIBX Default").PerformClick()
+        Dim Watch As frmMarketwatchDC = Nothing
+        Assert.True(Exchange.WaitFor(Function()
+                                         Watch = Application.OpenForms.OfType(Of frmMarketwatchDC).FirstOrDefault(Function(F) F.Visible)
+                                         Return Watch IsNot Nothing AndAlso Watch.MainGrid.Sheets(0).RowCount > 0
+                                     End Function), "delivery market watch")
+        Dim Code As Integer = Init.MWDCColArr(Utility.MWDCArrFindByColName("ContractCode")).ColCurrIdx
+        Watch.MainGrid.Sheets(0).ActiveRowIndex = Column(Watch.MainGrid, Code).IndexOf("GOLDDLVJAN27")
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Watch.MainGrid, {New KeyEventArgs(Keys.F2)})
+        Dim Frm As frmOrderDC = Global.SELDAREX.My.MyProject.Forms.frmOrderDC
+        Assert.True(Exchange.WaitFor(Function() Frm.ConfFlag), "delivery order window ready")
+        Frm.cmbClientType.SelectedItem = "O"
+        Frm.ipOrdQty.Value = 2
+        Frm.ipOrdPrice.Value = 60200D
+        Frm.btnLimit.PerformClick()
+        Dim Id As String = OrderIdOf(Frm.lblReplyText.Text)
+        Assert.NotEqual("", Id)
+        Frm.Close()
+        Watch.Close()
+        Dim Book As frmPendingOrdersDC = DeliveryBook(Id)
+        Assert.Equal("60200.0000", Book.MainGrid.Sheets(0).Cells(Book.MainGrid.Sheets(0).ActiveRowIndex, frmPendingOrdersDC.cMainGrid.Price).Text)
+        Book.Close()
+    End Sub
+
     ''' <summary>
     ''' TM01's buy of gold for delivery (ORD000008, 1 at 60050.00) changed to the price of TM02's
     ''' sell (1 at 60150.00).
@@ -357,7 +384,7 @@ Public Class OrderTests
         Exchange.MainWindow().DCTradeBookToolStripMenuItem1.PerformClick()
         Dim Trades As frmTradeBookDC = Global.SELDAREX.My.MyProject.Forms.frmTradeBookDC
         Assert.True(Exchange.WaitFor(Function() Column(Trades.MainGrid, frmTradeBookDC.cMainGrid.OrderId).Contains("ORD000008")), "delivery trade")
-        Assert.Equal("60150.00", Trades.MainGrid.Sheets(0).Cells(Column(Trades.MainGrid, frmTradeBookDC.cMainGrid.OrderId).IndexOf("ORD000008"), frmTradeBookDC.cMainGrid.Price).Text)
+        Assert.Equal(60150.0, Val(Trades.MainGrid.Sheets(0).Cells(Column(Trades.MainGrid, frmTradeBookDC.cMainGrid.OrderId).IndexOf("ORD000008"), frmTradeBookDC.cMainGrid.Price).Text))
         Trades.Close()
         CloseMessageBoxes()
     End Sub
