@@ -326,7 +326,8 @@ Public Class OrderTests
         Returned.btnRefresh.PerformClick()
         Dim Row As Integer = Column(Returned.MainGrid, frmReturnedInstOrders.cMainGrid.OrderId).IndexOf(Id)
         Assert.True(Row >= 0, "order in the returned book")
-        Assert.Equal("Order Fully rejected due to Self Match Trade Prevention", Returned.MainGrid.Sheets(0).Cells(Row, frmReturnedInstOrders.cMainGrid.ReasonId).Text)
+        ' The window cuts the reason to the 40 characters its column holds.
+        Assert.Equal("Order Fully rejected due to Self Match T", Returned.MainGrid.Sheets(0).Cells(Row, frmReturnedInstOrders.cMainGrid.ReasonId).Text)
         Returned.Close()
         CloseMessageBoxes()
     End Sub
