@@ -32,7 +32,8 @@
 '   A reply without rows may be the bare header. Each window's FldReply/FldReplyDet enums give
 '   its records; reply ids are the request id + 100 (1458 -> 1558).
 ' A reply goes to the window that dispatched its reply id: into form.Tag, and when SingleReply is
-' False also appended to Init.SocketRcvArr. SingleReply True takes one reply and drops the node;
+' False also appended to Init.SocketRcvArr; a reply dispatched without a window goes to the
+' UMSRouteRegister routes registered for its id. SingleReply True takes one reply and drops the node;
 ' otherwise the node stays until RemoveMsgNode, and the server ends the reply with the UMS 1605
 ' below, sent after the last packet.
 '
@@ -187,7 +188,7 @@ Public Class MsgBridge
             ReDim Preserve SocketRcvArr(OldLen + MsgArr.Length - 1)
             Array.Copy(MsgArr, 0, SocketRcvArr, OldLen, MsgArr.Length)
         End If
-        If Node.ReplyForm IsNot Nothing Then Node.ReplyForm.Tag = MsgArr
+        If Node.ReplyForm IsNot Nothing Then Node.ReplyForm.Tag = MsgArr Else PostToRoutes(UMSRouteRegister, MsgType, MsgArr)
     End Sub
 
     Private Sub UDPObj_OnDataArrival(ByVal NoBytes As Integer, ByVal QLen As Integer) Handles UDPObj.OnDataArrival

@@ -99,6 +99,7 @@ Public Class compSpreadMon
 	Public Sub StartSpreadMon()
 		UMSRouteObj.RegisterUMSType(1603)	'Cancel Order Reply
 		UMSRouteObj.RegisterUMSType(1604)	'Trade Messages
+		UMSRouteObj.RegisterUMSType(1301)	'Order Reply
 
 		Init.NIML_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
 
@@ -235,9 +236,9 @@ Public Class compSpreadMon
 				TempArr = PostUMSFetchArr.CQ_Fetch(NoOfMsgs, False)
 				TempMsgCode = GetNumber(TempArr, 4, 4)
 
-				' Trade layout: traded quantity at byte 32, 16-byte order number at 40.
+				' Trade layout: traded quantity at byte 32, order number at 104.
 				If TempMsgCode = 1604 Then '1604 Trade Message
-					StrToken = System.Text.Encoding.UTF8.GetString(TempArr, 40, 16)
+					StrToken = System.Text.Encoding.UTF8.GetString(TempArr, 104, 16)
 					OrderNo = GetTrimmedStr(StrToken)
 					TradQty = GetNumber(TempArr, 32, 4)
 
@@ -480,10 +481,11 @@ Public Class compSpreadMon
 		Dim TempArr() As Byte
 		Dim ErrDesc As String = ""
 
-		' The message is only queued here; HandleSpread parses it on the next tick.
+		' The message is only queued here, a RepPacketSize block each; HandleSpread parses it on
+		' the next tick.
 		TempArr = UMSRouteObj.Fetch
 
-		PostUMSFetchArr.CQ_Append(TempArr, TempArr.GetLength(0))
+		If UMSType = 1301 Then OrdReplyArr.CQ_Append(TempArr, RepPacketSize) Else PostUMSFetchArr.CQ_Append(TempArr, RepPacketSize)
 	End Sub
 
 	Public Function PlacePFRCOrder(ByVal SpreadIdx As Integer) As Boolean

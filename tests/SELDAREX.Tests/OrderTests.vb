@@ -390,4 +390,46 @@ Public Class OrderTests
         CloseMessageBoxes()
     End Sub
 
+    ''' <summary>
+    ''' A sell spread (Sidha Badla) on gold's near and far month, placed from the market watch: once
+    ''' TM02 bids for the far month (2 at 60400.00 against its near offer of 4 at 60020.00, a spread
+    ''' of 380.00), the spread monitor buys the near and sells the far month, and both legs' trades
+    ''' show the spread in the spread trade book.
+    ''' </summary>
+    <Fact>
+    Public Sub ASpreadOrderTheMarketReachesIsTradedAndShowsInTheSpreadTradeBook()
+        Dim Main As Start = Exchange.MainWindow()
+        Main.ToolStripDropDownButton1.DropDownItems.Cast(Of ToolStripItem).First(Function(I) I.Text = "IIBX Default").PerformClick()
+        Dim Watch As frmMarketwatch = Nothing
+        Assert.True(Exchange.WaitFor(Function()
+                                         Watch = Application.OpenForms.OfType(Of frmMarketwatch).FirstOrDefault(Function(F) F.Visible)
+                                         Return Watch IsNot Nothing AndAlso Watch.MainGrid.Sheets(0).RowCount > 0
+                                     End Function), "market watch")
+        Watch.MainGrid.ActiveSheet.ActiveRowIndex = Column(Watch.MainGrid, Watch.MainGrid.ActiveSheet.Columns("ContractId").Index).IndexOf("1101")
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Watch.MainGrid, {New KeyEventArgs(Keys.F2)})
+        Dim Frm As frmOrderSpread = Global.SELDAREX.My.MyProject.Forms.frmOrderSpread
+        Assert.True(Exchange.WaitFor(Function() Frm.Visible), "spread order window")
+        Frm.cmbClientType.SelectedItem = "O"
+        Frm.ipOrdQty.Value = 2
+        Frm.ipOrdPrice.Value = 300D
+        Frm.btnLimit.PerformClick()
+        Assert.StartsWith("Accepted OrderId", Frm.lblReplyText.Text)
+        Dim Id As String = Frm.lblReplyText.Text.Split(" "c)(2).TrimEnd("."c)
+        Frm.Close()
+        Watch.Close()
+        SyncLock ExchangeServer.TradingServer.Data
+            ExchangeServer.TradingServer.Data.Orders.Add(New ExchangeServer.ExOrder With {.Id = "ORD900001", .Trader = "TM02", .Side = "B", .OrderType = "L", .Duration = "GFD",
+                .ClientType = "O", .ClientCode = "OWN", .Status = "P", .ContractId = 1002, .OrgQty = 2, .PendQty = 2, .Price = 6040000, .Time = Date.Now})
+        End SyncLock
+        Main.SpreadTradeBookToolStripMenuItem.PerformClick()
+        Dim Book As frmTradeSpreadBook = Global.SELDAREX.My.MyProject.Forms.frmTradeSpreadBook
+        Assert.True(Exchange.WaitFor(Function()
+                                         Book.nFillGridData()
+                                         Return Column(Book.MainGrid, frmTradeSpreadBook.cMainGrid.OrderId).Contains(Id)
+                                     End Function), "spread trade")
+        Assert.Equal("2", Book.MainGrid.Sheets(0).Cells(Column(Book.MainGrid, frmTradeSpreadBook.cMainGrid.OrderId).IndexOf(Id), frmTradeSpreadBook.cMainGrid.RemQty).Text)
+        Book.Close()
+        CloseMessageBoxes()
+    End Sub
+
 End Class
