@@ -36,6 +36,7 @@ Partial Public Class frmDownload
         DL_PendSLOrd()
         DL_Trades_New()
         DL_MktBBO()
+        DL_MarketPicture_New()
         DL_Spot()
         DL_RetOrd_New()
         DL_RetSLOrd()

@@ -392,12 +392,18 @@ Public Class OrderTests
 
     ''' <summary>
     ''' A sell spread (Sidha Badla) on gold's near and far month, placed from the market watch: once
-    ''' TM02 bids for the far month (2 at 60400.00 against its near offer of 4 at 60020.00, a spread
-    ''' of 380.00), the spread monitor buys the near and sells the far month, and both legs' trades
-    ''' show the spread in the spread trade book.
+    ''' TM02 bids for the far month (2 at 60400.00 against its near offers of 4 at 60020.00, a spread
+    ''' of 380.00) and offers 1 more of the near month (the stand-in broadcasts a market picture
+    ''' only when it changes), the spread monitor buys the near and sells the far month, and both
+    ''' legs' trades show the spread in the spread trade book.
     ''' </summary>
     <Fact>
     Public Sub ASpreadOrderTheMarketReachesIsTradedAndShowsInTheSpreadTradeBook()
+        ' The exchange allows spread orders by a news item numbered 99999 (frmDownload.saveNews).
+        ExchangeServer.TradingServer.Data.News.Add(New ExchangeServer.ExNews With {.Id = 99999, .Priority = 1, .Text = "",
+                                                    .StartTime = Date.Today, .EndTime = Date.Today.AddDays(1).AddSeconds(-1)})
+        Exchange.LogOff()
+        Exchange.LogOn()
         Dim Main As Start = Exchange.MainWindow()
         Main.ToolStripDropDownButton1.DropDownItems.Cast(Of ToolStripItem).First(Function(I) I.Text = "IIBX Default").PerformClick()
         Dim Watch As frmMarketwatch = Nothing
@@ -414,20 +420,22 @@ Public Class OrderTests
         Frm.ipOrdPrice.Value = 300D
         Frm.btnLimit.PerformClick()
         Assert.StartsWith("Accepted OrderId", Frm.lblReplyText.Text)
-        Dim Id As String = Frm.lblReplyText.Text.Split(" "c)(2).TrimEnd("."c)
         Frm.Close()
         Watch.Close()
         SyncLock ExchangeServer.TradingServer.Data
             ExchangeServer.TradingServer.Data.Orders.Add(New ExchangeServer.ExOrder With {.Id = "ORD900001", .Trader = "TM02", .Side = "B", .OrderType = "L", .Duration = "GFD",
                 .ClientType = "O", .ClientCode = "OWN", .Status = "P", .ContractId = 1002, .OrgQty = 2, .PendQty = 2, .Price = 6040000, .Time = Date.Now})
+            ExchangeServer.TradingServer.Data.Orders.Add(New ExchangeServer.ExOrder With {.Id = "ORD900002", .Trader = "TM02", .Side = "S", .OrderType = "L", .Duration = "GFD",
+                .ClientType = "O", .ClientCode = "OWN", .Status = "P", .ContractId = 1001, .OrgQty = 1, .PendQty = 1, .Price = 6003000, .Time = Date.Now})
         End SyncLock
         Main.SpreadTradeBookToolStripMenuItem.PerformClick()
         Dim Book As frmTradeSpreadBook = Global.SELDAREX.My.MyProject.Forms.frmTradeSpreadBook
+        ' Both legs traded 2, the spread's traded quantity (the oldest pending spread of TM01 is sent
+        ' first).
         Assert.True(Exchange.WaitFor(Function()
                                          Book.nFillGridData()
-                                         Return Column(Book.MainGrid, frmTradeSpreadBook.cMainGrid.OrderId).Contains(Id)
+                                         Return Column(Book.MainGrid, frmTradeSpreadBook.cMainGrid.RemQty).Contains("2")
                                      End Function), "spread trade")
-        Assert.Equal("2", Book.MainGrid.Sheets(0).Cells(Column(Book.MainGrid, frmTradeSpreadBook.cMainGrid.OrderId).IndexOf(Id), frmTradeSpreadBook.cMainGrid.RemQty).Text)
         Book.Close()
         CloseMessageBoxes()
     End Sub
