@@ -343,8 +343,11 @@ Public Class OrderTests
         Return Book
     End Function
 
-    <Fact>
-    Public Sub ADeliveryOrderPlacedFromTheDeliveryMarketWatchShowsInItsPendingBook()
+    ''' <summary>
+    ''' Places TM01's buy of 2 gold for delivery at Price from the delivery market watch (F2) and
+    ''' returns the window's reply text.
+    ''' </summary>
+    Private Function PlaceDeliveryOrder(ByVal Price As Decimal) As String
         Dim Main As Start = Exchange.MainWindow()
         Main.ToolStripDropDownButtonDC.DropDownItems.Cast(Of ToolStripItem).First(Function(I) I.Text = "IIBX Default").PerformClick()
         Dim Watch As frmMarketwatchDC = Nothing
@@ -359,12 +362,17 @@ Public Class OrderTests
         Assert.True(Exchange.WaitFor(Function() Frm.ConfFlag), "delivery order window ready")
         Frm.cmbClientType.SelectedItem = "O"
         Frm.ipOrdQty.Value = 2
-        Frm.ipOrdPrice.Value = 60200D
+        Frm.ipOrdPrice.Value = Price
         Frm.btnLimit.PerformClick()
-        Dim Id As String = OrderIdOf(Frm.lblReplyText.Text)
-        Assert.NotEqual("", Id)
+        PlaceDeliveryOrder = Frm.lblReplyText.Text
         Frm.Close()
         Watch.Close()
+    End Function
+
+    <Fact>
+    Public Sub ADeliveryOrderPlacedFromTheDeliveryMarketWatchShowsInItsPendingBook()
+        Dim Id As String = OrderIdOf(PlaceDeliveryOrder(60200D))
+        Assert.NotEqual("", Id)
         Dim Book As frmPendingOrdersDC = DeliveryBook(Id)
         Assert.Equal("60200.0000", Book.MainGrid.Sheets(0).Cells(Book.MainGrid.Sheets(0).ActiveRowIndex, frmPendingOrdersDC.cMainGrid.Price).Text)
         Book.Close()
@@ -388,6 +396,16 @@ Public Class OrderTests
         Assert.Equal(60150.0, Val(Trades.MainGrid.Sheets(0).Cells(Column(Trades.MainGrid, frmTradeBookDC.cMainGrid.OrderId).IndexOf("ORD000008"), frmTradeBookDC.cMainGrid.Price).Text))
         Trades.Close()
         CloseMessageBoxes()
+    End Sub
+
+    <Fact>
+    Public Sub ADeliveryOrderOutsideThePriceRangeShowsInTheReturnedDeliveryBookWithItsReason()
+        Assert.Equal("Order Price is out of Daily Price Range", PlaceDeliveryOrder(65000D))
+        Exchange.MainWindow().DCOrderBookReturnedToolStripMenuItem.PerformClick()
+        Dim Book As frmReturnedOrdersDC = Global.SELDAREX.My.MyProject.Forms.frmReturnedOrdersDC
+        Book.btnRefresh.PerformClick()
+        Assert.Contains("Order Price is out of Daily Price Range", Column(Book.MainGrid, frmReturnedOrdersDC.cMainGrid.ReasonId))
+        Book.Close()
     End Sub
 
     ''' <summary>
