@@ -8,6 +8,13 @@ Friend Module Exchange
 
     Private Started As Boolean
 
+    ''' <summary>The program's default form instances (My.Forms).</summary>
+    Public ReadOnly Property Forms As Global.SELDAREX.My.MyProject.MyForms
+        Get
+            Return Global.SELDAREX.My.MyProject.Forms
+        End Get
+    End Property
+
     ''' <summary>The stand-in's data as the tests left it; Reset loads its file again.</summary>
     Public Sub StartServer()
         If Started Then Return

@@ -4,12 +4,6 @@ Imports SELDAREX
 ' stand-in exchange.
 Public Class LogonTests
 
-    Private Shared ReadOnly Property Forms As Global.SELDAREX.My.MyProject.MyForms
-        Get
-            Return Global.SELDAREX.My.MyProject.Forms
-        End Get
-    End Property
-
     Private Shared Function LoggedOff() As Start
         Dim Main As Start = Exchange.MainWindow()
         If Init.LogOnStatus = Init.eLogOnStatus.LOGGED_ON Then Exchange.LogOff()

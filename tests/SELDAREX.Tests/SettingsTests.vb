@@ -3,12 +3,6 @@ Imports SELDAREX
 ' Settings, help, profile and window jobs from the main window's menus and keys.
 Public Class SettingsTests
 
-    Private Shared ReadOnly Property Forms As Global.SELDAREX.My.MyProject.MyForms
-        Get
-            Return Global.SELDAREX.My.MyProject.Forms
-        End Get
-    End Property
-
     ''' <summary>Runs the action and puts the program's DefSet.xml back as it was.</summary>
     Friend Shared Sub WithSettingsKept(ByVal Action As Action)
         Dim FileName As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DefSet.xml")
