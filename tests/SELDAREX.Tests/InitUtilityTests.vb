@@ -8,7 +8,7 @@ Public Class InitUtilityTests
     Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "InitUtilityTests" & Guid.NewGuid.ToString("N"))
     ' What a program started by an earlier test held, given back when the test ends.
     Private ReadOnly ProgramPath As String = PathStr
-    Private ReadOnly Products() As ProdDet = ProdArr, Series() As SeriesDet = SeriesArr, MarketWatch() As MWDet = MWArr
+    Private ReadOnly Products() As ProdDet = ProdArr, Series() As SeriesDet = SeriesArr, MarketWatch() As MWDet = MWArr, Spreads() As SpreadSeriesDet = SpreadSeriesArr
     Private ReadOnly InstClients() As InstClientDet = InstClientArr, SpotPrices() As SpotPriceDet = SpotPriceArr, AlertSets() As AlertSetDet = AlertSetArr
 
     Public Sub New()
@@ -19,7 +19,7 @@ Public Class InitUtilityTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(Dir, True)
         PathStr = ProgramPath
-        ProdArr = Products : SeriesArr = Series : MWArr = MarketWatch
+        ProdArr = Products : SeriesArr = Series : MWArr = MarketWatch : SpreadSeriesArr = Spreads
         InstClientArr = InstClients : SpotPriceArr = SpotPrices : AlertSetArr = AlertSets
     End Sub
 
