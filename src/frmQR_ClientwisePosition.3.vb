@@ -132,6 +132,9 @@ Partial Public Class frmQR_ClientwisePosition
         ' cannot see.
         MainGrid.Sheets(0).AutoSortColumn(0)
 
+        ' The spread grid's columns, and its export table's (FillSpreadGrid and FillSpreadTbl fill them).
+        Call ConfSpreadGrid()
+        Call CreateSpreadTbl()
 
         Call ConfMainGrid()
 

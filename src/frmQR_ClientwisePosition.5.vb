@@ -639,4 +639,155 @@ Partial Public Class frmQR_ClientwisePosition
 
     End Sub
 
+    ''' <summary>
+    ''' Square Off @Best Price (profit in column 9) and @Max Quantity (profit in column 12) of the
+    ''' spread grid's active row. The position query's reply carries no group (FillGridData leaves
+    ''' GroupId empty), so only a row that names its group ("Group01") is checked against the
+    ''' trader's own. A zero profit places no order and shows no message.
+    ''' </summary>
+    Private Sub tsmiCmsSFBestPrice_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiCmsSFBestPrice.Click, tsmiCmsSFMaxQty.Click
+        Dim BestPriceFlag As Boolean = sender Is tsmiCmsSFBestPrice
+        Dim CellIdx As Integer
+        Dim GroupText As String
+        With SpreadGrid.Sheets(0)
+            CellIdx = .ActiveRowIndex
+            GroupText = .Cells(CellIdx, cSpreadGrid.GroupId).Text
+            If GroupText <> "" AndAlso Val(GroupText.Substring(6)) <> GroupId Then
+                MsgBox("Cannot square off position of a client which belongs to other group.", MsgBoxStyle.Information)
+            ElseIf .Cells(CellIdx, If(BestPriceFlag, cSpreadGrid.Profit, cSpreadGrid.MaxProfit)).Value <> 0 Then
+                If SquareOffBadl(CellIdx, BestPriceFlag) Then
+                    UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Success, IIf(BestPriceFlag, "Square Off @Best Price order placed, Please go back and Press 'Refresh' button to see effects !", "Square off-Max Quantity order Saved."))
+                Else
+                    UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, IIf(BestPriceFlag, "Error occured while saving Square Off @Best Price order.", "Error occured while saving Square off-Max Quantity order."))
+                End If
+            End If
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Stores the spread order that closes the spread grid's row, for the spread monitor to place:
+    ''' the opposite badla type, at the best level (columns 7 and 8) or over the depth (10 and 11).
+    ''' Returns False when the store refuses it.
+    ''' </summary>
+    Public Function SquareOffBadl(ByVal RowPos As Integer, ByVal BestPriceFlag As Boolean) As Boolean
+        Dim Cmd As OleDb.OleDbCommand
+        Dim SQLStr As String
+        Dim ClientCode As String
+        Dim Success As Boolean = True
+        With SpreadGrid.Sheets(0)
+            ClientCode = Trim(.Cells(RowPos, cSpreadGrid.ClientCode).Text)
+            SQLStr = "INSERT INTO SpreadOrders(BadlaType, SpreadSeriesId, NrMthSeriesId, NrMthSeriesPrice, FrMthSeriesId, FrMthSeriesPrice, Qty,RemQty, Price, ClientType, ClientCode,Retention, Days, OrdType, OrdDateTime,UnderProcessFlag, TraderCode, MemberCode,OrderId, LastGroupNo, DelFlag)"
+            SQLStr = SQLStr & " VALUES(@BadlaType, @SpreadSeriesId, @NrMthSeriesId, @NrMthSeriesPrice, @FrMthSeriesId, @FrMthSeriesPrice, @Qty,@RemQty, @Price, @ClientType, @ClientCode,@Retention, @Days, @OrdType, @OrdDateTime,@UnderProcessFlag,@TraderCode,@MemberCode,@OrderId, @LastGroupNo,@DelFlag)"
+            ' OleDb binds parameters by the order they are added, so they follow the placeholders.
+            Cmd = New OleDb.OleDbCommand(SQLStr, Cn)
+            ' The closing order takes the opposite type: Sidha is closed by Ulta and Ulta by Sidha.
+            Cmd.Parameters.AddWithValue("@BadlaType", IIf(.Cells(RowPos, cSpreadGrid.BadlaType).Text.Substring(0, 1) = "S", "U", "S"))
+            Cmd.Parameters.AddWithValue("@SpreadSeriesId", CInt(.Cells(RowPos, cSpreadGrid.SpreadSeriesId).Value))
+            Cmd.Parameters.AddWithValue("@NrMthSeriesId", CInt(.Cells(RowPos, cSpreadGrid.NrMthSeriesId).Value))
+            Cmd.Parameters.AddWithValue("@NrMthSeriesPrice", 0D)
+            Cmd.Parameters.AddWithValue("@FrMthSeriesId", CInt(.Cells(RowPos, cSpreadGrid.FrMthSeriesId).Value))
+            Cmd.Parameters.AddWithValue("@FrMthSeriesPrice", 0D)
+            Cmd.Parameters.AddWithValue("@Qty", CInt(.Cells(RowPos, If(BestPriceFlag, cSpreadGrid.AvaQty, cSpreadGrid.MaxQty)).Value))
+            Cmd.Parameters.AddWithValue("@RemQty", CInt(.Cells(RowPos, If(BestPriceFlag, cSpreadGrid.AvaQty, cSpreadGrid.MaxQty)).Value))
+            Cmd.Parameters.AddWithValue("@Price", CDec(.Cells(RowPos, If(BestPriceFlag, cSpreadGrid.AvaPrice, cSpreadGrid.MaxPrice)).Value))
+            Cmd.Parameters.AddWithValue("@ClientType", IIf(ClientCode.ToUpper = "OWN", "O", "N"))
+            ' The spread monitor sends the code as 12 bytes, as frmOrderSpread stores it.
+            Cmd.Parameters.AddWithValue("@ClientCode", PadR(ClientCode, 12))
+            Cmd.Parameters.AddWithValue("@Retention", "GFD")
+            Cmd.Parameters.AddWithValue("@Days", 1)
+            Cmd.Parameters.AddWithValue("@OrdType", "P")
+            Cmd.Parameters.AddWithValue("@OrdDateTime", Now)
+            Cmd.Parameters.AddWithValue("@UnderProcessFlag", False)
+            Cmd.Parameters.AddWithValue("@TraderCode", TraderCd)
+            Cmd.Parameters.AddWithValue("@MemberCode", MemberCd)
+            Cmd.Parameters.AddWithValue("@OrderId", Utility.GetOrderId(.Cells(RowPos, cSpreadGrid.SpreadSeriesId).Value))
+            Cmd.Parameters.AddWithValue("@LastGroupNo", 0)
+            Cmd.Parameters.AddWithValue("@DelFlag", False)
+            Try
+                Cmd.ExecuteNonQuery()
+                ' The near month's market change is queued only once the order is stored.
+                SpreadMon.UpdateMktChangeArr(.Cells(RowPos, cSpreadGrid.NrMthSeriesId).Value)
+            Catch ex As Exception
+                Success = False
+            End Try
+        End With
+        Return Success
+    End Function
+
+    ''' <summary>
+    ''' Recomputes every spread row's best price and max quantity columns once UpdateFlag is raised
+    ''' and the spread grid shows; the flag is cleared after a full pass.
+    ''' </summary>
+    Private Sub RefreshTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles RefreshTimer.Tick
+        If UpdateFlag = True And SpreadGrid.Visible = True Then
+            RefreshTimer.Stop()
+            Dim rno As Integer
+            With SpreadGrid.Sheets(0)
+                For rno = 0 To .RowCount - 1
+                    Call GetAvaQty_AvaPrice(.Cells(rno, cSpreadGrid.NrMthSeriesId).Value, .Cells(rno, cSpreadGrid.FrMthSeriesId).Value, rno, IIf(.Cells(rno, cSpreadGrid.AvaPrice).Value > 0, True, False))
+                    Call GetMaxQty_MaxPrice(.Cells(rno, cSpreadGrid.NrMthSeriesId).Value, .Cells(rno, cSpreadGrid.FrMthSeriesId).Value, rno, IIf(.Cells(rno, cSpreadGrid.AvaPrice).Value > 0, True, False))
+                Next
+            End With
+            RefreshTimer.Start()
+            UpdateFlag = False
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The spread grid's export (Excel, Excel with headers, XML, CSV, PDF, HTML): its columns 0 to
+    ''' 12 in the grid's order, and its rows (FillSpreadTbl).
+    ''' </summary>
+    Private Sub ExportToMSExcelToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExportToMSExcelToolStripMenuItem.Click, ExportToMSExcelWithHeadersToolStripMenuItem.Click, ExportToXmlToolStripMenuItem1.Click, ToolStripMenuItem3.Click, ToolStripMenuItem4.Click, ToolStripMenuItem5.Click
+        Dim ColTable As New DataTable
+        Dim ColName As String
+        ColTable.Columns.Add(" ")
+        ColTable.Columns.Add("ColName", GetType(String))
+        For Each ColName In {"Group Id", "Client Code", "Badla Type", "Near Month Series", "Far Month Series", "Current Spread Quantity", "Current Spread Price",
+                             "Best Price Quantity", "Best Price", "Best Price Profit/Unit", "Max Quantity", "Max Quantity Price", "Max Quantity Profit/Unit"}
+            ColTable.Rows.Add(Nothing, ColName)
+        Next
+        Call FillSpreadTbl()
+        Utility.SetExportFlagTrue(sender, FormName, ColTable, tmpTableSpread)
+        frmExport.ShowDialog()
+    End Sub
+
+    ''' <summary>
+    ''' The export table's columns, one for each of the spread grid's columns 0 to 12; Load adds
+    ''' them once.
+    ''' </summary>
+    Public Function CreateSpreadTbl()
+        tmpTableSpread.Columns.Add("GroupId", GetType(String))
+        tmpTableSpread.Columns.Add("ClientCode", GetType(String))
+        tmpTableSpread.Columns.Add("BadlaType", GetType(String))
+        tmpTableSpread.Columns.Add("NearMonthSeries", GetType(String))
+        tmpTableSpread.Columns.Add("FarMonthSeries", GetType(String))
+        tmpTableSpread.Columns.Add("CurrSpreadQty", GetType(Int32))
+        tmpTableSpread.Columns.Add("CurrSpreadPrice", GetType(Decimal))
+        tmpTableSpread.Columns.Add("BestPriceQty", GetType(Int32))
+        tmpTableSpread.Columns.Add("BestPrice", GetType(Decimal))
+        tmpTableSpread.Columns.Add("BestPriceProfit_Unit", GetType(Decimal))
+        tmpTableSpread.Columns.Add("MaxQuantity", GetType(Int32))
+        tmpTableSpread.Columns.Add("MaxQuantityPrice", GetType(Decimal))
+        tmpTableSpread.Columns.Add("MaxQuantityProfit_Unit", GetType(Decimal))
+    End Function
+
+    ''' <summary>
+    ''' Rebuilds the export table from the spread grid's rows: the texts of columns 0 to 4, the
+    ''' values of the numbers after them.
+    ''' </summary>
+    Public Function FillSpreadTbl()
+        Dim i, c As Integer
+        Dim DataRow As DataRow
+        tmpTableSpread.Clear()
+        With SpreadGrid.Sheets(0)
+            For i = 0 To .RowCount - 1
+                DataRow = tmpTableSpread.NewRow()
+                For c = cSpreadGrid.GroupId To cSpreadGrid.MaxProfit
+                    If c <= cSpreadGrid.FrMthSeriesCode Then DataRow.Item(c) = .Cells(i, c).Text Else DataRow.Item(c) = Val(.Cells(i, c).Value)
+                Next
+                tmpTableSpread.Rows.Add(DataRow)
+            Next
+        End With
+    End Function
+
 End Class

@@ -506,19 +506,19 @@ Partial Class frmQR_ClientwisePosition
         '
         'ToolStripMenuItem3
         '
-        Me.ToolStripMenuItem3.Name = "ToolStripMenuItem3"
+        Me.ToolStripMenuItem3.Name = "ExportToCSVToolStripMenuItem1"
         Me.ToolStripMenuItem3.Size = New System.Drawing.Size(266, 22)
         Me.ToolStripMenuItem3.Text = "Export to CSV"
         '
         'ToolStripMenuItem4
         '
-        Me.ToolStripMenuItem4.Name = "ToolStripMenuItem4"
+        Me.ToolStripMenuItem4.Name = "ExportToPDFToolStripMenuItem1"
         Me.ToolStripMenuItem4.Size = New System.Drawing.Size(266, 22)
         Me.ToolStripMenuItem4.Text = "Export to PDF"
         '
         'ToolStripMenuItem5
         '
-        Me.ToolStripMenuItem5.Name = "ToolStripMenuItem5"
+        Me.ToolStripMenuItem5.Name = "ExportToHTMLToolStripMenuItem1"
         Me.ToolStripMenuItem5.Size = New System.Drawing.Size(266, 22)
         Me.ToolStripMenuItem5.Text = "Export to HTML"
         '

@@ -75,6 +75,59 @@ Public Class QueryTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' CLI1 bought 2 gold of the near month and sold 2 of the far month, a Sidha spread; with TM02
+    ''' offering 2 of the far month at 60400.00 against its near bid of 59980.00, the spread grid
+    ''' prices closing it at 420.00 against the close's 350.00 (-700.00 a unit at multiplier 10).
+    ''' Square Off @Best Price stores the closing Ulta spread, which the Spread Order Book lists,
+    ''' and the spread grid's exports (Excel, CSV) hold its rows.
+    ''' </summary>
+    <Fact>
+    Public Sub ClientwisePositionSquaresOffAndExportsAClientsSpread()
+        Dim Main As Start = Exchange.LogOn()
+        Exchange.Reset()
+        AddTrade(1001, 2, 6001000, "TM01", "CLI1", "TM02", "OWN")
+        AddTrade(1002, 2, 6035000, "TM02", "OWN", "TM01", "CLI1")
+        Dim Idx As Integer = Utility.GetSpreadSeriesIndex(1001, 1002)
+        SyncLock TradingServer.Data
+            TradingServer.Data.Orders.Add(New ExOrder With {.Id = "ORD900003", .Trader = "TM02", .Side = "S", .OrderType = "L", .Duration = "GFD", .ClientType = "O",
+                                          .ClientCode = "OWN", .Status = "P", .ContractId = 1002, .OrgQty = 2, .PendQty = 2, .Price = 6040000, .Time = Date.Now})
+        End SyncLock
+        Assert.True(Exchange.WaitFor(Function() Init.SpreadSeriesArr(Idx).SpreadPriceArr(0).BQty > 0), "far month offer")
+        Main.ClientwisePositionToolStripMenuItem.PerformClick()
+        Dim F As frmQR_ClientwisePosition = Application.OpenForms.OfType(Of frmQR_ClientwisePosition).First
+        Dim File As String = IO.Path.Combine(IO.Path.GetTempPath, "spreads.xls"), Csv As String = IO.Path.ChangeExtension(File, "csv")
+        F.btnQuery.PerformClick()
+        Try
+            F.FillSpreadGrid()
+            Dim Sheet As FarPoint.Win.Spread.SheetView = F.SpreadGrid.Sheets(0)
+            Sheet.ActiveRowIndex = Enumerable.Range(0, Sheet.RowCount).First(Function(R) Sheet.Cells(R, frmQR_ClientwisePosition.cSpreadGrid.ClientCode).Text = "CLI1")
+            Assert.Equal({"Sidha", "2", "420", "-700"}, {frmQR_ClientwisePosition.cSpreadGrid.BadlaType, frmQR_ClientwisePosition.cSpreadGrid.AvaQty, frmQR_ClientwisePosition.cSpreadGrid.AvaPrice,
+                                                         frmQR_ClientwisePosition.cSpreadGrid.Profit}.Select(Function(C) CStr(Sheet.Cells(Sheet.ActiveRowIndex, C).Value)))
+            F.tsmiCmsSFBestPrice.PerformClick()
+            Assert.StartsWith("Square Off @Best Price order placed", F.lblReplyText.Text)
+            Main.SpreadOrderBookPendingToolStripMenuItem.PerformClick()
+            Dim Book As frmPendingSpreadOrders = Global.SELDAREX.My.MyProject.Forms.frmPendingSpreadOrders
+            With Book.MainGrid.Sheets(0)
+                Assert.Contains("Ulta 2 420.00", Enumerable.Range(0, .RowCount).Select(Function(R) String.Join(" ", .Cells(R, frmPendingSpreadOrders.cMainGrid.BadlaType).Text,
+                                                                                                            .Cells(R, frmPendingSpreadOrders.cMainGrid.RemQty).Text, .Cells(R, frmPendingSpreadOrders.cMainGrid.Price).Text)))
+            End With
+            Book.Close()
+
+            Export(F.ExportToMSExcelToolStripMenuItem, "Save Formatted Excel", File)
+            Dim Cells = XElement.Load(File).Descendants.Where(Function(E) E.Name.LocalName = "Row").Select(Function(R) R.Descendants.Where(Function(E) E.Name.LocalName = "Data").Select(Function(D) D.Value).ToList).ToList
+            Assert.Equal(Sheet.RowCount, Cells.Count)
+            Assert.Contains(Cells, Function(C) C(frmQR_ClientwisePosition.cSpreadGrid.ClientCode) = "CLI1" AndAlso C(frmQR_ClientwisePosition.cSpreadGrid.Profit) = "-700")
+            ' Export to CSV, named as the export window's flags know it: the header, then the rows.
+            Export(F.ToolStripMenuItem3, "Save Formatted CSV With Headers", Csv)
+            Assert.Equal(Sheet.RowCount + 1, IO.File.ReadAllLines(Csv).Length)
+        Finally
+            F.Close()
+            IO.File.Delete(File)
+            IO.File.Delete(Csv)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub MarketSummaryShowsTheDayOfEachContract()
         Exchange.Reset()
