@@ -673,9 +673,11 @@ Partial Public Class frmQR_ClientwisePosition
         Dim Cmd As OleDb.OleDbCommand
         Dim SQLStr As String
         Dim ClientCode As String
+        Dim OrderQty As Integer
         Dim Success As Boolean = True
         With SpreadGrid.Sheets(0)
             ClientCode = Trim(.Cells(RowPos, cSpreadGrid.ClientCode).Text)
+            OrderQty = .Cells(RowPos, If(BestPriceFlag, cSpreadGrid.AvaQty, cSpreadGrid.MaxQty)).Value
             SQLStr = "INSERT INTO SpreadOrders(BadlaType, SpreadSeriesId, NrMthSeriesId, NrMthSeriesPrice, FrMthSeriesId, FrMthSeriesPrice, Qty,RemQty, Price, ClientType, ClientCode,Retention, Days, OrdType, OrdDateTime,UnderProcessFlag, TraderCode, MemberCode,OrderId, LastGroupNo, DelFlag)"
             SQLStr = SQLStr & " VALUES(@BadlaType, @SpreadSeriesId, @NrMthSeriesId, @NrMthSeriesPrice, @FrMthSeriesId, @FrMthSeriesPrice, @Qty,@RemQty, @Price, @ClientType, @ClientCode,@Retention, @Days, @OrdType, @OrdDateTime,@UnderProcessFlag,@TraderCode,@MemberCode,@OrderId, @LastGroupNo,@DelFlag)"
             ' OleDb binds parameters by the order they are added, so they follow the placeholders.
@@ -687,8 +689,8 @@ Partial Public Class frmQR_ClientwisePosition
             Cmd.Parameters.AddWithValue("@NrMthSeriesPrice", 0D)
             Cmd.Parameters.AddWithValue("@FrMthSeriesId", CInt(.Cells(RowPos, cSpreadGrid.FrMthSeriesId).Value))
             Cmd.Parameters.AddWithValue("@FrMthSeriesPrice", 0D)
-            Cmd.Parameters.AddWithValue("@Qty", CInt(.Cells(RowPos, If(BestPriceFlag, cSpreadGrid.AvaQty, cSpreadGrid.MaxQty)).Value))
-            Cmd.Parameters.AddWithValue("@RemQty", CInt(.Cells(RowPos, If(BestPriceFlag, cSpreadGrid.AvaQty, cSpreadGrid.MaxQty)).Value))
+            Cmd.Parameters.AddWithValue("@Qty", OrderQty)
+            Cmd.Parameters.AddWithValue("@RemQty", OrderQty)
             Cmd.Parameters.AddWithValue("@Price", CDec(.Cells(RowPos, If(BestPriceFlag, cSpreadGrid.AvaPrice, cSpreadGrid.MaxPrice)).Value))
             Cmd.Parameters.AddWithValue("@ClientType", IIf(ClientCode.ToUpper = "OWN", "O", "N"))
             ' The spread monitor sends the code as 12 bytes, as frmOrderSpread stores it.
