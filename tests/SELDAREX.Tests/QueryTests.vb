@@ -115,7 +115,7 @@ Public Class QueryTests
             Book.Close()
 
             Export(F.ExportToMSExcelToolStripMenuItem, "Save Formatted Excel", File)
-            Dim Cells = XElement.Load(File).Descendants.Where(Function(E) E.Name.LocalName = "Row").Select(Function(R) R.Descendants.Where(Function(E) E.Name.LocalName = "Data").Select(Function(D) D.Value).ToList).ToList
+            Dim Cells = ExcelRows(File)
             Assert.Equal(Sheet.RowCount, Cells.Count)
             Assert.Contains(Cells, Function(C) C(frmQR_ClientwisePosition.cSpreadGrid.ClientCode) = "CLI1" AndAlso C(frmQR_ClientwisePosition.cSpreadGrid.Profit) = "-700")
             ' Export to CSV, named as the export window's flags know it: the header, then the rows.
@@ -404,6 +404,11 @@ Public Class QueryTests
         Assert.True(IO.File.Exists(File), File)
     End Sub
 
+    ''' <summary>The cells' texts of an exported Excel file (SpreadsheetML), row by row.</summary>
+    Private Shared Function ExcelRows(ByVal File As String) As List(Of List(Of String))
+        Return XElement.Load(File).Descendants.Where(Function(E) E.Name.LocalName = "Row").Select(Function(R) R.Descendants.Where(Function(E) E.Name.LocalName = "Data").Select(Function(D) D.Value).ToList).ToList
+    End Function
+
     <Fact>
     Public Sub ExportWritesTheRowsShownToExcelAndXml()
         Exchange.Reset()
@@ -412,8 +417,7 @@ Public Class QueryTests
         Try
             Dim Code As String = Init.SeriesArr(Utility.FindSeriesArrIndex(1001)).SeriesCode
             Export(F.MnuExpToxlswithHD, "Save Formatted Excel with Headers", IO.Path.Combine(Dir, "summary.xls"))
-            Dim Book As XElement = XElement.Load(IO.Path.Combine(Dir, "summary.xls"))
-            Dim Cells = Book.Descendants.Where(Function(E) E.Name.LocalName = "Row").Select(Function(R) R.Descendants.Where(Function(E) E.Name.LocalName = "Data").Select(Function(D) D.Value).ToList).ToList
+            Dim Cells = ExcelRows(IO.Path.Combine(Dir, "summary.xls"))
             ' The header row (the bound table's columns), then the contracts shown, with their volume.
             Assert.Equal("SeriesCode", Cells(0)(frmQR_MarketSummary.cMainGrid.SeriesCode))
             Assert.Equal(Rows(F) + 1, Cells.Count)
