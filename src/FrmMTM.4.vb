@@ -405,10 +405,12 @@ Partial Public Class frmMTM
         If NumBytes = RetResp.Length Then
             ' Message has been sent
             UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get Group Trades Query Sent, Waiting for Reply !")
+            Timer1.Start()
             ExitFlag = False
             ArrInitialized = False
             While Not ExitFlag
                 If Me.Tag.GetType.IsArray Then
+                    Timer1.Stop()
                     ReplyArr = Me.Tag
                     Me.Tag = New Button
                     If Not ArrInitialized Then
@@ -419,9 +421,11 @@ Partial Public Class frmMTM
                         Array.Copy(ReplyArr, 0, TempReply, TempReply.GetLength(0) - ReplyArr.GetLength(0), ReplyArr.GetLength(0))
                     End If
                     ArrInitialized = True
+                    Timer1.Start()
                 End If
                 Application.DoEvents()
             End While
+            Timer1.Stop()
             ' As with client positions, SocketRcvArr replaces the gathered chunks, and an empty
             ' array means no data.
             TempReply = SocketRcvArr
