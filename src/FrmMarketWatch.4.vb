@@ -507,7 +507,7 @@ Partial Public Class frmMarketwatch
         End With
 
         ' sender is passed on because this one handler serves all six export menu items.
-        SetExportFlagTrue(sender, FormName, xNewTable, tmpTable)
+        SetExportFlagTrue(sender, FormName, xNewTable, xTable)
         frmExport.ShowDialog()
 
     End Sub
