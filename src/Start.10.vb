@@ -160,7 +160,8 @@ Partial Public Class Start
                     ' Character 16 is where the name starts after the 15-character "Market Watch [
                     ' " prefix, and the last two characters " ]" are dropped. For example, "Market
                     ' Watch [ GOLD ]" is saved as "GOLD".
-                    nm = Mid(fr.Text, 16)
+                    ' A DC window's name starts at character 20, after "Market Watch (DC)[ ".
+                    nm = Mid(fr.Text, IIf(Mid(fr.Text, 1, 19) = "Market Watch (DC)[ ", 20, 16))
                     nm = Microsoft.VisualBasic.Left(nm, Len(nm) - 2)
 
                     str = str & nm & ","
