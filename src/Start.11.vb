@@ -314,7 +314,7 @@ Partial Public Class Start
                     sb.Append(sDetail(1).ToString & "|")
                     sb.Append(sDetail(2).ToString & "|")
                     sb.Append(sDetail(3).ToString & "|")
-                    sb.Append("1|")
+                    sb.Append(RetReasonId.ToString.Trim & "|")
                     sb.Append(sDetail(4).ToString & "|")
                     sb.Append(sDetail(5).ToString & "|")
                     sb.Append(sDetail(8).ToString & "|")
