@@ -369,9 +369,9 @@ ExitProc1:
 
     Private Sub TempTCP_OnDataArrival(ByVal NoBytes As Integer, ByVal QLen As Integer) Handles TempTCP.OnDataArrival
         Dim TempArr As Byte() = New Byte(-1) {}
-        ' Fewer than 4 queued bytes are not enough to act on. The handler returns and waits for
-        ' the next arrival.
-        If QLen < 4 Then Exit Sub
+        ' Fewer than 131 queued bytes do not hold the whole reply (the port ends at offset 131).
+        ' The handler returns and waits for the next arrival.
+        If QLen < 131 Then Exit Sub
         Dim TempFetch As Integer
         Dim ErrCode As Integer
         Dim ErrMsg As String
