@@ -272,7 +272,7 @@ Partial Public Class Start
         frmMarketwatchDC.FillWMConfSeriesGrid(objfrm)
         frmMarketwatchDC.FillWMConfColSel(objfrm)
         frmMarketwatchDC.FillWMConfColor(objfrm)
-        frmMarketwatch.MarketModiFlag = False
+        frmMarketwatchDC.MarketModiFlag = False
         With objfrm
             .TabControl1.SelectedIndex = 0
             .tmpfrmMW = frmMarketwatchDC
