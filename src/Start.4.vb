@@ -504,7 +504,7 @@ Partial Public Class Start
                         IndexStr = IndexStr & vbCrLf
                         ' A headline that IsNewsExist reports as present is not appended again.
                         ' The news pane update and the priority popup still happen.
-                        If Not IsNewsExist(Utility.GetNumber(ReplyArr, 26, 4)) Then
+                        If Not IsNewsExist(Utility.GetNumber(ReplyArr, 24, 4)) Then
                             My.Computer.FileSystem.WriteAllText(PathStr & "\" & NEWSHDLNFileName, IndexStr, True)
                         End If
                         ' Only priority 1 raises a popup, and it shows the untrimmed 40-byte
