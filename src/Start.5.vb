@@ -15,7 +15,7 @@ Partial Public Class Start
     ''' before printing starts.
     ''' </summary>
     Private Sub pdoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
-        Me.Font = New Font("Courier New", 7)
+        Using printFont As New Font("Courier New", 7)
         Try
             'Sets the value of charactersOnPage to the number of characters  
             'of stringToPrint that will fit within the bounds of the page. 
@@ -33,8 +33,14 @@ Partial Public Class Start
                 ' The top and bottom margins come off the height; only the right margin comes off
                 ' the width. On an 827 x 1169 paper size this gives a width of 817 and a height of
                 ' 1109.
-                layoutheight = Pdoc.DefaultPageSettings.PaperSize.Height - topmargin - bottommargin
-                layoutwidth = Pdoc.DefaultPageSettings.PaperSize.Width - rightmargin
+                Static paperHeight As Int32
+                Static paperWidth As Int32
+                If intCurrentChar = 0 Then
+                    paperHeight = Pdoc.DefaultPageSettings.PaperSize.Height
+                    paperWidth = Pdoc.DefaultPageSettings.PaperSize.Width
+                End If
+                layoutheight = paperHeight - topmargin - bottommargin
+                layoutwidth = paperWidth - rightmargin
 
                 ' In landscape the usable height and width are swapped before the layout box is
                 ' built.
@@ -50,7 +56,7 @@ Partial Public Class Start
 
                 'Set them back
                 Pdoc.DefaultPageSettings.PaperSize = New System.Drawing.Printing.PaperSize("A4", layoutwidth, layoutheight)
-                linesPerPage = layoutheight / Me.Font.Height
+                linesPerPage = layoutheight / printFont.Height
 
 
                 'The area of the page that the text is printed in
@@ -64,15 +70,15 @@ Partial Public Class Start
                 Dim linesFilled As Integer
                 'Retrieves the number of characters that fit within the page for the given settings. 
                 'Only intCurrentChar changes between pages, and will cause MeasureString to return different values. 
-                e.Graphics.MeasureString(OutStr.Substring(intCurrentChar), Me.Font, New System.Drawing.SizeF(layoutwidth, layoutheight), aFormat, charsFitted, linesFilled)
+                e.Graphics.MeasureString(OutStr.Substring(intCurrentChar), printFont, New System.Drawing.SizeF(layoutwidth, layoutheight), aFormat, charsFitted, linesFilled)
                 'Actually prints the page of text, from the first character (The one not printed to the previous page) 
                 'Through the last character that fits on the current page. If all the text fits on a page, this is redundant, but It's done on every page because it  
                 'Causes the next page to begin from the point following the last character on this page. 
-                e.Graphics.DrawString(OutStr.Substring(intCurrentChar), Me.Font, Brushes.DarkGreen, aLayoutRectangle, aFormat)
+                e.Graphics.DrawString(OutStr.Substring(intCurrentChar), printFont, Brushes.DarkGreen, aLayoutRectangle, aFormat)
                 'Advances the value of intCurrentChar to the next page to the next point after the last character printed, so printing will not repeat text. 
                 intCurrentChar += charsFitted
                 'If there are characters remaining (there are more than can fit on the page) Then Set HasMorePages to True (causes PrintPage to be called again) 
-                If intCurrentChar < OutStr.Length - 1 Then
+                If intCurrentChar < OutStr.Length Then
                     e.HasMorePages = True
                 Else
                     'Otherwise, set HasMorePages to False (back to default) So PrintPage wont be called again, 
@@ -86,6 +92,7 @@ Partial Public Class Start
             ' default of False, so the print job ends after this page.
             MessageBox.Show("An error occurred while trying to load the document for Print " & "Make sure you currently have access to a printer. A printer must be connected And accessible for Print Preview to work.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
+        End Using
     End Sub
 
     ''' <summary>
@@ -131,30 +138,30 @@ Partial Public Class Start
         ' ReplyArr must hold at least 79 bytes, because byte 78 is read here. "B" fills the
         ' bought-from columns; anything else fills the sold-to side.
         If System.Text.Encoding.UTF8.GetString(ReplyArr, 78, 1) = "B" Then
-            OutStr = OutStr & Utility.GetNumber(ReplyArr, 34, 4).ToString.Trim
+            OutStr = OutStr & Utility.PadR(Utility.GetNumber(ReplyArr, 34, 4).ToString.Trim, 10)
             ' The value at offset 38 is divided by 100, so 12345 prints as 123.45.
-            OutStr = OutStr & Utility.GetNumber(ReplyArr, 38, 4) / 100
-            OutStr = OutStr & Utility.GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, 42, 16))
-            OutStr = OutStr & Utility.GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, 58, 12))
-            OutStr = OutStr & Utility.GetSeriesCode(Utility.GetNumber(ReplyArr, 26, 4))
-            OutStr = OutStr & ""
-            OutStr = OutStr & ""
-            OutStr = OutStr & ""
-            OutStr = OutStr & Utility.GetNumber(ReplyArr, 30, 4).ToString.Trim
+            OutStr = OutStr & Utility.PadL((Utility.GetNumber(ReplyArr, 38, 4) / 100).ToString, 10)
+            OutStr = OutStr & Utility.PadR(Utility.GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, 42, 16)), 10)
+            OutStr = OutStr & Utility.PadR(Utility.GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, 58, 12)), 20)
+            OutStr = OutStr & Utility.PadR(Utility.GetSeriesCode(Utility.GetNumber(ReplyArr, 26, 4)), 10)
+            OutStr = OutStr & Utility.PadL("", 10)
+            OutStr = OutStr & Utility.PadR("", 10)
+            OutStr = OutStr & Utility.PadR("", 30)
+            OutStr = OutStr & Utility.PadR(Utility.GetNumber(ReplyArr, 30, 4).ToString.Trim, 10)
             ' Mid is 1-based, so this keeps the 8 characters that start at the 12th character of
             ' the time string.
-            OutStr = OutStr & Mid(Utility.GetTimeStr(System.Text.Encoding.UTF8.GetString(ReplyArr, 70, 8), False), 12, 8)
+            OutStr = OutStr & Utility.PadR(Mid(Utility.GetTimeStr(System.Text.Encoding.UTF8.GetString(ReplyArr, 70, 8), False), 12, 8), 10)
         Else
-            OutStr = OutStr & ""
-            OutStr = OutStr & ""
-            OutStr = OutStr & ""
-            OutStr = OutStr & Utility.GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, 58, 12))
-            OutStr = OutStr & Utility.GetSeriesCode(Utility.GetNumber(ReplyArr, 26, 4))
-            OutStr = OutStr & Utility.GetNumber(ReplyArr, 34, 4).ToString.Trim
-            OutStr = OutStr & Utility.GetNumber(ReplyArr, 38, 4) / 100
-            OutStr = OutStr & Utility.GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, 42, 16))
-            OutStr = OutStr & Utility.GetNumber(ReplyArr, 30, 4).ToString.Trim
-            OutStr = OutStr & Mid(Utility.GetTimeStr(System.Text.Encoding.UTF8.GetString(ReplyArr, 70, 8), False), 12, 8)
+            OutStr = OutStr & Utility.PadR("", 10)
+            OutStr = OutStr & Utility.PadL("", 10)
+            OutStr = OutStr & Utility.PadR("", 10)
+            OutStr = OutStr & Utility.PadR(Utility.GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, 58, 12)), 20)
+            OutStr = OutStr & Utility.PadR(Utility.GetSeriesCode(Utility.GetNumber(ReplyArr, 26, 4)), 10)
+            OutStr = OutStr & Utility.PadL(Utility.GetNumber(ReplyArr, 34, 4).ToString.Trim, 10)
+            OutStr = OutStr & Utility.PadR((Utility.GetNumber(ReplyArr, 38, 4) / 100).ToString, 10)
+            OutStr = OutStr & Utility.PadR(Utility.GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, 42, 16)), 30)
+            OutStr = OutStr & Utility.PadR(Utility.GetNumber(ReplyArr, 30, 4).ToString.Trim, 10)
+            OutStr = OutStr & Utility.PadR(Mid(Utility.GetTimeStr(System.Text.Encoding.UTF8.GetString(ReplyArr, 70, 8), False), 12, 8), 10)
         End If
 
         ''****************  Main Call which sends the slip to our Printer
@@ -278,6 +285,7 @@ Partial Public Class Start
             .txtMWName.Text = ""
         End With
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
 
