@@ -95,8 +95,8 @@ Partial Public Class Start
                 If i = 5 Then Clnt_HeaderRowBG_B = CByte(Val(HeadRowFGBG))
             Next
 
-            .lblHBG.BackColor = Color.FromArgb(Clnt_HeaderRowFG_R, Clnt_HeaderRowFG_G, Clnt_HeaderRowFG_B)
-            .lblHDFG.BackColor = Color.FromArgb(Clnt_HeaderRowBG_R, Clnt_HeaderRowBG_G, Clnt_HeaderRowBG_B)
+            .lblHBG.BackColor = Color.FromArgb(Clnt_HeaderRowBG_R, Clnt_HeaderRowBG_G, Clnt_HeaderRowBG_B)
+            .lblHDFG.BackColor = Color.FromArgb(Clnt_HeaderRowFG_R, Clnt_HeaderRowFG_G, Clnt_HeaderRowFG_B)
 
             'Load Odd Row Color
             HeadRowFGBG = xMW.NOR_ROW_FG_BG_ODD.ToString()
@@ -112,8 +112,8 @@ Partial Public Class Start
                 If i = 5 Then Clnt_NormalOddBG_B = CByte(Val(HeadRowFGBG))
             Next
 
-            .lblBackColor.BackColor = Color.FromArgb(Clnt_NormalOddFG_R, Clnt_NormalOddFG_G, Clnt_NormalOddFG_B)
-            .lblForeColor.BackColor = Color.FromArgb(Clnt_NormalOddBG_R, Clnt_NormalOddBG_G, Clnt_NormalOddBG_B)
+            .lblBackColor.BackColor = Color.FromArgb(Clnt_NormalOddBG_R, Clnt_NormalOddBG_G, Clnt_NormalOddBG_B)
+            .lblForeColor.BackColor = Color.FromArgb(Clnt_NormalOddFG_R, Clnt_NormalOddFG_G, Clnt_NormalOddFG_B)
 
             'Load Even Row Color
             HeadRowFGBG = xMW.NOR_ROW_FG_BG_EVEN.ToString()
@@ -129,8 +129,8 @@ Partial Public Class Start
                 If i = 5 Then Clnt_NormalEvenBG_B = CByte(Val(HeadRowFGBG))
             Next
 
-            .lblERBG.BackColor = Color.FromArgb(Clnt_NormalEvenFG_R, Clnt_NormalEvenFG_G, Clnt_NormalEvenFG_B)
-            .lblERowFG.BackColor = Color.FromArgb(Clnt_NormalEvenBG_R, Clnt_NormalEvenBG_G, Clnt_NormalEvenBG_B)
+            .lblERBG.BackColor = Color.FromArgb(Clnt_NormalEvenBG_R, Clnt_NormalEvenBG_G, Clnt_NormalEvenBG_B)
+            .lblERowFG.BackColor = Color.FromArgb(Clnt_NormalEvenFG_R, Clnt_NormalEvenFG_G, Clnt_NormalEvenFG_B)
 
             'Load Sel Row Color
             HeadRowFGBG = xMW.SEL_ROW_FG_BG.ToString()
@@ -146,8 +146,8 @@ Partial Public Class Start
                 If i = 5 Then Clnt_SelectedRowBG_B = CByte(Val(HeadRowFGBG))
             Next
 
-            .lblSRowBG.BackColor = Color.FromArgb(Clnt_SelectedRowFG_R, Clnt_SelectedRowFG_G, Clnt_SelectedRowFG_B)
-            .lblSRowFG.BackColor = Color.FromArgb(Clnt_SelectedRowBG_R, Clnt_SelectedRowBG_G, Clnt_SelectedRowBG_B)
+            .lblSRowBG.BackColor = Color.FromArgb(Clnt_SelectedRowBG_R, Clnt_SelectedRowBG_G, Clnt_SelectedRowBG_B)
+            .lblSRowFG.BackColor = Color.FromArgb(Clnt_SelectedRowFG_R, Clnt_SelectedRowFG_G, Clnt_SelectedRowFG_B)
 
             ' These check boxes are only ever set here, never cleared. Only the exact text "Y"
             ' counts; "y" or "Yes" leaves them as they were.
@@ -166,7 +166,7 @@ Partial Public Class Start
                     For i = 0 To .SeriesGrid.Sheets(0).Rows.Count - 1
                         If .SeriesGrid.Sheets(0).Cells(i, 2).Text = Selstr(col) Then
                             .SeriesGrid.Sheets(0).Cells(i, 0).Value = True
-                        Else
+                        ElseIf col = 0 Then
                             .SeriesGrid.Sheets(0).Cells(i, 0).Value = False
                         End If
                     Next
@@ -178,7 +178,7 @@ Partial Public Class Start
                 For i = 0 To .ExpGrid.Sheets(0).Rows.Count - 1
                     If .ExpGrid.Sheets(0).Cells(i, 1).Text = SelCol(col) Then
                         .ExpGrid.Sheets(0).Cells(i, 0).Value = True
-                    Else
+                    ElseIf col = 0 Then
                         .ExpGrid.Sheets(0).Cells(i, 0).Value = False
                     End If
                 Next
