@@ -184,6 +184,7 @@ Partial Module Utility
             settings.IgnoreComments = True
             If System.IO.File.Exists(FileNameStr) = True Then
                 reader = XmlReader.Create(FileNameStr, settings)
+                Try
                 ' The list is cleared only after the reader has been created on an existing file.
                 MWDCDet.Clear()
                 While reader.Read
@@ -278,7 +279,9 @@ Partial Module Utility
                         End Select
                     End If
                 End While
-                reader.Close()
+                Finally
+                    reader.Close()
+                End Try
             End If
         End Function
 
