@@ -629,9 +629,9 @@ Partial Module Utility
                 AltDet.Clear()
                 While objReader.Read()
                     If objReader.NodeType <> XmlNodeType.EndElement Then
-                        ' A new AlertMainClass is started for any element whose name begins with
-                        ' "Ale"; fields that follow are assigned to the most recently started one.
-                        If objReader.NodeType = XmlNodeType.Element And Left(objReader.LocalName, 3) = "Ale" Then
+                        ' A new AlertMainClass is started for each entry element directly under the
+                        ' root; fields that follow are assigned to the most recently started one.
+                        If objReader.NodeType = XmlNodeType.Element And objReader.Depth = 1 Then
                             objAlert = New AlertMainClass
                             AltDet.Add(objAlert)
                         End If
