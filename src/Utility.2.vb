@@ -486,7 +486,7 @@ Partial Module Utility
                     Next Ind2
                     SpreadSeriesArr(i).NrMthSeriesIdx = Ind1
 
-                    SpreadSeriesArr(i).NrMthSeriesTickSize = MWArr(Ind1).TickSize
+                    If Ind1 >= 0 Then SpreadSeriesArr(i).NrMthSeriesTickSize = MWArr(Ind1).TickSize
 
                     ReDim SpreadSeriesArr(i).NrMthSeriesArr(4)
 
@@ -502,7 +502,7 @@ Partial Module Utility
                     Next Ind2
                     SpreadSeriesArr(i).FrMthSeriesIdx = Ind1
 
-                    SpreadSeriesArr(i).FrMthSeriesTickSize = MWArr(Ind1).TickSize
+                    If Ind1 >= 0 Then SpreadSeriesArr(i).FrMthSeriesTickSize = MWArr(Ind1).TickSize
                     ReDim SpreadSeriesArr(i).FrMthSeriesArr(4)
                     ReDim SpreadSeriesArr(i).SpreadPriceArr(4)
                     i = i + 1
@@ -579,6 +579,7 @@ Partial Module Utility
 
                 line = sr.ReadLine()
             Loop
+            sr.Close()
 
             For Cnt1 = 0 To arrText.Count - 1
                 line = arrText(Cnt1)
@@ -588,7 +589,6 @@ Partial Module Utility
 
                 MWArr(Ind).ClosePrice = Val(SplitArr(2) * 100)
             Next Cnt1
-            sr.Close()
             Console.ReadLine()
         End If
     End Sub
