@@ -71,7 +71,7 @@ Partial Module Utility
                     If .NrMthSeriesId = Var1 Then
                         SprdChanged = True
                         For Var2 = 0 To 4
-                            If Var2 + 1 <= MWArr(Indx).NoBBO Then
+                            If Var2 + 1 <= GetNumberLE(ByteArr, Fld1 + 116, 4) Then
                                 .NrMthSeriesArr(Var2).BidPrice = GetNumberBothLE(ByteArr, Fld1 + 120 + (Var2 * 20), 4) / 100
                                 .NrMthSeriesArr(Var2).BidQty = GetNumberLE(ByteArr, Fld1 + 124 + (Var2 * 20), 4)
                                 .NrMthSeriesArr(Var2).RemBidQty = .NrMthSeriesArr(Var2).BidQty
@@ -91,7 +91,7 @@ Partial Module Utility
                     If .FrMthSeriesId = Var1 Then
                         SprdChanged = True
                         For Var2 = 0 To 4
-                            If Var2 + 1 <= MWArr(Indx).NoBBO Then
+                            If Var2 + 1 <= GetNumberLE(ByteArr, Fld1 + 116, 4) Then
                                 .FrMthSeriesArr(Var2).BidPrice = GetNumberBothLE(ByteArr, Fld1 + 120 + (Var2 * 20), 4) / 100
                                 .FrMthSeriesArr(Var2).BidQty = GetNumberLE(ByteArr, Fld1 + 124 + (Var2 * 20), 4)
                                 .FrMthSeriesArr(Var2).RemBidQty = .FrMthSeriesArr(Var2).BidQty
