@@ -375,8 +375,8 @@ Partial Module Utility
 
     ''' <summary>
     ''' Reduces a spread order's remaining quantity by Qty and clears its under-process flag in one
-    ''' update, making it eligible for matching again. Database errors are swallowed, so this always
-    ''' returns True. A Qty of 0 only clears the flag.
+    ''' update, making it eligible for matching again. Returns False if the update fails. A Qty of 0
+    ''' only clears the flag.
     ''' </summary>
     Public Function UpdateOrderData(ByVal TranId As Long, ByVal Qty As Integer) As Boolean
 
@@ -393,11 +393,10 @@ Partial Module Utility
 
         Try
             spCancelCommand.ExecuteNonQuery()
+            bRetValue = True
         Catch ex As Exception
-
+            bRetValue = False
         End Try
-
-        bRetValue = True
 
         Return bRetValue                                        'Return Retval
     End Function
