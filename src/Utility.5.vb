@@ -323,7 +323,7 @@ Partial Module Utility
         MWColArr(22).ColWidth = 90
         MWColArr(22).ColCurrIdx = 22
         MWColArr(22).ColDataSize = 0
-        MWColArr(22).ColDataType = GetType(System.Int16).ToString
+        MWColArr(22).ColDataType = GetType(System.Int32).ToString
         MWColArr(22).ColVisible = True
         MWColArr(22).ColAllowDBNull = True
         MWColArr(22).ColScale = 0
@@ -336,7 +336,7 @@ Partial Module Utility
         MWColArr(23).ColWidth = 75
         MWColArr(23).ColCurrIdx = 23
         MWColArr(23).ColDataSize = 0
-        MWColArr(23).ColDataType = GetType(System.Int16).ToString
+        MWColArr(23).ColDataType = GetType(System.Int32).ToString
         MWColArr(23).ColVisible = True
         MWColArr(23).ColAllowDBNull = True
         MWColArr(23).ColScale = 0
@@ -349,7 +349,7 @@ Partial Module Utility
         MWColArr(24).ColWidth = 90
         MWColArr(24).ColCurrIdx = 24
         MWColArr(24).ColDataSize = 0
-        MWColArr(24).ColDataType = GetType(System.Int16).ToString
+        MWColArr(24).ColDataType = GetType(System.Int32).ToString
         MWColArr(24).ColVisible = True
         MWColArr(24).ColAllowDBNull = True
         MWColArr(24).ColScale = 0
