@@ -376,6 +376,7 @@ Partial Module Utility
         Try
             Cmd.ExecuteNonQuery()
         Catch ex As Exception
+            Return False
         End Try
         Return True
     End Function
@@ -515,7 +516,7 @@ Partial Module Utility
                     Else
                         ' An opposite-side fill reduces the held quantity at the current average
                         ' price, and the quantity never drops below 0.
-                        TmpAvgPrice = (TmpPrice / TmpQty)
+                        If TmpQty <> 0 Then TmpAvgPrice = (TmpPrice / TmpQty)
                         TmpQty = TmpQty - Val(Tmpdt.Rows(i)("TrdQty"))
                         If TmpQty < 0 Then TmpQty = 0
                         TmpPrice = TmpQty * TmpAvgPrice
