@@ -194,7 +194,8 @@ Partial Module Utility
         OCmd.Parameters("@OrderId").Value = ""
         OCmd.Parameters.Add(New OleDbParameter("@GroupId", OleDbType.Integer))
         OCmd.Parameters("@GroupId").Value = GroupId
-        ' On any failure the exception is dropped and 0 is returned.
+        ' On any failure the exception is dropped and 0 is returned: the callers log the legs only
+        ' after dispatching them, and must go on to track them.
         Try
             OCmd.ExecuteNonQuery()
             '--------- Select MAx(TranId) to TranId
@@ -216,8 +217,9 @@ Partial Module Utility
         Try
             OCmd.ExecuteNonQuery()
         Catch ex As Exception
+            Return False
         End Try
-        ' True is returned even when the update fails.
+        ' True is returned only when the update succeeds.
         Return True
 
     End Function
@@ -231,6 +233,7 @@ Partial Module Utility
         Try
             OCmd.ExecuteNonQuery()
         Catch ex As Exception
+            Return False
         End Try
         Return True
 
@@ -394,7 +397,7 @@ Partial Module Utility
             Dim LowerPrice As Decimal = LTP * (1 - (Pband / 100))
             Dim UpperPrice As Decimal = LTP * (1 + (Pband / 100))
             If TSize <> 0 Then
-                LowerPrice = LowerPrice + (TSize - (LowerPrice Mod TSize))
+                If LowerPrice Mod TSize <> 0 Then LowerPrice = LowerPrice + (TSize - (LowerPrice Mod TSize))
                 UpperPrice = UpperPrice - (UpperPrice Mod TSize)
             End If
             ' LTP and TSize are in units 100 times those of Price, so the bounds are scaled down
@@ -527,9 +530,9 @@ Partial Module Utility
     Public Function swaps(ByRef lptr As Short) As Boolean
         ' This swaps the two bytes of a 16-bit value. For example, &H1234 becomes &H3412.
         Dim temp As Short = lptr
-        Dim tmp1 As Short = ((temp And &HFF00) >> 8)
+        Dim tmp1 As Integer = ((temp And &HFF00) >> 8)
         tmp1 = tmp1 + (((temp And &HFF)) << 8)
-        lptr = tmp1
+        lptr = CShort(If(tmp1 > 32767, tmp1 - 65536, tmp1))
         Return True
     End Function
     Public Function swaps(ByRef lptr As Byte()) As Boolean
