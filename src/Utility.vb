@@ -259,8 +259,8 @@ Partial Module Utility
         desiredByteArr(1) = tVal / (256 ^ 1)
         tVal = NumVal And &HFF0000
         desiredByteArr(2) = tVal / (256 ^ 2)
-        tVal = NumVal And &HFF000000L
-        desiredByteArr(3) = tVal / (256 ^ 3)
+        tVal = (NumVal >> 24) And &HFF
+        desiredByteArr(3) = tVal
         GetInt2ByteArrLE = desiredByteArr
     End Function
     ''' <summary>
@@ -275,8 +275,8 @@ Partial Module Utility
         desiredByteArr(2) = tVal / (256 ^ 1)
         tVal = NumVal And &HFF0000
         desiredByteArr(1) = tVal / (256 ^ 2)
-        tVal = NumVal And &HFF000000L
-        desiredByteArr(0) = tVal / (256 ^ 3)
+        tVal = (NumVal >> 24) And &HFF
+        desiredByteArr(0) = tVal
         GetInt2ByteArr = desiredByteArr
     End Function
     Function GetSignInt2ByteArr(ByVal NumVal As Integer) As Byte()
@@ -289,23 +289,23 @@ Partial Module Utility
         If tVal <> 0 Then
             desiredByteArr(0) = (Not CByte(tVal)) + 1
         Else
-            desiredByteArr(0) = Not CByte(tVal)
+            desiredByteArr(0) = ((Not CByte(tVal)) + 1) And &HFF
         End If
         tVal = NumVal And &HFF00
-        If tVal <> 0 Then
-            desiredByteArr(1) = Not CByte(tVal / 256)
+        If (NumVal And &HFF) = 0 Then
+            desiredByteArr(1) = ((Not CByte(tVal / 256)) + 1) And &HFF
         Else
             desiredByteArr(1) = Not CByte(tVal / 256)
         End If
         tVal = NumVal And &HFF0000
-        If tVal <> 0 Then
-            desiredByteArr(2) = (Not CByte(tVal / 65536)) + 1
+        If (NumVal And &HFFFF) = 0 Then
+            desiredByteArr(2) = ((Not CByte(tVal / 65536)) + 1) And &HFF
         Else
             desiredByteArr(2) = Not CByte(tVal / 65536)
         End If
         tVal = NumVal And &HFF000000L
-        If tVal <> 0 Then
-            desiredByteArr(3) = (Not CByte(tVal / 16777216)) + 1
+        If (NumVal And &HFFFFFF) = 0 Then
+            desiredByteArr(3) = ((Not CByte(tVal / 16777216)) + 1) And &HFF
         Else
             desiredByteArr(3) = Not CByte(tVal / 16777216)
         End If
@@ -489,7 +489,7 @@ Partial Module Utility
     Function GetDateStr(ByVal TimeStr As String)
         Dim c As String
         c = ""
-        If Len(TimeStr) >= 5 Then
+        If Len(TimeStr) >= 4 Then
             c = c & Format(Asc(Mid(TimeStr, 4, 1)), "00") & "-"
             c = c & Format(Asc(Mid(TimeStr, 3, 1)), "00") & "-"
             c = c & Format(Asc(Mid(TimeStr, 1, 1)) * 100 + Asc(Mid(TimeStr, 2, 1)), "0000") & " "
