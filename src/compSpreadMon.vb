@@ -101,6 +101,7 @@ Public Class compSpreadMon
 		UMSRouteObj.RegisterUMSType(1604)	'Trade Messages
 		UMSRouteObj.RegisterUMSType(1301)	'Order Reply
 
+		Init.NIML_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
 		Init.NIML_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
 
 		SpreadTimer = New System.Windows.Forms.Timer()
@@ -110,6 +111,7 @@ Public Class compSpreadMon
 	End Sub
 
 	Public Sub StopSpreadMon()
+		Init.NIML_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
 		If SpreadTimer IsNot Nothing Then
 			SpreadTimer.Stop()
 			SpreadTimer.Dispose()
@@ -440,6 +442,7 @@ Public Class compSpreadMon
 			' reads and writes it by index.
 			If gSquareOffFlag Then
 				PlacePFRKOrder(OrdArrIdx)
+				OrdDet = OrdArr.Item(OrdArrIdx)
 			End If
 			' With gSpreadAttemptOnce the full spread quantity is recorded, otherwise only tmpQty.
 			If gSpreadAttemptOnce Then
