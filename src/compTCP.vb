@@ -36,6 +36,9 @@ Public Class compTCP
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            If Not (sockTimer Is Nothing) Then sockTimer.Dispose()
+            sockTimer = Nothing
+            If Not (tcpSock Is Nothing) Then tcpSock.Close()
         End If
         MyBase.Dispose(disposing)
     End Sub
@@ -79,6 +82,8 @@ Public Class compTCP
             ' Connecting again while connected shuts the old connection down first, which also
             ' stops polling.
             If tcpSock.Connected Then DisConnect()
+            tcpSock.Close()
+            tcpSock = CreateSocket()
             tcpSock.Connect(ConnIP, ConnPort)
             ' The timer is created only here, so StartReceive and DisConnect must follow a
             ' successful Connect. It stays stopped until StartReceive.
@@ -90,6 +95,17 @@ Public Class compTCP
             Me.LastSockErr = SockExep
             Return False
         End Try
+    End Function
+
+    Private Function CreateSocket() As Socket
+        Dim s As New System.Net.Sockets.Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
+        s.ExclusiveAddressUse = False
+        s.Blocking = True
+        s.ReceiveTimeout = 500
+        s.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+        s.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.KeepAlive, True)
+        s.ReceiveBufferSize = 100000
+        Return s
     End Function
 
     Public Function DisConnect() As Boolean
@@ -166,7 +182,8 @@ Public Class compTCP
             RaiseEvent OnDataArrival(NoRecvByte, RecQueue.CQ_Length)
         End If
 
-        sockTimer.Start()
+        ' A handler of OnDataArrival may have disposed this component; polling then stays stopped.
+        If Not (sockTimer Is Nothing) Then sockTimer.Start()
     End Sub
 
     Public Sub StartReceive()
