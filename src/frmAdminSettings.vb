@@ -141,10 +141,13 @@ Public Class frmAdminSettings
 					txtBuyMktLot.Enabled = False
 					txtSellMktLot.Enabled = False
 					GrpAllow.Enabled = False
+					ModiFlag = 0
 					MainGrid.Focus()
 				End If
 			Case Keys.Insert
-				btnAdd_Click(sender, New System.EventArgs)
+				If btnAdd.Enabled Then
+					btnAdd_Click(sender, New System.EventArgs)
+				End If
 			Case Else
 				Exit Sub
 		End Select
@@ -768,7 +771,7 @@ Public Class frmAdminSettings
 	End Sub
     ''' <summary>
     ''' Ends the QuerySettings wait when the message carries PacketReplyId at bytes 24 to 27.
-    ''' ExitFlag is read only by that loop.
+    ''' ExitFlag is also read by the SetAdminSettings wait.
     ''' </summary>
     Private Sub UMSRouteObj_UMSArrived(ByVal UMSType As Integer) Handles UMSRouteObj.UMSArrived
         Dim ReplyArr(-1) As Byte
@@ -877,7 +880,7 @@ Public Class frmAdminSettings
             End If
             If FindStr.Length <> 0 Then
                 foundFlag = w_cbobox.FindString(FindStr)
-                If Not foundFlag = 0 Then
+                If foundFlag <> -1 Then
                     w_cbobox.SelectedIndex = foundFlag
                 End If
                 e.Handled = True
@@ -1003,7 +1006,7 @@ Public Class frmAdminSettings
         Call QuerySettings()
     End Sub
     ''' <summary>
-    ''' Matches only SetAdminQueryReply. It sets ExitFlag, which only the QuerySettings loop reads.
+    ''' Matches only SetAdminQueryReply. It sets ExitFlag, which ends the SetAdminSettings wait.
     ''' </summary>
     Private Sub SetUMSRouteObj_UMSArrived(ByVal UMSType As Integer) Handles SetUMSRouteObj.UMSArrived
         Dim ReplyArr(-1) As Byte
@@ -1087,6 +1090,7 @@ Public Class frmAdminSettings
 
         Dim tBtn As New Button
         Me.Tag = tBtn
+        ExitFlag = False
         If Init.MITAREN_MsgBridge.DispatchMsg(SndArr, SetAdminQueryRequest, SetAdminQueryReply, Me, False, True) = SndArr.Length Then
             Call Utility.UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Warning, "Set Admin Query Request, Waiting for Reply !")
             ' Disables the button of the running action so it cannot be submitted again during the
@@ -1098,14 +1102,16 @@ Public Class frmAdminSettings
             Else
                 btnDel.Enabled = False
             End If
-            ' Waits for the reply array in Tag. Unlike QuerySettings, this loop does not look at
+            ' Waits for the reply array in Tag, or until SetUMSRouteObj_UMSArrived sets
             ' ExitFlag.
-            Do Until Me.Tag.GetType().IsArray
+            Do Until Me.Tag.GetType().IsArray Or ExitFlag
                 Application.DoEvents()
             Loop
-            ReplyArr = Me.Tag
+            If Me.Tag.GetType().IsArray Then
+                ReplyArr = Me.Tag
+            End If
             Me.Tag = Nothing
-            If Utility.UpdateFBStatus(lblReplyImage, lblReplyText, ReplyArr) = Init.eFBStatus.eFBStatus_Success Then
+            If ReplyArr.Length > 0 AndAlso Utility.UpdateFBStatus(lblReplyImage, lblReplyText, ReplyArr) = Init.eFBStatus.eFBStatus_Success Then
                 ' Reply code at byte 8, the same offset as FldReply.RepCode. Zero means success,
                 ' and the grid is then reloaded from the server rather than edited locally.
                 If Utility.GetNumber(ReplyArr, 8, 4) = 0 Then
