@@ -108,8 +108,8 @@ Public Class frmAlert
             For i = 1 To InstClientArr.GetLength(0) - 3
                 cmbClientCode.Items.Add(InstClientArr(i).ClientCode)
             Next
-            ' This needs at least one client in that range, since the first item is selected here.
-            cmbClientCode.SelectedIndex = 0
+            ' The first item is selected only when that range holds at least one client.
+            If cmbClientCode.Items.Count > 0 Then cmbClientCode.SelectedIndex = 0
         End If
     End Sub
 
