@@ -129,20 +129,20 @@ Public Class frmAssetView
         tInputMap5 = MainGrid.GetInputMap(FarPoint.Win.Spread.InputMapMode.WhenAncestorOfFocused)
         tInputMap5.Put(New FarPoint.Win.Spread.Keystroke(Keys.Escape, Keys.None), FarPoint.Win.Spread.SpreadActions.None)
 
-        ' The percentage columns (1 to 5) show whole numbers up to 999.
-        tP7.DecimalPlaces = 0
+        ' The percentage columns (1 to 5) show two decimals up to 999.
+        tP7.DecimalPlaces = 2
         tP7.MaximumValue = 999
 
-        tP3.DecimalPlaces = 0
+        tP3.DecimalPlaces = 2
         tP3.MaximumValue = 999
 
-        tP4.DecimalPlaces = 0
+        tP4.DecimalPlaces = 2
         tP4.MaximumValue = 999
 
-        tP5.DecimalPlaces = 0
+        tP5.DecimalPlaces = 2
         tP5.MaximumValue = 999
 
-        tP6.DecimalPlaces = 0
+        tP6.DecimalPlaces = 2
         tP6.MaximumValue = 999
 
         ' The value and IM columns (6 to 8) show two decimals up to 999999999999.99.
