@@ -34,6 +34,8 @@ Public Class frmBroadcastTest
 
   Private Sub frmBroadcastTest_Load(sender As Object, e As EventArgs) Handles Me.Load
 
+    Me.KeyPreview = True
+
     'associate the UMS object with the proper message type and register for broadcast messages
     BCastRouteObj.RegisterUMSType(1708)
     ' The Remove in FormClosing undoes this Add with the same object, so the two must stay paired.
