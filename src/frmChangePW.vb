@@ -68,7 +68,7 @@ Public Class frmChangePW
                 OK.Enabled = True
                 If (Utility.UpdateFBStatus(lblReplyImage, lblReplyText, response) = Init.eFBStatus.eFBStatus_Success) Then
                     ' Init.PWStr changes only after the reply reports success.
-                    Init.PWStr = txtNewPW.Text
+                    Init.PWStr = txtNewPW.Text.Trim
                     MsgBox("Password changed Successfully !", MsgBoxStyle.Information, "Change Password Status....")
                     Me.Close()
                 End If
