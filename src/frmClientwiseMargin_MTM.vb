@@ -113,6 +113,7 @@ Public Class frmClientwiseMargin_MTM
 
     Private Sub frmClientwiseMargin_MTM_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Utility.getFormPosition(Me)
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
     ''' <summary>
@@ -1032,7 +1033,7 @@ Public Class frmClientwiseMargin_MTM
             ' 4-byte fields are read with GetNumberBoth and the 8-byte ones with
             ' GetNumberLongBoth. A field that changes between those sizes must also change helper.
             NewRow("AppliedClosePrice") = Utility.GetNumberBoth(ReplyArr, (TmpReclen + eClientWiseMarginMTMReplyDet.AppliedClosePrice), eClientWiseMarginMTMReplyDet.AppliedClosePrice_Len) / 100
-            ' The open position is a plain count and is not divided by 100.
+            ' The open position is a plain count, sent little-endian, and is not divided by 100.
             NewRow("OpenPosition") = Utility.GetNumberBothLE(ReplyArr, (TmpReclen + eClientWiseMarginMTMReplyDet.OpenPosition), eClientWiseMarginMTMReplyDet.OpenPosition_Len)
 
             NewRow("OpenPositionVal") = Utility.GetNumberLongBoth(ReplyArr, (TmpReclen + eClientWiseMarginMTMReplyDet.OpenPositionVal), eClientWiseMarginMTMReplyDet.OpenPositionVal_Len) / 100
