@@ -227,6 +227,8 @@ Public Class frmCollStatus
    End Sub
 
    Private Sub frmCollStatus_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+      ExitFlag = True
+      MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
       getFormPosition(Me)
    End Sub
 
@@ -428,7 +430,7 @@ Public Class frmCollStatus
                lblSearch.Text = Strings.Left(lblSearch.Text, lblSearch.Text.Length - 1)
                If tmpTable.Columns(tmptext).DataType.Name = "String" Then
                   ' Single quotes are doubled so the typed text stays inside the filter literal.
-                  tmpDR = tmpTable.Select(tmptext & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", tmptext & " Asc")
+                  tmpDR = tmpTable.Select(tmptext & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", tmptext & " Asc")
                   If tmpDR.Length > 0 Then
                      MainGrid.Search(0, CStr(tmpDR(0).Item(tmptext)), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, r, n)
                      MainGrid.Sheets(0).ActiveRowIndex = r
@@ -446,7 +448,7 @@ Public Class frmCollStatus
          Case Else
             lblSearch.Text = lblSearch.Text & e.KeyChar
             If tmpTable.Columns(tmptext).DataType.Name = "String" Then
-               tmpDR = tmpTable.Select(tmptext & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", tmptext & " Asc")
+               tmpDR = tmpTable.Select(tmptext & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", tmptext & " Asc")
                If tmpDR.Length > 0 Then
                   MainGrid.Search(0, CStr(tmpDR(0).Item(tmptext)), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, r, n)
                   MainGrid.Sheets(0).ActiveRowIndex = r
@@ -473,6 +475,21 @@ Public Class frmCollStatus
          LastCol = e.NewColumn
       End If
    End Sub
+
+   Private Function EscapeLikeValue(ByVal value As String) As String
+      Dim sb As New System.Text.StringBuilder
+      For Each c As Char In value
+         Select Case c
+            Case "["c, "]"c, "*"c, "%"c
+               sb.Append("[").Append(c).Append("]")
+            Case "'"c
+               sb.Append("''")
+            Case Else
+               sb.Append(c)
+         End Select
+      Next
+      Return sb.ToString()
+   End Function
 
 #End Region
 
