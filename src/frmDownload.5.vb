@@ -425,6 +425,7 @@ Partial Public Class frmDownload
             lblRetInstOrd.Refresh()
             UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
+        Label7.ForeColor = Color.WhiteSmoke
         'Added on 29-5-2015
         lblRetOrderH.ForeColor = Color.WhiteSmoke
         'End of add 29-5-2015
