@@ -563,7 +563,7 @@ Partial Public Class frmDownload
 
     End Sub
     Public Function DL_MarketPicture() As Boolean
-        ' Always returns True.
+        ' Returns False when any market picture query fails.
         DL_MarketPicture = True
         ' Reuses the asset status row for this step. Resetlbls restores the "Asset Details"
         ' caption.
@@ -609,14 +609,20 @@ Partial Public Class frmDownload
         ' Every leg series is queried once before any spread is processed, so ProcessSpreadArr
         ' runs only after all leg replies have gone through ProcessMPReply.
         For i = 0 To BaseSeriesArr.Length - 1
-            QueryMarketPicture(BaseSeriesArr(i))
+            If Not QueryMarketPicture(BaseSeriesArr(i)) Then
+                DL_MarketPicture = False
+            End If
         Next i
 
         For i = 0 To SpreadSeriesArr.Length - 1
             Call ProcessSpreadArr(i)
         Next
-        lblAsset.BackColor = Color.GreenYellow
-        lblAsset.Text = TickSign
+        If DL_MarketPicture Then
+            lblAsset.BackColor = Color.GreenYellow
+            lblAsset.Text = TickSign
+        Else
+            lblAsset.BackColor = Color.Red
+        End If
         lblAsset.Refresh()
     End Function
     ''' <summary>
@@ -627,8 +633,7 @@ Partial Public Class frmDownload
 
         QueryMarketPicture = True
 
-        ' Any exception is swallowed and the function still returns True, so callers cannot tell a
-        ' failed query from a good one.
+        ' Any exception or a missing reply makes the function return False.
         Try
             Dim FBSendArr() As Byte
             Dim FBSeriesArr() As Byte
@@ -643,11 +648,19 @@ Partial Public Class frmDownload
             Me.Tag = New Button 'temp object to use in tag property
             RetCode = MITAREN_MsgBridge.DispatchMsg(FBSendArr, 1452, 1552, Me, True, True)
             If RetCode = FBSendArr.Length Then
-                ' This wait has no ExitFlag or timer check. It ends only when the receive side
-                ' stores a Byte array in Tag.
-                Do Until CType(Me.Tag, [Object]).GetType().IsArray
+                ' This wait ends when the receive side stores a Byte array in Tag, or when
+                ' ExitFlag is set by the timer.
+                ExitFlag = False
+                Me.BBOTimer.Start()
+                Do Until CType(Me.Tag, [Object]).GetType().IsArray OrElse ExitFlag
                     System.Windows.Forms.Application.DoEvents() 'temp object set in rcv thread
                 Loop
+                Me.BBOTimer.Stop()
+                If Not CType(Me.Tag, [Object]).GetType().IsArray Then
+                    MITAREN_MsgBridge.RemoveMsgNode(1552)
+                    QueryMarketPicture = False
+                    Exit Function
+                End If
                 ReplyArr = DirectCast(Me.Tag, Byte())
                 ' Tag is left as Nothing here. The next call sets a new placeholder before
                 ' dispatching, since the loop condition throws on Nothing.
@@ -655,6 +668,7 @@ Partial Public Class frmDownload
                 Call ProcessMPReply(ReplyArr, SeriesId)
             End If
         Catch ex As Exception
+            QueryMarketPicture = False
         End Try
     End Function
 
