@@ -291,7 +291,7 @@ Partial Public Class frmDownload
         Next
 
         For j = 0 To Init.BaseSeriesArr.Length - 1
-            Call QueryMarketPicture_New(Init.BaseSeriesArr(j))
+            If Not QueryMarketPicture_New(Init.BaseSeriesArr(j)) Then DL_MarketPicture_New = False
         Next
 
 
@@ -336,12 +336,11 @@ Partial Public Class frmDownload
                 ReplyArr = Me.Tag
                 Me.Tag = Nothing
 
-                ' Any exception is swallowed, and the function returns True whether or not a reply
-                ' was processed.
+                ' Any exception makes the function return False.
                 ProcessMPReply_New(ReplyArr, SeriesId)
             End If
         Catch ex As Exception
-
+            QueryMarketPicture_New = False
         End Try
     End Function
 
@@ -436,7 +435,7 @@ Partial Public Class frmDownload
         For i = 0 To Init.BaseSeriesArr.Length - 1
             ReDim tmpSeriesId(5)
             tmpSeriesId(0) = Init.BaseSeriesArr(i)
-            Call MWQuery(tmpSeriesId)
+            If Not MWQuery(tmpSeriesId) Then DL_MWQuery = False
         Next
 
 
@@ -509,6 +508,9 @@ Partial Public Class frmDownload
             'To handle Fragmented reply
             MITAREN_MsgBridge.RemoveMsgNode(1553)
         Catch ex As Exception
+            MWQuery = False
+        Finally
+            MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         End Try
     End Function
 
