@@ -364,9 +364,11 @@ Public Class frmErrDailySubmit
             MainGrid.SearchWithDialog(MainGrid.ActiveSheetIndex, "", False, False, False, False, 0, 0)
         End If
         If e.KeyCode = Keys.Enter Then
-            ' Enter unlocks the Status cell of the active row only, and Escape locks it again. The
-            ' Escape branch checks RowCount because an empty sheet has no active row.
-            MainGrid.Sheets(0).Cells.Item(MainGrid.Sheets(0).ActiveRowIndex, cMainGrid.Status).Locked = False
+            ' Enter unlocks the Status cell of the active row only, and Escape locks it again. Both
+            ' branches check RowCount because an empty sheet has no active row.
+            If MainGrid.Sheets(0).RowCount > 0 Then
+                MainGrid.Sheets(0).Cells.Item(MainGrid.Sheets(0).ActiveRowIndex, cMainGrid.Status).Locked = False
+            End If
         End If
         If e.KeyCode = Keys.Escape And MainGrid.Sheets(0).RowCount > 0 Then
             MainGrid.Sheets(0).Cells.Item(MainGrid.Sheets(0).ActiveRowIndex, cMainGrid.Status).Locked = True
@@ -588,6 +590,7 @@ Public Class frmErrDailySubmit
                     ' keeps StatusId 1 and stays pending.
                     If Result = arrSend.Length Then
                         BtnSubmitAll.Enabled = False
+                        btnSubmit.Enabled = False
                         UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Add Error Rectification Request Sent!, Waiting for Reply ....")
                         ' Tag holds a Button until the reply handler puts the reply bytes there,
                         ' and the loop ends only when Tag holds an array. There is no timeout.
@@ -599,6 +602,7 @@ Public Class frmErrDailySubmit
                         Me.Tag = Nothing
                         Start.PostUMSFetchArr.CQ_Append(arrRepSt, arrRepSt.GetLength(0))
                         BtnSubmitAll.Enabled = True
+                        btnSubmit.Enabled = True
                         If UpdateFBStatus(lblReplyImage, lblReplyText, arrRepSt) = eFBStatus.eFBStatus_Success Then
                             ' StatusId 0 marks the trade as accepted. SaveToFile then drops its
                             ' line from the batch file and hides its row, and later submits skip
@@ -741,6 +745,7 @@ Public Class frmErrDailySubmit
                     Result = MITAREN_MsgBridge.DispatchMsg(arrSend, 1225, 1325, Me, True, True)
                     If Result = arrSend.Length Then
                         BtnSubmitAll.Enabled = False
+                        btnSubmit.Enabled = False
                         UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Add Error Rectification Request Sent!, Waiting for Reply ....")
                         While Not Me.Tag.GetType().IsArray
                             Application.DoEvents()
@@ -749,6 +754,7 @@ Public Class frmErrDailySubmit
                         Me.Tag = Nothing
                         Start.PostUMSFetchArr.CQ_Append(arrRepSt, arrRepSt.GetLength(0))
                         BtnSubmitAll.Enabled = True
+                        btnSubmit.Enabled = True
                         If UpdateFBStatus(lblReplyImage, lblReplyText, arrRepSt) = eFBStatus.eFBStatus_Success Then
                             .Cells(i, CInt(cMainGrid.StatusId)).Text = 0
                             Flag = True
