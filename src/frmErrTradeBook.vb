@@ -434,6 +434,7 @@ Public Class frmErrTradeBook
         .Columns(cMainGrid.OrderType).Locked = True
         .Columns(cMainGrid.OrderTime).Locked = True
         .Columns(cMainGrid.OrderDate).Locked = True
+        .Columns(cMainGrid.Status).Locked = True
 
       End With
   End Function
