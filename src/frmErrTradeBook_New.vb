@@ -659,12 +659,12 @@ Public Class frmErrTradeBook_New
         ColTable.Rows.Add(tmpRow)
 
         tmpRow = ColTable.NewRow
-        tmpRow("ColName") = "Order Time"
+        tmpRow("ColName") = "Order Type"
         ColTable.Rows.Add(tmpRow)
 
 
         tmpRow = ColTable.NewRow
-        tmpRow("ColName") = "Order Type"
+        tmpRow("ColName") = "Order Time"
         ColTable.Rows.Add(tmpRow)
 
         tmpRow = ColTable.NewRow
@@ -1179,9 +1179,9 @@ Public Class frmErrTradeBook_New
         Dim tmpRows As DataRow()
 
         Dim Temp As Integer
-        ' Select() returns every table row, including rows hidden after Submit All, so the file is
-        ' rebuilt from all rows that still carry a new client code.
-        tmpRows = tmpTable.Select()
+        ' Rows already accepted (StatusId 0) are left out, so the file is rebuilt from the
+        ' pending rows that still carry a new client code.
+        tmpRows = tmpTable.Select("StatusId <> 0")
         Dim tmpStr As String
         tmpStr = ""
         ' One line per row with a new client code, in the form
@@ -1342,7 +1342,7 @@ Public Class frmErrTradeBook_New
     ''' <summary>
     ''' Copies every batch line whose OrderId (field 6) does not belong to an accepted grid row into
     ''' tmp.seldarex, copies that over the batch file, then hides the accepted rows. Matching is on order
-    ''' id alone, so one accepted row removes every line sharing its order id.
+    ''' id and trade id (field 5), so only the accepted trade's line is removed.
     ''' </summary>
     Function SaveToFile()
         Dim MyFileRd As IO.StreamReader
@@ -1372,7 +1372,7 @@ Public Class frmErrTradeBook_New
                 With MainGrid.Sheets(0)
                     For Cnt = 0 To .Rows.Count - 1
                         ' Column 14 is cMainGrid.OrderId.
-                        If MayTestNo = .Cells(Cnt, 14).Text Then
+                        If MayTestNo = .Cells(Cnt, 14).Text AndAlso MayTestNoArr(5).Trim = .Cells(Cnt, cMainGrid.TradeId).Text.Trim Then
                             ' BtnSubmitAll_Click writes StatusId as the text 0 on success; Val
                             ' turns it back into a number.
                             If Val(.Cells(Cnt, cMainGrid.StatusId).Text) = 0 Then
