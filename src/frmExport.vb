@@ -204,23 +204,23 @@ Public Class frmExport
 
                 strFileName = ExportToExcelFile("Save Formatted Excel")
 
-                tmpabc.SaveExcel(strFileName)
+                If strFileName <> Nothing Then tmpabc.SaveExcel(strFileName)
 
 
             ElseIf ExcelWithHDFlag Then
                 strFileName = ExportToExcelFile("Save Formatted Excel with Headers")
-                tmpabc.SaveExcel(strFileName, CType(4, FarPoint.Excel.ExcelSaveFlags))
+                If strFileName <> Nothing Then tmpabc.SaveExcel(strFileName, CType(4, FarPoint.Excel.ExcelSaveFlags))
 
             ElseIf XMLFlag Then
 
                 strFileName = ExportToFile("Save Formatted XML")
-                fileXMLExport.ExportToXML(tmpabc.Sheets(0), strFileName, RootElement, RowElement, fileXMLExport.Flags.Formatted)
+                If strFileName <> Nothing Then fileXMLExport.ExportToXML(tmpabc.Sheets(0), strFileName, RootElement, RowElement, fileXMLExport.Flags.Formatted)
 
             ElseIf CSVFlag Then
                 strFileName = ExportToCSVFile("Save Formatted CSV With Headers")
                 ' Rows end with CRLF, fields are separated by commas, and only the custom column
                 ' header text is written.
-                tmpabc.Sheets(0).SaveTextFile(strFileName, FarPoint.Win.Spread.TextFileFlags.None, FarPoint.Win.Spread.Model.IncludeHeaders.ColumnHeadersCustomOnly, vbCrLf, ",", ",")
+                If strFileName <> Nothing Then tmpabc.Sheets(0).SaveTextFile(strFileName, FarPoint.Win.Spread.TextFileFlags.None, FarPoint.Win.Spread.Model.IncludeHeaders.ColumnHeadersCustomOnly, vbCrLf, ",", "")
 
 
             ElseIf PDFFlag = True Then
@@ -254,7 +254,7 @@ Public Class frmExport
 
             ElseIf HTMLFlag Then
                 strFileName = ExportToHTMLFile("Save Formatted HTML With Headers")
-                tmpabc.Sheets(0).SaveHtml(strFileName)
+                If strFileName <> Nothing Then tmpabc.Sheets(0).SaveHtml(strFileName)
             End If
 
         Catch ex As Exception
@@ -286,7 +286,7 @@ Public Class frmExport
         fileDialog.InitialDirectory = Application.StartupPath
         fileDialog.Filter = "XML files (*.xml)|*.xml|All files (*.*)|*.*"
         fileDialog.Title = title
-        fileDialog.ShowDialog()
+        If fileDialog.ShowDialog() <> DialogResult.OK Then Return Nothing
 
         If fileDialog.FileName <> Nothing Then
             fileName = fileDialog.FileName
@@ -307,7 +307,7 @@ Public Class frmExport
         fileDialog.InitialDirectory = Application.StartupPath
         fileDialog.Filter = "Excel files (*.xls)|*.xls|All files (*.*)|*.*"
         fileDialog.Title = title
-        fileDialog.ShowDialog()
+        If fileDialog.ShowDialog() <> DialogResult.OK Then Return Nothing
 
         If fileDialog.FileName <> Nothing Then
             fileName = fileDialog.FileName
@@ -327,7 +327,7 @@ Public Class frmExport
         fileDialog.InitialDirectory = Application.StartupPath
         fileDialog.Filter = "Html Files (*.html)|*.html|All files (*.*)|*.*"
         fileDialog.Title = title
-        fileDialog.ShowDialog()
+        If fileDialog.ShowDialog() <> DialogResult.OK Then Return Nothing
         If fileDialog.FileName <> Nothing Then
             fileName = fileDialog.FileName
         End If
@@ -346,7 +346,7 @@ Public Class frmExport
         fileDialog.InitialDirectory = Application.StartupPath
         fileDialog.Filter = "PDF Files (*.pdf)|*.pdf|All files (*.*)|*.*"
         fileDialog.Title = title
-        fileDialog.ShowDialog()
+        If fileDialog.ShowDialog() <> DialogResult.OK Then Return Nothing
         If fileDialog.FileName <> Nothing Then
             fileName = fileDialog.FileName
         End If
@@ -366,7 +366,7 @@ Public Class frmExport
         fileDialog.InitialDirectory = Application.StartupPath
         fileDialog.Filter = "CSV Files (*.csv)|*.csv|All files (*.*)|*.*"
         fileDialog.Title = title
-        fileDialog.ShowDialog()
+        If fileDialog.ShowDialog() <> DialogResult.OK Then Return Nothing
 
         If fileDialog.FileName <> Nothing Then
             fileName = fileDialog.FileName
