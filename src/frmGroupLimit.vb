@@ -117,6 +117,8 @@ Public Class frmGroupLimit
     End Sub
 
     Private Sub frmGroupLimit_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        SetExitFlag = True
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         Call Utility.getFormPosition(Me)
     End Sub
 
@@ -810,11 +812,16 @@ Public Class frmGroupLimit
         Tag = New Button
         tmpPackLen = MITAREN_MsgBridge.DispatchMsg(tmpSendArr, SetPacketRequestId, SetPacketReplyId, Me, True, True)
         If tmpPackLen = tmpSendArr.Length Then
-            ' Unlike the refresh, this wait has no timer. It ends only when a reply array is
-            ' stored in Tag.
-            Do Until Tag.GetType.IsArray
+            ' Unlike the refresh, this wait has no timer. It ends when a reply array is
+            ' stored in Tag or when the form is closing.
+            SetExitFlag = False
+            Do Until Tag.GetType.IsArray OrElse SetExitFlag
                 System.Windows.Forms.Application.DoEvents()
             Loop
+            If Not Tag.GetType.IsArray Then
+                MITAREN_MsgBridge.RemoveMsgNode(SetPacketReplyId)
+                Exit Sub
+            End If
             tmpReplyArr = CType(Tag, Byte())
             Tag = Nothing
             MITAREN_MsgBridge.RemoveMsgNode(SetPacketReplyId)
