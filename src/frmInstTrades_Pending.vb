@@ -81,6 +81,7 @@ Public Class frmInstTrades_Pending
 
     Private tmpChange As Boolean
     Private ExitFlag As Boolean
+    Private FormClosingFlag As Boolean
     ''' <summary>
     ''' Request and reply ids for the trade book download. UMSRouteObj_UMSArrived matches the reply
     ''' id to end the wait.
@@ -95,6 +96,9 @@ Public Class frmInstTrades_Pending
     ''' </summary>
     Private Sub frmInstTrades_Pending_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Utility.getFormPosition(Me)
+        FormClosingFlag = True
+        ExitFlag = True
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
     Private Sub frmInstTrades_Pending_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
@@ -435,10 +439,10 @@ Public Class frmInstTrades_Pending
                     lblSearch.Text = Microsoft.VisualBasic.Left(lblSearch.Text, lblSearch.Text.Length - 1)
 
                     If tmpTable.Columns(tmpColName).DataType.Name = "String" Then
-                        ' Single quotes are doubled for the filter expression. Matches are sorted
-                        ' ascending, so the first is the smallest value with that prefix, and the
-                        ' grid is then searched for that exact value.
-                        tmpRow = tmpTable.Select(tmpColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", tmpColName & " Asc")
+                        ' Quotes and wildcards are escaped for the filter expression. Matches are
+                        ' sorted ascending, so the first is the smallest value with that prefix,
+                        ' and the grid is then searched for that exact value.
+                        tmpRow = tmpTable.Select(tmpColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", tmpColName & " Asc")
 
                         If tmpRow.Length > 0 Then
                             MainGrid.Search(0, tmpRow(0).Item(tmpColName), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, iRowIndex, iColIndex)
@@ -457,7 +461,7 @@ Public Class frmInstTrades_Pending
                 lblSearch.Text = lblSearch.Text & e.KeyChar
 
                 If tmpTable.Columns(tmpColName).DataType.Name = "String" Then
-                    tmpRow = tmpTable.Select(tmpColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", tmpColName & " Asc")
+                    tmpRow = tmpTable.Select(tmpColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", tmpColName & " Asc")
 
                     If tmpRow.Length > 0 Then
                         MainGrid.Search(0, tmpRow(0).Item(tmpColName), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, iRowIndex, iColIndex)
@@ -477,6 +481,21 @@ Public Class frmInstTrades_Pending
                 End If
         End Select
     End Sub
+
+    Private Function EscapeLikeValue(ByVal Value As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each ch As Char In Value
+            Select Case ch
+                Case "*"c, "%"c, "["c, "]"c
+                    sb.Append("[").Append(ch).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(ch)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
     ''' <summary>
     ''' Moving to another column clears the search text, so the next search starts fresh.
@@ -864,7 +883,7 @@ Public Class frmInstTrades_Pending
             ReplyStatus = False
 
             ' The loop ends only when ExitFlag is set, either by UMSRouteObj_UMSArrived when the
-            ' matching reply id arrives or by btnClose. DoEvents keeps messages pumping so those
+            ' matching reply id arrives or when the form closes. DoEvents keeps messages pumping so those
             ' handlers can run. There is no timeout.
             While ExitFlag = False
                 If Me.Tag.GetType.IsArray Then
@@ -884,6 +903,11 @@ Public Class frmInstTrades_Pending
                 End If
                 Application.DoEvents()
             End While
+
+            If FormClosingFlag Then
+                Init.MITAREN_MsgBridge.RemoveMsgNode(PacketReplyId)
+                Exit Sub
+            End If
 
             ReplyArr = Init.SocketRcvArr
 
@@ -1097,6 +1121,7 @@ Public Class frmInstTrades_Pending
         Dim ok As Boolean = False
 
         With MainGrid.Sheets(0)
+            If .RowCount = 0 Then Exit Sub
             RowIndex = .ActiveRowIndex
 
             SendArr = Utility.GetSendArr(1250)
@@ -1121,7 +1146,7 @@ Public Class frmInstTrades_Pending
             ValArr = System.Text.Encoding.UTF8.GetBytes(.Cells(RowIndex, cMainGrid.OrderId).Text.PadRight(16).Replace(" ", Chr(0)))
             Array.Copy(ValArr, 0, SendArr, Init.cSendArrOffset + 23, 16)
 
-            ValArr = System.Text.Encoding.UTF8.GetBytes(.Cells(RowIndex, cMainGrid.TradeType).Text)
+            ValArr = System.Text.Encoding.UTF8.GetBytes(.Cells(RowIndex, cMainGrid.TradeType).Text.PadRight(1).Replace(" ", Chr(0)))
             Array.Copy(ValArr, 0, SendArr, Init.cSendArrOffset + 39, 1)
 
             ' Sends the first letter of the shown text: "B" for Buy, "S" for Sell.
@@ -1143,10 +1168,11 @@ Public Class frmInstTrades_Pending
                 btnRefresh.Enabled = False
                 Utility.UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Warning, "Inst. Trade Approval Request Sent!, Waiting for Reply ....")
                 ' Waits, with no timeout, until a byte array replaces the Button placed in Tag
-                ' above.
-                While Me.Tag.GetType.IsArray <> True
+                ' above, or until the form closes.
+                While Me.Tag.GetType.IsArray <> True And Not FormClosingFlag
                     Application.DoEvents()
                 End While
+                If FormClosingFlag Then Exit Sub
                 Dim TmpArr() As Byte
                 TmpArr = Me.Tag
                 ' Cleared once read. Every dispatch puts a fresh Button into Tag first.
@@ -1218,9 +1244,10 @@ Public Class frmInstTrades_Pending
                 btnReject.Enabled = False
                 btnRefresh.Enabled = False
                 Utility.UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Warning, "Inst. Trade Rejection Request Sent!, Waiting for Reply ....")
-                While Me.Tag.GetType.IsArray <> True
+                While Me.Tag.GetType.IsArray <> True And Not FormClosingFlag
                     Application.DoEvents()
                 End While
+                If FormClosingFlag Then Exit Sub
                 Dim TmpArr() As Byte
                 TmpArr = Me.Tag
                 Me.Tag = Nothing
