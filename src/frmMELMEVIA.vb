@@ -633,6 +633,9 @@ Public Class frmMELMEVIA
     Private Sub frmMELMEVIA_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Call getFormPosition(Me)
         ExitFlag = True
+        ' The route object is added to the register in both Load and Shown, so both entries are taken out.
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
 
     End Sub
 
