@@ -261,6 +261,7 @@ Partial Public Class frmMTM
                 tmpString = objReader.ReadLine()
                 j = j + 1
             Loop
+            objReader.Close()
 
             Dim tmpClientCode, tmpSeries, tmpClientType As String
             Dim tmpSeriesId As Integer
