@@ -26,11 +26,11 @@ Partial Public Class frmMWBBOSpread
 
         Dim input_map As New InputMap
 
-        input_map = SellGrid.GetInputMap(InputMapMode.WhenAncestorOfFocused)
+        input_map = SpreadGrid.GetInputMap(InputMapMode.WhenAncestorOfFocused)
         ' Tab and Escape are mapped to no action inside the grid, so the grid does nothing when
         ' they are pressed.
         input_map.Put(New Keystroke(Keys.Tab, Keys.None), SpreadActions.None)
-        input_map = SellGrid.GetInputMap(InputMapMode.WhenAncestorOfFocused)
+        input_map = SpreadGrid.GetInputMap(InputMapMode.WhenAncestorOfFocused)
         input_map.Put(New Keystroke(Keys.Escape, Keys.None), SpreadActions.None)
 
         txtHQty.DecimalPlaces = 2
@@ -214,9 +214,9 @@ Partial Public Class frmMWBBOSpread
 
         Dim input_map As New InputMap
 
-        input_map = SellGrid.GetInputMap(InputMapMode.WhenAncestorOfFocused)
+        input_map = BuyGrid.GetInputMap(InputMapMode.WhenAncestorOfFocused)
         input_map.Put(New Keystroke(Keys.Tab, Keys.None), SpreadActions.None)
-        input_map = SellGrid.GetInputMap(InputMapMode.WhenAncestorOfFocused)
+        input_map = BuyGrid.GetInputMap(InputMapMode.WhenAncestorOfFocused)
         input_map.Put(New Keystroke(Keys.Escape, Keys.None), SpreadActions.None)
 
         txtBPrice.DecimalPlaces = 2
