@@ -8,7 +8,7 @@ Partial Public Class frmMWBBOSpread
     Public Function FillGridFromSpreadArr() As Boolean
         Dim i, j, ClosePriceInd, BuyClosePriceInd As Integer
         Dim lInt2 As Integer
-        Dim lDec1, lDec2 As Decimal
+        Dim lDec1, lDec2, lDec3 As Decimal
 
         Dim SpreadSeriesInd As Integer = GetSpreadSeriesIndex(Me.SeriesId)
         ' Clearing to zero rows first empties every cell, so levels skipped below for zero
@@ -191,15 +191,14 @@ Partial Public Class frmMWBBOSpread
             ' lblClosePrice may be blank here; Val then gives 0 and the percent guard below
             ' applies.
             lDec2 = CDec(Val(Me.lblClosePrice.Text.Replace(",", "")))
-            ' Convert.ToInt32 rounds the spread change to a whole number, ties to even. An LTP of
-            ' 12.75 against a close of 10.00 gives 2.75, shown as "3.00(30.00%)". ProcessMPReply
-            ' keeps the fraction instead.
-            lInt2 = Convert.ToInt32(lDec1 - lDec2)
-            Me.lblChangeOver.Text = Format(lInt2, "##,##,##0.00")
+            ' The spread change keeps its fraction. An LTP of 12.75 against a close of 10.00 gives
+            ' 2.75, shown as "2.75(27.50%)". ProcessMPReply keeps the fraction too.
+            lDec3 = lDec1 - lDec2
+            Me.lblChangeOver.Text = Format(lDec3, "##,##,##0.00")
             If lDec2 = 0 Then
                 Me.lblChangeOver.Text = Me.lblChangeOver.Text & "(" & "0.00" & "%)"
             Else
-                Me.lblChangeOver.Text = Me.lblChangeOver.Text & "(" & Format((lInt2 * 100) / lDec2, "##,##,##0.00").Trim & "%)"
+                Me.lblChangeOver.Text = Me.lblChangeOver.Text & "(" & Format((lDec3 * 100) / lDec2, "##,##,##0.00").Trim & "%)"
             End If
 
 
@@ -438,8 +437,7 @@ Partial Public Class frmMWBBOSpread
             Me.lblLTP.Text = Format(Val(Me.lblFLTP.Text.Replace(",", "")) - Val(Me.lblNLTP.Text.Replace(",", "")), "##,##,##0.00")
             ChangeOverNChangeOver = CDec(Val(Me.lblLTP.Text.Replace(",", "")))
             ChangeOverFChangeOver = CDec(Val(Me.lblClosePrice.Text.Replace(",", "")))
-            ' Double keeps the fraction of the spread change, unlike the whole-number change in
-            ' FillGridFromSpreadArr.
+            ' Double keeps the fraction of the spread change, as FillGridFromSpreadArr does.
             tmpPrevCloseRate = Convert.ToDouble(ChangeOverNChangeOver - ChangeOverFChangeOver)
             Me.lblChangeOver.Text = Format(tmpPrevCloseRate, "##,##,##0.00")
             If ChangeOverFChangeOver = 0 Then
