@@ -48,6 +48,12 @@ Partial Public Class frmMWBBOSpread
         Dim MinQty, Stat, I, HedgeRow, CompareOfferValue, K As Integer
         Dim TotActQty As Integer = 0, TotActAmount As Double = 0
         For I = 0 To 4
+            With Me.SpreadGrid.Sheets(0)
+                .Cells(I, cSpreadGrid.SPrice).Text = "" : .Cells(I, cSpreadGrid.SActQty).Text = ""
+                .Cells(I, cSpreadGrid.SQty).Text = "" : .Cells(I, cSpreadGrid.SAvgPrice).Text = ""
+                .Cells(I, cSpreadGrid.BPrice).Text = "" : .Cells(I, cSpreadGrid.BActQty).Text = ""
+                .Cells(I, cSpreadGrid.BQty).Text = "" : .Cells(I, cSpreadGrid.BAvgPrice).Text = ""
+            End With
             With Me.SellGrid.Sheets(0)
                 SellBaseValue = SellBaseValue + .Cells(I, cSellGrid.BidQty).Value
                 ' The remaining quantities are reset to the full quoted depth so each call matches
