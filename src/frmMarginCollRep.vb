@@ -21,6 +21,8 @@ Public Class frmMarginCollRep
 
 #Region "Form Events"
 	Private Sub frmMarginCollRep_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+		ExitFlag = True
+		Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
 		getFormPosition(Me)
 	End Sub
 	Private Sub frmMarginCollRep_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
@@ -617,7 +619,7 @@ Public Class frmMarginCollRep
 		tmpRow("ColName") = "Initial Margin"	'IM
 		tmpTable1.Rows.Add(tmpRow)
 
-		SetExportFlagTrue(sender, FormName, tmpTable1, tmpTable)
+		SetExportFlagTrue(sender, FormName, tmpTable1, tmpT1)
 		frmExport.ShowDialog()
 
 	End Sub
