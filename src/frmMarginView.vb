@@ -91,6 +91,8 @@ Partial Public Class frmMarginView
 
     Private Sub frmQR_MemberOrders_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Utility.getFormPosition(Me)
+        ExitFlag = True
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
 
