@@ -349,7 +349,7 @@ Partial Public Class frmMarketwatch
             End If
 
             ' Whether the menu is rebuilt depends on elmt, not on the reread list.
-            If elmt.IS_DEFAULT = "Y" Then
+            If Not elmt Is Nothing AndAlso elmt.IS_DEFAULT = "Y" Then
                 Dim ItemCnt As Integer
 
                 ' The last four drop-down items are fixed and kept. The watch-list items before
@@ -445,6 +445,7 @@ Partial Public Class frmMarketwatch
             .tmpfrmMW.SaveFrom = Me
         End With
         SaveAsConf.ShowDialog()
+        SaveAsConf.Dispose()
 
     End Sub
 
