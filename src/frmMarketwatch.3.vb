@@ -116,7 +116,7 @@ Partial Public Class frmMarketwatch
             Init.MWColArr(0).ColWidth = tmpval
 
             ColSplitArr1 = MyMWObj.ContractCode.Split(",")
-            tmpval = ColSplitArr1(ColSplitArr.Length - 2)
+            tmpval = ColSplitArr1(ColSplitArr1.Length - 2)
             ColorArr(1) = MyMWObj.ContractCode
             Init.MWColArr(1).ColWidth = tmpval
 
@@ -176,7 +176,7 @@ Partial Public Class frmMarketwatch
 
 
             ColSplitArr32 = MyMWObj.DeviationPerc.Split(",")
-            tmpval = ColSplitArr32(ColSplitArr11.Length - 2)
+            tmpval = ColSplitArr32(ColSplitArr32.Length - 2)
             ColorArr(12) = MyMWObj.DeviationPerc
             Init.MWColArr(12).ColWidth = tmpval
 
