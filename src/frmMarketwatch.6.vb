@@ -118,7 +118,7 @@ Partial Public Class frmMarketwatch
 
             ' Flag is set only when the traded volume changed since the last refresh. Colour rules
             ' whose element 21 is "Y" act only on such updates.
-            If Not Val(SprRows(0).Item("VolTraded")) = Init.MWArr((LocalSeriesIndex)).TotVol Then
+            If Not Val(IIf(IsDBNull(SprRows(0).Item("VolTraded")) = True, 0, SprRows(0)("VolTraded"))) = Init.MWArr((LocalSeriesIndex)).TotVol Then
                 Flag = True
             End If
             LastValArr.Add("VolTraded", IIf(IsDBNull(SprRows(0).Item("VolTraded")) = True, 0, SprRows(0)("VolTraded")))
