@@ -122,7 +122,7 @@ Partial Public Class frmMarketwatch
                 tmpWidth1 = tmpWidthArr1(tmpWidthArr1.Length - 2)
                 tmpView.Columns(cMainGrid.ContractType).Width = tmpWidth1
                 tmpWidthArr2 = tmpMWObj.ContractCode.Split(",")
-                tmpWidth2 = tmpWidthArr2(tmpWidthArr1.Length - 2)
+                tmpWidth2 = tmpWidthArr2(tmpWidthArr2.Length - 2)
                 tmpView.Columns(cMainGrid.ContractCode).Width = tmpWidth2
                 tmpWidthArr3 = tmpMWObj.ContractId.Split(",")
                 tmpWidth3 = tmpWidthArr3(tmpWidthArr3.Length - 2)
@@ -155,7 +155,7 @@ Partial Public Class frmMarketwatch
                 tmpWidth12 = tmpWidthArr12(tmpWidthArr12.Length - 2)
                 tmpView.Columns(cMainGrid.ClosePrice).Width = tmpWidth12
                 tmpWidthArr27 = tmpMWObj.DeviationPerc.Split(",")
-                tmpWidth27 = tmpWidthArr27(tmpWidthArr12.Length - 2)
+                tmpWidth27 = tmpWidthArr27(tmpWidthArr27.Length - 2)
                 tmpView.Columns(cMainGrid.DeviationPerc).Width = tmpWidth27
                 tmpWidthArr13 = tmpMWObj.HighPrice.Split(",")
                 tmpWidth13 = tmpWidthArr13(tmpWidthArr13.Length - 2)
