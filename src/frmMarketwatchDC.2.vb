@@ -38,7 +38,7 @@ Partial Public Class frmMarketwatchDC
 
             ' This drops the last two characters of what is left. For example, a 30-character text
             ' keeps 12 characters after the prefix, and 10 after this line (both trimmed).
-            Title = Trim(Microsoft.VisualBasic.Left(Title, Len(Title) - 2))
+            Title = Trim(Microsoft.VisualBasic.Left(Title, Math.Max(Len(Title) - 2, 0)))
             ' The last four drop-down items are never compared against the title.
             For i = 0 To Start.ToolStripDropDownButtonDC.DropDownItems.Count - 5
                 TempMenuItem = CType(Start.ToolStripDropDownButtonDC.DropDownItems(i), ToolStripMenuItem)
