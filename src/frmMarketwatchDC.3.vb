@@ -346,8 +346,8 @@ Partial Public Class frmMarketwatchDC
 
             TempRow.Item("MarketLot") = Init.SeriesDCArr(i).MarketLot
             TempRow.Item("ContractName") = Init.SeriesDCArr(i).SeriesName
-            TempRow.Item("PQF") = GetProductPQF(Init.SeriesDCArr(idx1).ProdId)
-            TempRow.Item("TradingUnit") = GetProductTU(Init.SeriesDCArr(idx1).ProdId)
+            TempRow.Item("PQF") = GetProductPQF(Init.SeriesDCArr(i).ProdId)
+            TempRow.Item("TradingUnit") = GetProductTU(Init.SeriesDCArr(i).ProdId)
             TempRow.Item("Multiplier") = Init.SeriesDCArr(i).Multiplier
             TempRow.Item("VolTraded") = 0
             TempRow.Item("ValTraded") = 0
