@@ -381,7 +381,7 @@ Partial Public Class frmMarketwatchDC
             Next
         End With
 
-        Call SetExportFlagTrue(sender, FormName, tmpColTable, tmpTable)
+        Call SetExportFlagTrue(sender, FormName, tmpColTable, tmpTempTable)
         frmExport.ShowDialog()
     End Sub
 
