@@ -41,7 +41,7 @@ Partial Public Class frmMarketwatchDC
                         ColorView.Cells(tmnRow, 7).ForeColor = Color.FromArgb(Val(obj(5)), Val(obj(6)), Val(obj(7)))
                         ColorView.Cells(tmnRow, 10).ForeColor = Color.FromArgb(Val(obj(8)), Val(obj(9)), Val(obj(10)))
 
-                        ColorView.Cells(tmnRow, 4).BackColor = Color.FromArgb(obj(11), obj(12), obj(13))
+                        ColorView.Cells(tmnRow, 4).BackColor = Color.FromArgb(Val(obj(11)), Val(obj(12)), Val(obj(13)))
                         ColorView.Cells(tmnRow, 7).BackColor = Color.FromArgb(Val(obj(14)), Val(obj(15)), Val(obj(16)))
                         ColorView.Cells(tmnRow, 10).BackColor = Color.FromArgb(Val(obj(17)), Val(obj(18)), Val(obj(19)))
                     End If
@@ -76,6 +76,7 @@ Partial Public Class frmMarketwatchDC
                 MsgBox(NMCEDfltMsg, MsgBoxStyle.Critical)
             End If
         End If
+        tmpForm.Dispose()
 
     End Sub
     ''' <summary>
