@@ -150,16 +150,16 @@ Partial Public Class frmMarketwatchDC
                         If tmpStr(1).Trim = "ClosePrice" Then
                             If tmpStr(21) = "N" Then
                                 'Condition 3
-                                If Val(FindSprRow(0).Item(tmpStr(0))) = 0 Then
+                                If Val(RemoveBraces(FindSprRow(0).Item(tmpStr(0)))) = 0 Then
                                 Else
-                                    ' Values are not passed through RemoveBraces here, so
-                                    ' bracketed text reads as 0 through Val.
-                                    If Val(FindSprRow(0).Item(tmpStr(0))) > Val(FindSprRow(0).Item(tmpStr(1))) Then
+                                    ' Values are passed through RemoveBraces here, so
+                                    ' bracketed text reads as its number through Val.
+                                    If Val(RemoveBraces(FindSprRow(0).Item(tmpStr(0)))) > Val(RemoveBraces(FindSprRow(0).Item(tmpStr(1)))) Then
                                         'Text forecolor change
                                         MainGrid.ActiveSheet.Cells(SpreadRow, MainGrid.ActiveSheet.Columns(MWDCColArr(LoopB).ColName).Index).ForeColor = Color.FromArgb(CInt(Val(tmpStr(5))), CInt(Val(tmpStr(6))), CInt(Val(tmpStr(7))))
                                         'Text backcolor change
                                         MainGrid.ActiveSheet.Cells(SpreadRow, MainGrid.ActiveSheet.Columns(MWDCColArr(LoopB).ColName).Index).BackColor = Color.FromArgb(CInt(Val(tmpStr(14))), CInt(Val(tmpStr(15))), CInt(Val(tmpStr(16))))
-                                    ElseIf Val(FindSprRow(0).Item(tmpStr(0))) < Val(FindSprRow(0).Item(tmpStr(1))) Then
+                                    ElseIf Val(RemoveBraces(FindSprRow(0).Item(tmpStr(0)))) < Val(RemoveBraces(FindSprRow(0).Item(tmpStr(1)))) Then
                                         'Text forecolor change
                                         MainGrid.ActiveSheet.Cells(SpreadRow, MainGrid.ActiveSheet.Columns(MWDCColArr(LoopB).ColName).Index).ForeColor = Color.FromArgb(CInt(Val(tmpStr(8))), CInt(Val(tmpStr(9))), CInt(Val(tmpStr(10))))
                                         'Text backcolor change
