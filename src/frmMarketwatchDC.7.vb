@@ -124,7 +124,7 @@ Partial Public Class frmMarketwatchDC
                     .Columns.Item(cMainGrid.ContractId).Width = WidthVal
 
                     arrCode = MWDCObj.ContractCode.Split(",")
-                    WidthVal = arrCode(arrID.Length - 2)
+                    WidthVal = arrCode(arrCode.Length - 2)
                     .Columns.Item(cMainGrid.ContractCode).Width = WidthVal
 
                     arrFarId = MWDCObj.FContractId.Split(",")
@@ -382,9 +382,9 @@ Partial Public Class frmMarketwatchDC
 
         With MainGrid.Sheets(0)
             For i = 0 To .RowCount - 1
-                ' The match is a case-insensitive substring test against the recorded list, not an
-                ' exact id comparison.
-                If InStr(strContractId, .Cells(i, MWDCColArr(cMainGrid.ContractId).ColCurrIdx).Text, CompareMethod.Text) Then
+                ' The match is a case-insensitive test for the whole id, bounded by spaces, in the
+                ' recorded list.
+                If InStr(" " + strContractId, " " + .Cells(i, MWDCColArr(cMainGrid.ContractId).ColCurrIdx).Text + " ", CompareMethod.Text) Then
                     .Rows(i).Visible = True
                 Else
                     .Rows(i).Visible = False
