@@ -101,6 +101,7 @@ Public Class frmMemberTurnOver
     Private Sub frmMemberTurnOver_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' This saves the window position, which Load restores.
         Call getFormPosition(Me)
+        ExitFlag = True
     End Sub
 
     Private Sub frmMemberTurnOver_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
@@ -761,6 +762,8 @@ Public Class frmMemberTurnOver
         Dim tmpTradingFeesTotal As Double = 0
 
         tmpTable.Rows.Clear()
+        tmpSubTable.Rows.Clear()
+        SubGrid.Sheets(0).Rows.Count = 0
 
         ' The record count comes from the TradeCount header field, and pos starts right after the
         ' 72-byte header.
@@ -857,9 +860,8 @@ Public Class frmMemberTurnOver
                     .Cells(.Rows.Count - 1, cSubGrid.ClosedQuantity).Value = GetNumber(ReplyArr, pos + FldReplyDet.CloseQty, 4)
 
                     tmpTradingFeesHigh = GetNumber(ReplyArr, pos + FldReplyDet.TradeFeehigh, 4) / 100
-                    ' The sign handling matches the client rows, but the test here is on the last
-                    ' byte of the low trading-fee field.
-                    If ReplyArr(pos + FldReplyDet.TradeFeeLow + 3) = 255 Then
+                    ' The sign handling matches the client rows.
+                    If ReplyArr(pos + FldReplyDet.TradeFeeLow + 0) = 255 Then
                         ReplyArr(pos + FldReplyDet.TradeFeeLow + 0) = 255 - ReplyArr(pos + FldReplyDet.TradeFeeLow + 0)
                         ReplyArr(pos + FldReplyDet.TradeFeeLow + 1) = 255 - ReplyArr(pos + FldReplyDet.TradeFeeLow + 1)
                         ReplyArr(pos + FldReplyDet.TradeFeeLow + 2) = 255 - ReplyArr(pos + FldReplyDet.TradeFeeLow + 2)
