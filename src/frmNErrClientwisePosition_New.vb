@@ -627,8 +627,9 @@ Public Class frmNErrClientwisePosition_New
     ''' before sending the next and appends all rows to tmpTable.
     ''' </summary>
     Private Sub btnQuery_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnQuery.Click
-        ' Each of the three queries appends to the same tmpTable. QueryClientType is the
-        ' ClientType stamped on the rows each query adds.
+        ' The rows of an earlier query are cleared, and each of the three queries appends to
+        ' tmpTable. QueryClientType is the ClientType stamped on the rows each query adds.
+        tmpTable.Rows.Clear()
         QueryClientType = "N"
         Dim subClientCode As String = "ALL"
         Dim subGroupId As String = Init.GroupId.ToString
@@ -883,6 +884,8 @@ Public Class frmNErrClientwisePosition_New
         Else
             UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
+        ' The rows are new, so today's saved corrections are laid over them again.
+        If IO.File.Exists(tempPath) Then ReadFile(tempPath)
 
         btnQuery.Enabled = True
     End Sub
@@ -1237,7 +1240,7 @@ Public Class frmNErrClientwisePosition_New
                     .Cells(ModiRowIndex, cMainGrid.Quantity).Text = txtQty.Text
                     .Cells(ModiRowIndex, cMainGrid.Price).Text = txtPrice.Text
                 End With
-                MainGrid.Sheets(0).SetActiveCell(MainGrid.Sheets(0).ActiveColumnIndex, cMainGrid.NewClientType)
+                MainGrid.Sheets(0).SetActiveCell(ModiRowIndex, cMainGrid.NewClientType)
                 UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Success, "Err. Rect. Request Accepted !")
             End If
         End If
@@ -1263,6 +1266,7 @@ Public Class frmNErrClientwisePosition_New
             cmbClientCode.Focus()
         End If
         If cmbClientType.SelectedIndex = 1 Then
+            cmbClientCode.Items.Clear()
             ' Entries 1 through Length - 3 of InstClientArr are listed, leaving out index 0 and
             ' the last two. With 10 entries that is indices 1 to 7.
             For i As Integer = 1 To InstClientArr.GetLength(0) - 3
@@ -1327,13 +1331,9 @@ Public Class frmNErrClientwisePosition_New
         GetBatchData()
     End Sub
     Private Sub frmNErrClientwisePosition_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
-        ' The query must finish before ReadFile runs, since ReadFile only fills rows already in
-        ' the grid.
+        ' The query lays today's batch file over its rows once they are in the grid.
         GetData()
         btnQuery_Click(btnQuery, New System.EventArgs())
-        If IO.File.Exists(tempPath) Then
-            ReadFile(tempPath)
-        End If
         ' This overwrites whatever status the queries left.
         UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Success, "Err. Rect. Query Processed Successfully !")
     End Sub
@@ -1411,7 +1411,7 @@ Public Class frmNErrClientwisePosition_New
             End If
             If FindStr.Length <> 0 Then
                 itm = cbo.FindString(FindStr)
-                If itm <> 0 Then
+                If itm <> -1 Then
                     cbo.SelectedIndex = itm
                 End If
                 e.Handled = True
@@ -1789,6 +1789,7 @@ Public Class frmNErrClientwisePosition_New
                     tmpRetVal = Init.NIML_MsgBridge.DispatchMsg(tmpSendArr, 1225, 1325, Me, True, True)
                     If tmpRetVal = tmpSendArr.Length Then
                         BtnSubmitAll.Enabled = False
+                        btnSubmit.Enabled = False
                         UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Add Error Rectification Request Sent!, Waiting for Reply ....")
                         ' Nothing else ends this wait: it lasts until a byte array is placed in
                         ' Me.Tag.
@@ -1799,6 +1800,7 @@ Public Class frmNErrClientwisePosition_New
                         Me.Tag = Nothing
                         Start.PostUMSFetchArr.CQ_Append(tmpRcvArr, tmpRcvArr.GetLength(0))
                         BtnSubmitAll.Enabled = True
+                        btnSubmit.Enabled = True
                         If UpdateFBStatus(lblReplyImage, lblReplyText, tmpRcvArr) = eFBStatus.eFBStatus_Success Then
                             ' Offset 8 is FldReply.RepCode. Storing 0 here excludes the row from
                             ' later submits and from the saved file.
@@ -1904,6 +1906,7 @@ Public Class frmNErrClientwisePosition_New
                     tmpRetVal = Init.NIML_MsgBridge.DispatchMsg(tmpSendArr, 1225, 1325, Me, True, True)
                     If tmpRetVal = tmpSendArr.Length Then
                         BtnSubmitAll.Enabled = False
+                        btnSubmit.Enabled = False
                         UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Add Error Rectification Request Sent!, Waiting for Reply ....")
                         Do While Not (Me.Tag.GetType.IsArray)    ' make sure tag has been set otherwise looping will happen 
                             Application.DoEvents()
@@ -1912,6 +1915,7 @@ Public Class frmNErrClientwisePosition_New
                         Me.Tag = Nothing
                         Start.PostUMSFetchArr.CQ_Append(tmpRcvArr, tmpRcvArr.GetLength(0))
                         BtnSubmitAll.Enabled = True
+                        btnSubmit.Enabled = True
                         If UpdateFBStatus(lblReplyImage, lblReplyText, tmpRcvArr) = eFBStatus.eFBStatus_Success Then
                             .Cells(i, cSubmitGrid.ReplyCode).Text = GetNumber(tmpRcvArr, 8, 4)
                             tmpReplySuccess = True
