@@ -72,6 +72,7 @@ Public Class frmNErrDeliverySubmit
                 sLine = objReader.ReadLine
                 iRowCount += 1
             End While
+            objReader.Close()
             j = iRowCount
             Me.MainGrid.Sheets(0).Rows.Count = j
 
@@ -428,7 +429,7 @@ Public Class frmNErrDeliverySubmit
                     'Construct String
 
                     If Me.tmpTable.Columns(colHeader).DataType.Name = "String" Then
-                        tmpDrows = Me.tmpTable.Select(colHeader & " LIKE '" & Me.lblSearch.Text.Replace("'", "''") & "*' ", colHeader & " Asc")
+                        tmpDrows = Me.tmpTable.Select(colHeader & " LIKE '" & EscapeLikeText(Me.lblSearch.Text) & "*' ", colHeader & " Asc")
                         If tmpDrows.Length > 0 Then
                             MainGrid.Search(0, tmpDrows(0)(colHeader), False, True, False, False, 0, Me.MainGrid.Sheets(0).ActiveColumnIndex, Me.MainGrid.Sheets(0).Rows.Count, Me.MainGrid.Sheets(0).ActiveColumnIndex, tmpRowNum, tmpColNum)
                             Me.MainGrid.Sheets(0).ActiveRowIndex = tmpRowNum
@@ -450,7 +451,7 @@ Public Class frmNErrDeliverySubmit
             ' For string columns, finds the lowest value starting with the typed text, then
             ' locates that value in the grid column. Single quotes are doubled for the filter
             ' expression. Other columns search the cell text directly.
-            tmpDrows = Me.tmpTable.Select(colHeader & " LIKE '" & Me.lblSearch.Text.Replace("'", "''") & "*' ", colHeader & " Asc")
+            tmpDrows = Me.tmpTable.Select(colHeader & " LIKE '" & EscapeLikeText(Me.lblSearch.Text) & "*' ", colHeader & " Asc")
             If tmpDrows.Length > 0 Then
                 MainGrid.Search(0, tmpDrows(0)(colHeader), False, True, False, False, 0, Me.MainGrid.Sheets(0).ActiveColumnIndex, Me.MainGrid.Sheets(0).Rows.Count, Me.MainGrid.Sheets(0).ActiveColumnIndex, tmpRowNum, tmpColNum)
                 Me.MainGrid.Sheets(0).ActiveRowIndex = tmpRowNum
@@ -470,6 +471,18 @@ Public Class frmNErrDeliverySubmit
         End If
 
     End Sub
+
+    Private Function EscapeLikeText(ByVal s As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each c As Char In s
+            If c = "*"c Or c = "%"c Or c = "["c Or c = "]"c Then
+                sb.Append("[").Append(c).Append("]")
+            Else
+                sb.Append(c)
+            End If
+        Next
+        Return sb.ToString().Replace("'", "''")
+    End Function
 
     Private Sub MainGrid_LeaveCell(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.LeaveCellEventArgs) Handles MainGrid.LeaveCell
 
@@ -693,8 +706,9 @@ Public Class frmNErrDeliverySubmit
                         BtnSubmitAll.Enabled = False
                         Call UpdateFBStatus(Me.lblReplyImage, Me.lblReplyText, eFBStatus.eFBStatus_Warning, "Add Error Rectification Request Sent!, Waiting for Reply ....")
                         ' The loop's only exit is Tag holding an array. Application.DoEvents keeps
-                        ' the message loop running so the reply can be stored. Only Submit All is
-                        ' disabled during the wait, so other controls still respond.
+                        ' the message loop running so the reply can be stored. Only the two submit
+                        ' buttons are disabled during the wait, so other controls still respond.
+                        btnSubmit.Enabled = False
                         While True
                             If (Me.Tag.GetType().IsArray) Then
                                 Exit While
@@ -707,6 +721,7 @@ Public Class frmNErrDeliverySubmit
                         Start.PostUMSFetchArr.CQ_Append(tmpReplyArr, tmpReplyArr.GetLength(0))
                         BtnSubmitAll.Enabled = True
 
+                        btnSubmit.Enabled = True
                         ' ReplyCode is replaced only on a success status, taken from reply bytes 8
                         ' to 11. If that number is 0, SaveFile drops the row from the file and
                         ' hides it in the grid. A nonzero number keeps the row pending.
@@ -782,6 +797,7 @@ Public Class frmNErrDeliverySubmit
 
                     If (Reply = tmpSendArr.Length) Then
                         BtnSubmitAll.Enabled = False
+                        btnSubmit.Enabled = False
                         Call UpdateFBStatus(Me.lblReplyImage, Me.lblReplyText, eFBStatus.eFBStatus_Warning, "Add Error Rectification Request Sent!, Waiting for Reply ....")
                         While True
                             If (Me.Tag.GetType().IsArray) Then
@@ -794,6 +810,7 @@ Public Class frmNErrDeliverySubmit
                         Me.Tag = Nothing
                         Start.PostUMSFetchArr.CQ_Append(tmpReplyArr, tmpReplyArr.GetLength(0))
                         BtnSubmitAll.Enabled = True
+                        btnSubmit.Enabled = True
 
                         If (UpdateFBStatus(Me.lblReplyImage, Me.lblReplyText, tmpReplyArr) = eFBStatus.eFBStatus_Success) Then
                             .Cells(i, 10).Text = GetNumber(tmpReplyArr, 8, 4)
@@ -843,9 +860,10 @@ Public Class frmNErrDeliverySubmit
         If Me.MainGrid.Sheets(0).RowCount <= 0 Then Exit Sub
         i = Me.MainGrid.Sheets(0).ActiveRowIndex
         ' The caption, including the & mnemonic, is the edit state. Change unlocks the active
-        ' row's Quantity cell. Accept locks the cell of whichever row is active at that moment.
+        ' row's Quantity cell. Accept locks that same cell again, whichever row is active then.
         If btnChange.Text = "C&hange" Then
             btnChange.Text = "Accept"
+            btnChange.Tag = i
             tmpQty = Math.Round(Me.MainGrid.Sheets(0).Cells(i, 2).Value, 0)
             Me.MainGrid.Sheets(0).Cells(i, 2).Locked = False
             Me.MainGrid.Sheets(0).Cells(i, 2).BackColor = defBackColorEdit
@@ -853,6 +871,7 @@ Public Class frmNErrDeliverySubmit
             Me.MainGrid.Focus()
         ElseIf btnChange.Text = "Accept" Then
             btnChange.Text = "C&hange"
+            i = CInt(btnChange.Tag)
             Me.MainGrid.Sheets(0).Cells(i, 2).Locked = True
             Me.MainGrid.Sheets(0).Cells(i, 2).BackColor = Color.White
         End If
