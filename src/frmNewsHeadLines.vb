@@ -515,6 +515,7 @@ Public Class frmNewsHeadLines
 
         If File.Exists(strPath) Then
             sr = New StreamReader(strPath)
+            Try
 
             line = sr.ReadLine()
 
@@ -553,7 +554,9 @@ Public Class frmNewsHeadLines
 
             Next
 
-            sr.Close()
+            Finally
+                sr.Close()
+            End Try
             Console.ReadLine()
 
         End If
@@ -640,7 +643,7 @@ Public Class frmNewsHeadLines
                     UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Success, "Get News Query Successful !")
                     FillNewsQuery(ReplyArr)
                 Else
-                    UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Success, "Get News Query Failed !")
+                    UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Get News Query Failed !")
                 End If
             Else
                 UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
