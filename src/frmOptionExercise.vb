@@ -10,7 +10,7 @@ Public Class frmOptionExercise
     Dim IdxSeriesArr As Integer
     Dim tmpChange As Boolean
     ''' <summary>
-    ''' Ends the wait loop in btnRefresh_Click. It is set by the reply event or by the Close button.
+    ''' Ends the wait loop in btnRefresh_Click. It is set by the reply event, by the Close button or when the form closes.
     ''' </summary>
     Dim ExitFlag As Boolean      '7jan08
     ''' <summary>
@@ -77,6 +77,7 @@ Public Class frmOptionExercise
     End Sub
 
     Private Sub frmOptionExercise_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        ExitFlag = True
         getFormPosition(Me)
     End Sub
 
@@ -542,7 +543,7 @@ Public Class frmOptionExercise
             ExitFlag = False  '6jan08
 
             ' Blocks in a DoEvents loop until ExitFlag is set, either by UMSRouteObj_UMSArrived
-            ' seeing the reply packet id or by btnCancel_Click. There is no timeout, so a reply
+            ' seeing the reply packet id or by btnCancel_Click or FormClosing. There is no timeout, so a reply
             ' that never arrives keeps the loop running until Close is pressed.
             While Not ExitFlag  '6jan08
                 If Tag.GetType.IsArray Then
