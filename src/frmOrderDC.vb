@@ -144,8 +144,8 @@ Public Class frmOrderDC
 #End Region
 
     ''' <summary>
-    ''' Setting ExitFlag ends the add-order wait loop if the form closes while that loop is pumping
-    ''' messages. The enabled states restored here are the ones ConfOrder locks in modify mode.
+    ''' Setting ExitFlag ends the add-order and modify wait loops if the form closes while one is
+    ''' pumping messages. The enabled states restored here are the ones ConfOrder locks in modify mode.
     ''' </summary>
     Private Sub frmOrderDC_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ExitFlag = True
@@ -227,7 +227,7 @@ AltLblk:
         If frmMWW IsNot Nothing Then
             ' Centres the form across the market-watch window and lines up the bottom edges of
             ' both windows.
-            Me.Left = (frmMWW.Width - Me.Width) / 2
+            Me.Left = frmMWW.Left + (frmMWW.Width - Me.Width) / 2
             Me.Top = frmMWW.Bottom - Me.Height
         End If
 
@@ -463,18 +463,22 @@ AltLblk:
         If i = SendArr.Length Then
             btnLimit.Enabled = False
             lblReplyText.Text = "Modify " & OrdDuration & " Order Request Sent!, Waiting for Reply ...."
-            ' Returns only once Tag holds a byte array. DoEvents lets other handlers run in the
-            ' meantime. The disabled btnLimit keeps those handlers from submitting again.
-            While Me.Tag.GetType.IsArray = False
+            ExitFlag = False
+            ' Returns once Tag holds a byte array, or when FormClosing sets ExitFlag. DoEvents lets
+            ' other handlers run in the meantime. The disabled btnLimit keeps those handlers from
+            ' submitting again.
+            While ExitFlag = False AndAlso Me.Tag.GetType.IsArray = False
                 Application.DoEvents()
             End While
             Dim UMSArr() As Byte
-            UMSArr = CType(Me.Tag, Byte())
+            UMSArr = TryCast(Me.Tag, Byte())
             Me.Tag = Nothing
-            Start.PostUMSFetchArr.CQ_Append(UMSArr, UMSArr.GetLength(0))
-            btnLimit.Enabled = True
-            UpdateFBStatus(lblReplyImage, lblReplyText, UMSArr)
-            frmPendingOrders.RefreshPendingOrder()
+            If UMSArr IsNot Nothing Then
+                Start.PostUMSFetchArr.CQ_Append(UMSArr, UMSArr.GetLength(0))
+                btnLimit.Enabled = True
+                UpdateFBStatus(lblReplyImage, lblReplyText, UMSArr)
+                frmPendingOrders.RefreshPendingOrder()
+            End If
         Else
             UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
@@ -627,7 +631,7 @@ AltLblk:
                     Application.DoEvents()
                 End While
                 Dim UMSArr() As Byte
-                UMSArr = CType(Me.Tag, Byte())
+                UMSArr = TryCast(Me.Tag, Byte())
                 Me.Tag = Nothing
                 If UMSArr IsNot Nothing Then
                     Start.PostUMSFetchArr.CQ_Append(UMSArr, UMSArr.GetLength(0))
@@ -764,7 +768,7 @@ AltLblk:
             IdxSeriesDCArr = GetSelSeriesIdx()
 
             lblSeriesName.Text = GetAssetCode(Init.SeriesDCArr(IdxSeriesDCArr).ProdId) + "-" + Init.SeriesDCArr(IdxSeriesDCArr).SeriesExpDate & Space(5) & "  Buy: "
-            If Init.MWDCArr(i).BuyQty > 0 Then
+            If Not i < 0 AndAlso Init.MWDCArr(i).BuyQty > 0 Then
                 ' Market-watch prices are scaled integers; dividing by PriceDenom gives the
                 ' display value.
                 lblSeriesName.Text = lblSeriesName.Text + CStr(Init.MWDCArr(i).BuyQty) & "@" & Format(Init.MWDCArr(i).BuyPrice / Init.SeriesDCArr(IdxSeriesDCArr).PriceDenom, "#####0.0000")
@@ -772,7 +776,7 @@ AltLblk:
                 lblSeriesName.Text = lblSeriesName.Text + "                    "
             End If
             lblSeriesName.Text = lblSeriesName.Text + Space(5) & " Sell: "
-            If Init.MWDCArr(i).SellQty > 0 Then
+            If Not i < 0 AndAlso Init.MWDCArr(i).SellQty > 0 Then
                 lblSeriesName.Text = lblSeriesName.Text + CStr(Init.MWDCArr(i).SellQty) + "@" & Format(Init.MWDCArr(i).SellPrice / Init.SeriesDCArr(IdxSeriesDCArr).PriceDenom, "#####0.0000")
             End If
 
@@ -870,7 +874,7 @@ AltLblk:
             End If
             If FindStr.Length <> 0 Then
                 transFind = cbo.FindString(FindStr)
-                If transFind <> 0 Then
+                If transFind <> -1 Then
                     cbo.SelectedIndex = transFind
                 End If
                 e.Handled = True
@@ -1171,16 +1175,18 @@ AltLblk:
 
             ' Unchecked: re-reads the best opposite quote. A buy takes the sell side's quantity
             ' and price, and a sell takes the buy side's.
-            frmMWW.RequeryOrdPara(CStr(FormType), CurrSeriesId, BuyQty, BuyPrice, SellQty, SellPrice)
+            If frmMWW IsNot Nothing Then
+                frmMWW.RequeryOrdPara(CStr(FormType), CurrSeriesId, BuyQty, BuyPrice, SellQty, SellPrice)
 
-            If FormType = "B" Then
-                ipOrdQty.Value = SellQty
-                ipOrdPrice.Value = SellPrice
-                ShowMsgAndBeep(SellPrice)
-            Else
-                ipOrdQty.Value = BuyQty
-                ipOrdPrice.Value = BuyPrice
-                ShowMsgAndBeep(BuyPrice)
+                If FormType = "B" Then
+                    ipOrdQty.Value = SellQty
+                    ipOrdPrice.Value = SellPrice
+                    ShowMsgAndBeep(SellPrice)
+                Else
+                    ipOrdQty.Value = BuyQty
+                    ipOrdPrice.Value = BuyPrice
+                    ShowMsgAndBeep(BuyPrice)
+                End If
             End If
 
         End If
@@ -1251,7 +1257,7 @@ AltLblk:
                         sqBPTrend.Image = Nothing
                     End If
                 Else
-                    sqBuyPrice.Text = Format(tmpBuyPrice, "####0.00")
+                    sqBuyPrice.Text = Format(tmpBuyPrice, "####0.0000")
                     sqBPTrend.Image = Nothing
                 End If
             Else
