@@ -347,7 +347,7 @@ Partial Public Class frmOrderMod
                 e.Handled = True
             Else
                 idx = cboStr.FindString(FindStr)
-                If idx <> 0 Then
+                If idx <> -1 Then
                     cboStr.SelectedIndex = idx
                 End If
                 e.Handled = True
