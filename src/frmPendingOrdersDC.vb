@@ -1039,6 +1039,7 @@ Public Class frmPendingOrdersDC
                 tmpStrL = sr.ReadLine()
                 LineCount = LineCount + 1
             Loop
+            sr.Close()
 
             tmpTable.Rows.Clear()
             For i = 0 To LineArray.Count - 1
@@ -1060,7 +1061,7 @@ Public Class frmPendingOrdersDC
                     tmpRow("Quantity") = Val(tmpStr2(2))
                     ' The stored integer price is divided back down, e.g. 1234500 / 10000 =
                     ' 123.45.
-                    tmpRow("Price") = (Val(tmpStr2(3))) / (SeriesArr(IdxSeriesDCArr).PriceDenom)
+                    tmpRow("Price") = (Val(tmpStr2(3))) / (SeriesDCArr(IdxSeriesDCArr).PriceDenom)
                     tmpRow("Protection") = 0
                     tmpRow("Retention") = tmpStr2(8).ToString
                     tmpRow("RetentionDays") = Val(tmpStr2(4))
@@ -1086,12 +1087,11 @@ Public Class frmPendingOrdersDC
                 End If
             Next
             ConfMainGrid()
-            sr.Close()
         End If
         For i = 0 To MainGrid.Sheets(0).RowCount - 1
             Dim row As FarPoint.Win.Spread.Row = MainGrid.Sheets(0).Rows(i)
             ' Sell rows are drawn red and buy rows blue.
-            row.ForeColor = IIf(tmpTable.Rows(i)("BuySell") = "Sell", Color.Red, Color.Blue)
+            row.ForeColor = IIf(MainGrid.Sheets(0).Cells(i, cMainGrid.BuySell).Text = "Sell", Color.Red, Color.Blue)
         Next
     End Function
     ''' <summary>
@@ -1381,7 +1381,7 @@ Public Class frmPendingOrdersDC
                         DataLine = DataLine & Val(MainGrid.Sheets(0).Cells(i, cMainGrid.Quantity).Text).ToString & "|"
                         ' The price is scaled back to the stored integer form, so 123.45 × 10000
                         ' becomes 1234500.
-                        DataLine = DataLine & ((Val(MainGrid.Sheets(0).Cells(i, cMainGrid.Price).Text)) * (SeriesArr(IdxSeriesDCArr).PriceDenom)).ToString & "|"
+                        DataLine = DataLine & ((Val(MainGrid.Sheets(0).Cells(i, cMainGrid.Price).Text)) * (SeriesDCArr(IdxSeriesDCArr).PriceDenom)).ToString & "|"
                         DataLine = DataLine & Val(MainGrid.Sheets(0).Cells(i, cMainGrid.RetentionDays).Text).ToString & "|"
                         DataLine = DataLine & Mid(MainGrid.Sheets(0).Cells(i, cMainGrid.BuySell).Text, 1, 1) & "|"
                         DataLine = DataLine & MainGrid.Sheets(0).Cells(i, cMainGrid.OrderTypeInit).Text & "|"
