@@ -237,6 +237,7 @@ Public Class frmPendingSpreadOrders
                     btnRemoveAll.Enabled = True
                     BtnPrint.Enabled = True
                     btnRefresh.Enabled = True
+                    MainGrid.ContextMenuStrip = ContextMenuStrip1
                     ModiFlag = 0
                     If CurrRow = -1 Then
                         Me.Close()
@@ -249,10 +250,12 @@ Public Class frmPendingSpreadOrders
                     MainGrid.Sheets(0).Cells(CurrRow, 9).BackColor = System.Drawing.Color.White
                     MainGrid.Sheets(0).Cells(CurrRow, 10).Locked = True
                     MainGrid.Sheets(0).Cells(CurrRow, 10).BackColor = System.Drawing.Color.White
-                    ' Only the quantity and price text are restored; retention and days keep the
-                    ' values typed.
+                    ' The quantity, price, retention and days text are restored to the values
+                    ' saved when editing began.
                     MainGrid.Sheets(0).Cells(CurrRow, 5).Text = OrgQty
                     MainGrid.Sheets(0).Cells(CurrRow, 6).Text = OrgPrice
+                    MainGrid.Sheets(0).Cells(CurrRow, 9).Text = OrgRetation
+                    MainGrid.Sheets(0).Cells(CurrRow, 10).Text = OrgDays
                     CurrRow = -1
                 Else
                     Me.Close()
@@ -410,7 +413,7 @@ Public Class frmPendingSpreadOrders
         DateCell1.UserDefinedFormat = "dd MMM"
 
         DateCell.DateTimeFormat = CellType.DateTimeFormat.UserDefined
-        DateCell.UserDefinedFormat = "dd/MM/yyyy hh:mm:ss"
+        DateCell.UserDefinedFormat = "dd/MM/yyyy HH:mm:ss"
 
         NumCell1.DecimalPlaces = 2
         NumCell1.MaximumValue = 999999999999.99
@@ -942,6 +945,7 @@ Public Class frmPendingSpreadOrders
             Call Utility.UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Success, "Order removed.")
             Call nFillGridData()
         Catch ex As Exception
+            Call Utility.UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Error, ex.Message)
         End Try
     End Sub
     Private Sub MnuMark1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -1266,11 +1270,11 @@ Public Class frmPendingSpreadOrders
             Call Utility.UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Error, "Select an order to change.")
             Exit Sub
         End If
-        CurrRow = MainGrid.Sheets(0).ActiveRowIndex
         If btnChange.Text = "C&hange" Then
+            CurrRow = MainGrid.Sheets(0).ActiveRowIndex
             btnChange.Text = "&Submit"
             ' While editing, the other buttons and the context menu are unavailable. The second
-            ' click restores all of them; Escape restores the buttons but not the context menu.
+            ' click and Escape both restore all of them.
             btnRemove.Enabled = False
             btnRemoveAll.Enabled = False
             BtnPrint.Enabled = False
@@ -1466,6 +1470,7 @@ Public Class frmPendingSpreadOrders
                 TmpLine = tmpSr.ReadLine
                 ArrayInx = ArrayInx + 1
             Loop
+            tmpSr.Close()
             tmpTable.Rows.Clear()
             For i = 0 To tmpAL.Count - 1
                 tmpRow = tmpAL.Item(i).ToString
@@ -1501,7 +1506,6 @@ Public Class frmPendingSpreadOrders
                 End If
             Next
             Call ConfMainGrid()
-            tmpSr.Close()
         End If
 
 
@@ -1647,6 +1651,7 @@ Public Class frmPendingSpreadOrders
         Dim ModiQty As Integer
         Dim ModiCmdStr As String
         Dim ModiCmd As OleDbCommand
+        Dim Saved As Boolean = False
 
         ' The delta is measured against OrgQty, which btnChange_Click copied from column 5 (the
         ' remaining quantity), not from the hidden Qty. Example: Qty 10, RemQty 6, 4 traded;
@@ -1679,17 +1684,22 @@ Public Class frmPendingSpreadOrders
 
         Try
             ModiCmd.ExecuteNonQuery()
+            Saved = True
 
             ' The near-month series id is handed to Init.SpreadMon only after ExecuteNonQuery
             ' returns without an exception.
             Init.SpreadMon.MktChangeArr.Add(MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.NrMthSeriesId).Value)
         Catch ex As Exception
             ' Any exception lands here, including one from the SpreadMon call after a successful
-            ' update. Only the grid text is put back, to the values saved when editing began.
-            MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.RemQty).Text = OrgQty
-            MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.Price).Text = OrgPrice
-            MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.Duration).Text = OrgRetation
-            MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.Days).Text = OrgDays
+            ' update. The error text goes to the status bar, and the grid text is put back to the
+            ' values saved when editing began only when the update itself did not complete.
+            Call Utility.UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Error, ex.Message)
+            If Not Saved Then
+                MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.RemQty).Text = OrgQty
+                MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.Price).Text = OrgPrice
+                MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.Duration).Text = OrgRetation
+                MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.Days).Text = OrgDays
+            End If
         End Try
     End Function
 
@@ -1704,7 +1714,7 @@ Public Class frmPendingSpreadOrders
     ''' the flag is cleared only after it.
     ''' </summary>
     Private Sub RefreshTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshTimer.Tick
-        If UpdateFlag = True Then
+        If UpdateFlag = True And ModiFlag = 0 Then
             Call nFillGridData()
             Call Utility.UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Success, "Pending Spread Order Query Processed!")
             UpdateFlag = False
@@ -1848,6 +1858,7 @@ Public Class frmPendingSpreadOrders
                 ret = False
             End If
         Catch ex As Exception
+            Call Utility.UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Error, ex.Message)
             ret = False
         End Try
         Return ret
