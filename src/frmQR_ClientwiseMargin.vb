@@ -161,7 +161,7 @@ Public Class frmQR_ClientwiseMargin
                         ' Single quotes are doubled so a typed apostrophe does not end the filter
                         ' string. The trailing * makes this a prefix match, and the ascending sort
                         ' makes the first hit the smallest matching value.
-                        Dim dRow() As DataRow = tmpTable.Select(currColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", currColName & " Asc")
+                        Dim dRow() As DataRow = tmpTable.Select(currColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", currColName & " Asc")
                         If dRow.Length > 0 Then
                             ' The match comes from the DataTable, so its value is then looked up
                             ' in the active column of the grid to find the row to move to.
@@ -182,7 +182,7 @@ Public Class frmQR_ClientwiseMargin
                 lblSearch.Text = lblSearch.Text & e.KeyChar
 
                 If tmpTable.Columns(currColName).DataType.Name = "String" Then
-                    Dim dRow() As DataRow = tmpTable.Select(currColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", currColName & " Asc")
+                    Dim dRow() As DataRow = tmpTable.Select(currColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", currColName & " Asc")
                     If dRow.Length > 0 Then
                         MainGrid.Search(0, dRow(0).Item(currColName), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, R_idx, C_idx)
                         MainGrid.Sheets(0).ActiveRowIndex = R_idx
@@ -204,6 +204,22 @@ Public Class frmQR_ClientwiseMargin
 
         End Select
     End Sub
+
+    ' Doubles single quotes and wraps LIKE wildcard and bracket characters so they match literally.
+    Private Function EscapeLikeValue(ByVal value As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each c As Char In value
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
     Private Sub MainGrid_LeaveCell(ByVal sender As System.Object, ByVal e As FarPoint.Win.Spread.LeaveCellEventArgs) Handles MainGrid.LeaveCell
         ' The prefix belongs to one column, so it is cleared when the active column changes. A
