@@ -201,8 +201,6 @@ Partial Public Class frmQR_ClientwisePosition
                 End While
                 objStreamReader.Close()
 
-                Console.ReadLine()
-
             End If
         Else
         End If
