@@ -266,6 +266,7 @@ Partial Public Class frmQR_ClientwisePosition
             Utility.UpdateFBStatus(Me.lblReplyImage, Me.lblReplyText, Init.eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
         btnQuery.Enabled = True
+        btnQrySel.Enabled = True
         btnClose.Enabled = True
         GridFillFlag = False
 
