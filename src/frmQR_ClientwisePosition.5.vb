@@ -34,7 +34,7 @@ Partial Public Class frmQR_ClientwisePosition
             If Len(FindStr) > 0 Then FindStr = Mid(FindStr, 1, Len(FindStr) - 1) 'remove last character
             If FindStr.Length Then 'if more letters
                 Index = cbo.FindString(FindStr)
-                If Index <> 0 Then cbo.SelectedIndex = Index
+                If Index <> -1 Then cbo.SelectedIndex = Index
                 e.Handled = True
             Else
                 ' With the search text emptied, selection returns to the first item.
@@ -304,6 +304,8 @@ Partial Public Class frmQR_ClientwisePosition
         Dim ScripCtr As Integer
 
         SpreadPrice = 0
+        NrIdx = -1
+        FrIdx = -1
 
         For ScripCtr = 0 To Init.MWArr.Length - 1
             If Init.MWArr(ScripCtr).SeriesId = NrMonthSeriesId Then
@@ -321,7 +323,7 @@ Partial Public Class frmQR_ClientwisePosition
 
         ' The spread is far-month close minus near-month close. Prices are held in hundredths, for
         ' example (1025000 - 1020000) / 100 = 50.00.
-        SpreadPrice = Init.MWArr(FrIdx).ClosePrice - Init.MWArr(NrIdx).ClosePrice
+        If NrIdx <> -1 And FrIdx <> -1 Then SpreadPrice = Init.MWArr(FrIdx).ClosePrice - Init.MWArr(NrIdx).ClosePrice
 
         Return SpreadPrice / 100
 
@@ -345,10 +347,12 @@ Partial Public Class frmQR_ClientwisePosition
         TickSize = 0
 
         SeriesIdx = Utility.GetMWArrIdx(SeriesId)
-        tMultiplier = Init.MWArr(SeriesIdx).Multiplier
-        ' TickSize here holds the close price divided by 100, the same scaling as the market
-        ' prices.
-        TickSize = Init.MWArr(SeriesIdx).ClosePrice / 100
+        If SeriesIdx <> -1 Then
+            tMultiplier = Init.MWArr(SeriesIdx).Multiplier
+            ' TickSize here holds the close price divided by 100, the same scaling as the market
+            ' prices.
+            TickSize = Init.MWArr(SeriesIdx).ClosePrice / 100
+        End If
 
         ReqQty = CInt(tDataRow("NetQuantity"))
 
@@ -409,8 +413,10 @@ Partial Public Class frmQR_ClientwisePosition
         ReqQty = 0
 
         SeriesIdx = Utility.GetMWArrIdx(SeriesId)
-        tMultiplier = Init.MWArr(SeriesIdx).Multiplier
-        TickSize = Init.MWArr(SeriesIdx).ClosePrice / 100
+        If SeriesIdx <> -1 Then
+            tMultiplier = Init.MWArr(SeriesIdx).Multiplier
+            TickSize = Init.MWArr(SeriesIdx).ClosePrice / 100
+        End If
 
         ReqQty = CInt(tDataRow("NetQuantity"))
         StkCtr = 0
@@ -499,8 +505,10 @@ Partial Public Class frmQR_ClientwisePosition
         SeriesIdx = -1
 
         SpreadSeriesIdx = Utility.GetSpreadSeriesIndex(NrMthSeriesId, FrMthSeriesId)
-        SeriesIdx = Utility.FindSeriesArrIndex(Init.SpreadSeriesArr(SpreadSeriesIdx).SeriesId)
-        tMultiplier = Init.SeriesArr(SeriesIdx).Multiplier
+        If SpreadSeriesIdx <> -1 Then
+            SeriesIdx = Utility.FindSeriesArrIndex(Init.SpreadSeriesArr(SpreadSeriesIdx).SeriesId)
+            tMultiplier = Init.SeriesArr(SeriesIdx).Multiplier
+        End If
 
         If SpreadSeriesIdx <> -1 Then
             If SidhaFlag Then
@@ -570,8 +578,10 @@ Partial Public Class frmQR_ClientwisePosition
         ' ReqQty comes from column 5, so FillSpreadGrid must set that column before calling.
         ReqQty = CInt(SpreadGrid.Sheets(0).Cells(CurrRow, 5).Value)
         SpreadSeriesIdx = Utility.GetSpreadSeriesIndex(NrMthSeriesId, FrMthSeriesId)
-        SeriesIdx = Utility.FindSeriesArrIndex(Init.SpreadSeriesArr(SpreadSeriesIdx).SeriesId)
-        tMultiplier = Init.SeriesArr(SeriesIdx).Multiplier
+        If SpreadSeriesIdx <> -1 Then
+            SeriesIdx = Utility.FindSeriesArrIndex(Init.SpreadSeriesArr(SpreadSeriesIdx).SeriesId)
+            tMultiplier = Init.SeriesArr(SeriesIdx).Multiplier
+        End If
 
         If SpreadSeriesIdx <> -1 Then
             If SidhaFlag = True Then
