@@ -429,7 +429,7 @@ Partial Public Class frmQR_ClientwisePosition_DC
                 e.Handled = True
             Else
                 FindIndx = CboFind.FindString(FindStr)
-                If FindIndx <> 0 Then
+                If FindIndx <> -1 Then
                     CboFind.SelectedIndex = FindIndx
                 End If
                 e.Handled = True
@@ -687,8 +687,8 @@ Partial Public Class frmQR_ClientwisePosition_DC
         Dim FRIndx As Integer
         Dim i As Integer
 
-        NRIndx = 0
-        FRIndx = 0
+        NRIndx = -1
+        FRIndx = -1
         BestPrice = 0
 
         For i = 0 To Init.MWArr.Length - 1
@@ -703,6 +703,7 @@ Partial Public Class frmQR_ClientwisePosition_DC
                 Exit For
             End If
         Next
+        If NRIndx = -1 Or FRIndx = -1 Then Return BestPrice
         BestPrice = Init.MWArr(FRIndx).ClosePrice - Init.MWArr(NRIndx).ClosePrice
         Return BestPrice / 100
     End Function
