@@ -174,7 +174,7 @@ Partial Public Class frmQR_ClientwisePosition_DC
         End If
 
         If ArrIdx <> -1 Then
-            SpreadGrid.Sheets(0).Cells(CurrRow, 7).Value = BestAskQty
+            SpreadGrid.Sheets(0).Cells(CurrRow, 7).Value = Math.Min(BestAskQty, CInt(SpreadGrid.Sheets(0).Cells(CurrRow, 5).Value))
             SpreadGrid.Sheets(0).Cells(CurrRow, 8).Value = BestAskPrice
             SpreadGrid.Sheets(0).Cells(CurrRow, 15).Value = SpreadSeriesArr(ArrIdx).SeriesId()
             ' Profit is computed only when quantity is available. A zero profit leaves the cell's
@@ -402,8 +402,13 @@ Partial Public Class frmQR_ClientwisePosition_DC
             Cmd.Parameters("@Price").Value = OrderPrice
 
 
+            ClientCode = Trim(.Cells(RowPos, 1).Text)
+            Cmd.Parameters.Add(New OleDb.OleDbParameter("@ClientType", OleDb.OleDbType.VarChar))
+            Cmd.Parameters("@ClientType").Value = IIf(ClientCode.ToUpper = "OWN", "O", "N")
+
+            ' The spread monitor sends the code as 12 bytes, as frmOrderSpread stores it.
             Cmd.Parameters.Add(New OleDb.OleDbParameter("@ClientCode", OleDb.OleDbType.VarChar))
-            Cmd.Parameters("@ClientCode").Value = ClientCode
+            Cmd.Parameters("@ClientCode").Value = PadR(ClientCode, 12)
 
 
             Cmd.Parameters.Add(New OleDb.OleDbParameter("@Retention", OleDb.OleDbType.VarChar))
@@ -463,14 +468,16 @@ Partial Public Class frmQR_ClientwisePosition_DC
             RefreshTimer.Stop()
 
             Dim rno As Integer
+            Dim SidhaFlag As Boolean
             With SpreadGrid.Sheets(0)
                 For rno = 0 To .RowCount - 1
                     ' The side is read from column 8 before this call rewrites it, so each pass
                     ' uses the best price written by the previous pass.
-                    Call GetAvaQty_AvaPrice(.Cells(rno, 13).Value, .Cells(rno, 14).Value, rno, IIf(.Cells(rno, 8).Value > 0, True, False))
-                    ' Column 8 has just been rewritten by the call above, so this call can choose
-                    ' a different side from it.
-                    Call GetMaxQty_MaxPrice(.Cells(rno, 13).Value, .Cells(rno, 14).Value, rno, IIf(.Cells(rno, 8).Value > 0, True, False))
+                    SidhaFlag = IIf(.Cells(rno, 8).Value > 0, True, False)
+                    Call GetAvaQty_AvaPrice(.Cells(rno, 13).Value, .Cells(rno, 14).Value, rno, SidhaFlag)
+                    ' Column 8 has just been rewritten by the call above, but this call uses the
+                    ' same side as it.
+                    Call GetMaxQty_MaxPrice(.Cells(rno, 13).Value, .Cells(rno, 14).Value, rno, SidhaFlag)
                 Next
             End With
 
