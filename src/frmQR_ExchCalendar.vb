@@ -72,6 +72,9 @@ Public Class frmQR_ExchCalendar
         ' Stores the window position so setFormPosition in Load can restore it next time.
         Call Utility.getFormPosition(Me)
         Call SetColor()
+        ' Ends any pending refresh wait and stops message delivery to this closing form.
+        ExitFlag = True
+        Init.NIML_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
     Private Sub frmQR_ExchCalendar_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
