@@ -47,6 +47,8 @@ Public Class frmQR_GroupTrades
     End Sub
 
     Private Sub frmQR_GroupTrades_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        Me.ExitFlag = True
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         getFormPosition(Me)
     End Sub
 
@@ -314,7 +316,7 @@ Public Class frmQR_GroupTrades
                         ' String columns are matched with a LIKE prefix in ascending order, and
                         ' the first hit is then located in the grid. Quotes are doubled so a typed
                         ' ' cannot break the filter expression.
-                        rowfound = tmpTable.Select(tmpColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", tmpColName & " Asc")
+                        rowfound = tmpTable.Select(tmpColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", tmpColName & " Asc")
                         If rowfound.Length > 0 Then
                             MainGrid.Search(0, rowfound(0).Item(tmpColName), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, longR, longC)
                             MainGrid.Sheets(0).ActiveRowIndex = longR
@@ -331,7 +333,7 @@ Public Class frmQR_GroupTrades
             Case Else
                 lblSearch.Text = lblSearch.Text & e.KeyChar
                 If tmpTable.Columns(tmpColName).DataType.Name = "String" Then
-                    rowfound = tmpTable.Select(tmpColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", tmpColName & " Asc")
+                    rowfound = tmpTable.Select(tmpColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", tmpColName & " Asc")
                     If rowfound.Length > 0 Then
                         MainGrid.Search(0, rowfound(0).Item(tmpColName), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, longR, longC)
                         MainGrid.Sheets(0).ActiveRowIndex = longR
@@ -350,6 +352,21 @@ Public Class frmQR_GroupTrades
                 End If
         End Select
     End Sub
+
+    Private Function EscapeLikeValue(ByVal value As String) As String
+        Dim sb As New StringBuilder
+        For Each c As Char In value
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
     Private Sub MainGrid_LeaveCell(ByVal sender As System.Object, ByVal e As FarPoint.Win.Spread.LeaveCellEventArgs) Handles MainGrid.LeaveCell
         ' Moving to another column resets the buffer, so a prefix typed for one column is never
