@@ -68,6 +68,8 @@ Public Class frmQR_MemberOrders
 
 
     Private Sub frmQR_MemberOrders_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' Ends a refresh wait loop that may still be running.
+        ExitFlag = True
         ' Saves the window position on close; Load restores it with setFormPosition.
         Call Utility.getFormPosition(Me)
     End Sub
@@ -387,7 +389,7 @@ Public Class frmQR_MemberOrders
                         ' Single quotes are doubled so the typed text stays inside the filter
                         ' literal. The first row, in ascending order, whose value starts with the
                         ' text supplies the full value the grid is then searched for.
-                        drow = tmpTable.Select(strColumn & " LIKE '" + lblSearch.Text.Replace("'", "''") + "*' ", strColumn & " Asc")
+                        drow = tmpTable.Select(strColumn & " LIKE '" + EscapeLikeValue(lblSearch.Text) + "*' ", strColumn & " Asc")
                         If drow.Length > 0 Then
                             MainGrid.Search(0, drow(0)(strColumn), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, foundRowNo, foundColNo)
                             MainGrid.Sheets(0).ActiveRowIndex = foundRowNo
@@ -404,7 +406,7 @@ Public Class frmQR_MemberOrders
             Case Else
                 lblSearch.Text = lblSearch.Text & e.KeyChar
                 If tmpTable.Columns(strColumn).DataType.Name = "String" Then
-                    drow = tmpTable.Select(strColumn & " LIKE '" + lblSearch.Text.Replace("'", "''") + "*' ", strColumn & " Asc")
+                    drow = tmpTable.Select(strColumn & " LIKE '" + EscapeLikeValue(lblSearch.Text) + "*' ", strColumn & " Asc")
                     If drow.Length > 0 Then
                         MainGrid.Search(0, drow(0)(strColumn), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, foundRowNo, foundColNo)
                         MainGrid.Sheets(0).ActiveRowIndex = foundRowNo
@@ -426,6 +428,21 @@ Public Class frmQR_MemberOrders
 
         End Select
     End Sub
+
+    Private Function EscapeLikeValue(ByVal value As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each c As Char In value
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
     Private Sub MainGrid_LeaveCell(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.LeaveCellEventArgs) Handles MainGrid.LeaveCell
         ' Typed search text belongs to one column. Moving to another column clears it and starts a
@@ -1086,11 +1103,11 @@ Public Class frmQR_MemberOrders
             tmpTable.Rows.Add(row)
         Next
 
-        ' Colours by position: grid row i takes its colour from tmpTable row i. Sell is red and
-        ' everything else is blue.
+        ' Colours by position: grid row i takes its colour from its own Buy/Sell cell. Sell is red
+        ' and everything else is blue.
         For i = 0 To MainGrid.Sheets(0).RowCount - 1
             With MainGrid.Sheets(0).Rows(i)
-                .ForeColor = CType(IIf(tmpTable.Rows(i).Item("BuySell") = "Sell", Color.Red, Color.Blue), System.Drawing.Color)
+                .ForeColor = CType(IIf(MainGrid.Sheets(0).Cells(i, cMainGrid.BuySell).Text = "Sell", Color.Red, Color.Blue), System.Drawing.Color)
             End With
         Next
 
