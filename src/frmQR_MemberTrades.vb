@@ -80,6 +80,7 @@ Public Class frmQR_MemberTrades
     Private Sub frmQR_MemberTrades_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' The window position is saved on close and restored at load.
         GetFormPosition(Me)
+        NIML_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
     Private Sub frmQR_MemberTrades_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -215,7 +216,7 @@ Public Class frmQR_MemberTrades
 
         ' Quantity shows whole numbers.
         tmpTotalCellType.DecimalPlaces = 0
-        tmpNumCellType.MaximumValue = 999999.0
+        tmpTotalCellType.MaximumValue = 999999.0
 
         With MainGrid.Sheets(0)
             .ColumnHeader.RowCount = 1
