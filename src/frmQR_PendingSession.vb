@@ -61,6 +61,8 @@ Public Class frmQR_PendingSession
     End Sub
     Private Sub frmQR_PendingSession_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         getFormPosition(Me)
+        ExitFlag = True
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
     ''' <summary>
     ''' The UMS route is registered here, before Shown starts the first refresh, so a UMS type 1605
