@@ -103,6 +103,8 @@ Public Class frmQR_TMTrades
     ''' </summary>
     Private Sub frmQR_TMTrades_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Utility.getFormPosition(Me)
+        ExitFlag = True
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
     ''' <summary>
