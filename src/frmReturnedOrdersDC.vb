@@ -236,7 +236,7 @@ Public Class frmReturnedOrdersDC
         Status
         ReplyCode
         SeriesCode
-        FSeriesCode = 17
+        FSeriesCode
         ReasonCode
         NOrderId
         RRFlag
@@ -399,12 +399,12 @@ Public Class frmReturnedOrdersDC
             .Columns.Get(cMainGrid.SeriesCode).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
             .Columns.Get(cMainGrid.SeriesCode).Visible = False
 
-            .ColumnHeader.Cells.Get(0, cMainGrid.SeriesCode).Text = "FSeries Code"
-            .ColumnHeader.Cells.Get(0, cMainGrid.SeriesCode).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Left
-            .ColumnHeader.Cells.Get(0, cMainGrid.SeriesCode).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
-            .Columns.Get(cMainGrid.SeriesCode).Width = 110
-            .Columns.Get(cMainGrid.SeriesCode).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
-            .Columns.Get(cMainGrid.SeriesCode).Visible = False
+            .ColumnHeader.Cells.Get(0, cMainGrid.FSeriesCode).Text = "FSeries Code"
+            .ColumnHeader.Cells.Get(0, cMainGrid.FSeriesCode).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Left
+            .ColumnHeader.Cells.Get(0, cMainGrid.FSeriesCode).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+            .Columns.Get(cMainGrid.FSeriesCode).Width = 110
+            .Columns.Get(cMainGrid.FSeriesCode).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+            .Columns.Get(cMainGrid.FSeriesCode).Visible = False
 
             .ColumnHeader.Cells.Get(0, cMainGrid.ReasonCode).Text = "Reason Code"
             .ColumnHeader.Cells.Get(0, cMainGrid.ReasonCode).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Left
@@ -954,6 +954,7 @@ Public Class frmReturnedOrdersDC
 
                 TotCount = TotCount + 1
             End While
+            reader.Close()
 
             ' Cleared only after the whole file is read, so the table holds nothing but the file's
             ' lines.
@@ -1023,9 +1024,6 @@ Public Class frmReturnedOrdersDC
 
             Call ConfMainGrid()
 
-
-            reader.Close()
-
         End If
 
         For i = 0 To MainGrid.Sheets(0).RowCount - 1
@@ -1033,9 +1031,9 @@ Public Class frmReturnedOrdersDC
             Dim MyRow As FarPoint.Win.Spread.Row
             MyRow = MainGrid.Sheets(0).Rows(i)
 
-            ' Row i of the sheet is coloured from row i of tmpTable, so the two orders must match
-            ' when this runs. Sells are red and every other row is blue.
-            MyRow.ForeColor = IIf(tmpTable.Rows(i).Item("BuySell") = "Sell", Color.Red, Color.Blue)
+            ' Row i of the sheet is coloured from the tmpTable row it shows, whatever the sheet's
+            ' sort. Sells are red and every other row is blue.
+            MyRow.ForeColor = IIf(tmpTable.Rows(MainGrid.Sheets(0).GetModelRowFromViewRow(i)).Item("BuySell") = "Sell", Color.Red, Color.Blue)
 
         Next i
 

@@ -647,6 +647,17 @@ Namespace FarPoint.Win.Spread
             Changed()
         End Sub
 
+        ''' <summary>The place in the bound view (the model) of the row shown at viewRow; unbound rows keep theirs.</summary>
+        Public Function GetModelRowFromViewRow(ByVal viewRow As Integer) As Integer
+            EnsureSynced()
+            Dim r As Row = RowList.Items(viewRow)
+            If _view Is Nothing OrElse r.DataRow Is Nothing Then Return viewRow
+            For i As Integer = 0 To _view.Count - 1
+                If _view(i).Row Is r.DataRow Then Return i
+            Next
+            Return viewRow
+        End Function
+
         ''' <summary>Sorts the rows row..row+rowCount-1 by the given keys (byRows), or the columns by rows.</summary>
         Public Sub SortRange(ByVal row As Integer, ByVal column As Integer, ByVal rowCount As Integer, ByVal columnCount As Integer,
                              ByVal byRows As Boolean, ByVal sortInfo As SortInfo())
