@@ -53,6 +53,10 @@ Public Class frmSpotPriceWindow
 
     Private Sub frmSpotPriceWindow_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Call getFormPosition(Me)
+        ' The route is removed, so the end of a reply still awaited can no longer stop the wait
+        ' in btnRefresh_Click; it stops here.
+        ExitFlag = True
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
     Private Sub frmSpotPriceWindow_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
