@@ -27,6 +27,7 @@ Public Class frmTMLimit
 
     Dim LastTredLimit As Decimal = 0
     Dim EditModeFlag As Boolean = False
+    Dim EditRowIndex As Integer = 0
 
 
 
@@ -43,6 +44,7 @@ Public Class frmTMLimit
     End Sub
 
     Private Sub frmTMLimit_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ExitFlag = True
         getFormPosition(Me)
 
     End Sub
@@ -204,10 +206,11 @@ Public Class frmTMLimit
 
         If e.KeyCode = Keys.Escape Then
             btnChange.Text = "C&hange"
-            ' Escape relocks the active row's limit cell and resets the button text without
-            ' sending anything.
-            MainGrid.Sheets(0).Cells(MainGrid.Sheets(0).ActiveRowIndex, 1).Locked = True
-            MainGrid.Sheets(0).Cells(MainGrid.Sheets(0).ActiveRowIndex, 1).BackColor = Color.White
+            ' Escape relocks the limit cell of the row unlocked by Change and resets the button
+            ' text without sending anything.
+            MainGrid.Sheets(0).Cells(EditRowIndex, 1).Locked = True
+            MainGrid.Sheets(0).Cells(EditRowIndex, 1).BackColor = Color.White
+            EditModeFlag = False
         End If
     End Sub
 
@@ -453,7 +456,7 @@ Public Class frmTMLimit
     Private Sub btnRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRefresh.Click
         btnRefresh.Enabled = False
 
-        ' The timer stays stopped until the first reply fragment arrives.
+        ' The timer is started when the query is sent and restarted on the first reply fragment.
         TMLmtTimer.Interval = 5000
         TMLmtTimer.Stop()
         Dim SendArr() As Byte = GetSendArr(PacketRequestId)
@@ -472,9 +475,11 @@ Public Class frmTMLimit
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get Trading Member Collateral Query Sent, Waiting for Reply !")
             ExitFlag = False
             Dim RepReceived As Boolean = False
+            TMLmtTimer.Start()
 
             ' The loop ends only when ExitFlag is set. That happens on Close, on a UMS 1605
-            ' message carrying PacketReplyId, or when TMLmtTimer elapses after a reply fragment.
+            ' message carrying PacketReplyId, or when TMLmtTimer elapses after the send or the
+            ' first reply fragment.
             ' DoEvents keeps those handlers running meanwhile.
             While ExitFlag = False
 
@@ -482,6 +487,7 @@ Public Class frmTMLimit
                     tmpReplyArr = Tag
                     Tag = New Button
                     If RepReceived = False Then
+                        TMLmtTimer.Stop()
                         ' The first fragment sizes the buffer; later fragments are appended at its
                         ' end.
                         ReDim Preserve CompleteReplyArr(0 To tmpReplyArr.GetLength(0) - 1)
@@ -670,6 +676,7 @@ Public Class frmTMLimit
             ' The pre-edit limit is kept, rounded to whole units, so ValidateTMLimit can compare
             ' against it and restore it.
             LastTredLimit = Math.Round(MainGrid.Sheets(0).Cells(CurRow, 1).Value, 0)
+            EditRowIndex = CurRow
             MainGrid.Sheets(0).Cells(CurRow, 1).Locked = False
             MainGrid.Sheets(0).Cells(CurRow, 1).BackColor = defBackColorEdit
             MainGrid.Sheets(0).SetActiveCell(CurRow, 1)
@@ -679,8 +686,8 @@ Public Class frmTMLimit
             EditModeFlag = True
         ElseIf btnChange.Text = "Submit" Then
             btnChange.Text = "C&hange"
-            MainGrid.Sheets(0).Cells(CurRow, 1).Locked = True
-            MainGrid.Sheets(0).Cells(CurRow, 1).BackColor = Color.White
+            MainGrid.Sheets(0).Cells(EditRowIndex, 1).Locked = True
+            MainGrid.Sheets(0).Cells(EditRowIndex, 1).BackColor = Color.White
             EditModeFlag = False
 
         End If
@@ -748,17 +755,25 @@ Public Class frmTMLimit
             btnChange.Enabled = False
 
             lblReplyText.Text = "Get Trading Member Collateral Change Query Sent, Waiting for Reply !"
-            ' This wait ends only when a byte array is stored in Tag; TMLmtTimer and ExitFlag do
-            ' not apply here.
-            Do While Tag.GetType.IsArray = False
+            ' This wait ends when a byte array is stored in Tag, when TMLmtTimer elapses or when
+            ' the form closes.
+            ExitFlag = False
+            TMLmtTimer.Interval = 5000
+            TMLmtTimer.Start()
+            Do While Tag.GetType.IsArray = False And ExitFlag = False
                 Application.DoEvents()
             Loop
+            TMLmtTimer.Stop()
 
-            tmpReplyArr = Tag
-            Tag = Nothing
-            btnChange.Enabled = True
-            If Utility.UpdateFBStatus(lblReplyImage, lblReplyText, tmpReplyArr) = eFBStatus.eFBStatus_Success Then
-                Call FillUpdateTMDet(tmpReplyArr)
+            If Tag.GetType.IsArray Then
+                tmpReplyArr = Tag
+                Tag = Nothing
+                btnChange.Enabled = True
+                If Utility.UpdateFBStatus(lblReplyImage, lblReplyText, tmpReplyArr) = eFBStatus.eFBStatus_Success Then
+                    Call FillUpdateTMDet(tmpReplyArr)
+                End If
+            Else
+                Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "No Reply Received, Try Again !")
             End If
         Else
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
