@@ -471,9 +471,6 @@ Public Class frmTradeBookDC
         ColHdrow("ColName") = "Order Time"
         ColHdTable.Rows.Add(ColHdrow)
 
-        ColHdrow = ColHdTable.NewRow
-        ColHdrow("ColName") = "Order Type"
-        ColHdTable.Rows.Add(ColHdrow)
 
         ColHdrow = ColHdTable.NewRow
         ColHdrow("ColName") = "Order Date"
@@ -732,6 +729,7 @@ Public Class frmTradeBookDC
                 line = sr.ReadLine
                 FileRows += 1
             Loop
+            sr.Close()
             ' Rows are cleared only after the whole file has been read.
             tmpTable.Rows.Clear()
 
@@ -745,6 +743,7 @@ Public Class frmTradeBookDC
                 ' The DC series gives the DC symbol. Its NearSeriesId gives the FC series, which
                 ' supplies the FC symbol and the price denominator.
                 IdxSeriesDCArr = FindSeriesDCArrIndex(SeriesDCId)
+                If IdxSeriesDCArr < 0 Then Continue For
                 IdxSeriesArr = FindSeriesArrIndex(SeriesDCArr(IdxSeriesDCArr).NearSeriesId)
 
                 dr = tmpTable.NewRow
@@ -779,13 +778,12 @@ Public Class frmTradeBookDC
                 tmpTable.Rows.Add(dr)
             Next
             ConfMainGrid()
-            sr.Close()
         End If
 
-        ' Row i of the sheet is coloured from row i of tmpTable: sells red, everything else blue.
+        ' Row i of the sheet is coloured from its own Buy/Sell cell: sells red, everything else blue.
         For i = 0 To MainGrid.Sheets(0).RowCount - 1
             With MainGrid.Sheets(0).Rows(i)
-                .ForeColor = IIf(tmpTable.Rows(i).Item("BuySell") = "Sell", Color.Red, Color.Blue)
+                .ForeColor = IIf(MainGrid.Sheets(0).Cells(i, cMainGrid.BuySale).Text = "Sell", Color.Red, Color.Blue)
             End With
         Next
 
