@@ -19,7 +19,9 @@ Public Class frmTradePrint
         Dim intNumChars As Integer
         Dim intNumLines As Integer
 
-        Me.Font = New Font("Courier New", 7)
+        If Me.Font.Name <> "Courier New" OrElse Me.Font.Size <> 7 Then
+            Me.Font = New Font("Courier New", 7)
+        End If
 
         Try
 
@@ -40,7 +42,7 @@ Public Class frmTradePrint
                 intPrintWidth = intTemp
             End If
 
-            PDoc.DefaultPageSettings.PaperSize = New Drawing.Printing.PaperSize("A4", intPrintWidth, intPrintHeight)
+            e.PageSettings.PaperSize = New Drawing.Printing.PaperSize("A4", intPrintWidth, intPrintHeight)
 
             Dim intnumLinesPerPage As Integer
 
@@ -59,7 +61,7 @@ Public Class frmTradePrint
             ' The next page resumes at the first character this page did not draw.
             intCurrentChar += intNumChars
 
-            If intCurrentChar < OutStr.Length - 1 Then
+            If intCurrentChar < OutStr.Length Then
 
                 e.HasMorePages = True
 
