@@ -51,6 +51,7 @@ Public Class frmTraderGroup
         Me.Close()
     End Sub
     Private Sub frmTraderGroup_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ExitFlag = True
         getFormPosition(Me)
     End Sub
 
@@ -90,8 +91,8 @@ Public Class frmTraderGroup
         FillCombo()
         MainGrid.Sheets(0).AutoSortColumn(0)
         ' Selecting index 0 raises SelectedIndexChanged, which loads the first trader's flag and
-        ' group. With no groups file the combo is empty, and index 0 throws.
-        cmbTraderCode.SelectedIndex = 0
+        ' group. With no groups file the combo is empty, and nothing is selected.
+        If cmbTraderCode.Items.Count > 0 Then cmbTraderCode.SelectedIndex = 0
         ' Runs after the selection above, so the first trader's values stay visible but cannot be
         ' edited.
         Empty()
@@ -657,12 +658,19 @@ Public Class frmTraderGroup
         ' DispatchMsg is treated as successful only when it returns the full packet length, 32.
         If RetVal = Byt0.Length Then
             UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Trader Group modify Query Sent, Waiting for Reply !")
-            ' There is no time limit here; the loop runs until Tag holds an array. DoEvents keeps
-            ' the form painting, and it also lets other event handlers run while this call is
-            ' still waiting.
-            While (Me.Tag.GetType().IsArray = False)
+            ' There is no time limit here; the loop runs until Tag holds an array or the form
+            ' closes. DoEvents keeps the form painting, and it also lets other event handlers run
+            ' while this call is still waiting, so Modify is disabled during the wait.
+            ExitFlag = False
+            BtnModify.Enabled = False
+            While (Me.Tag.GetType().IsArray = False) AndAlso Not ExitFlag
                 Application.DoEvents()
             End While
+            BtnModify.Enabled = True
+            If ExitFlag Then
+                MITAREN_MsgBridge.RemoveMsgNode(1315)
+                Return False
+            End If
             ' The reply is read as a Byte array from Tag. Tag is cleared so a later call starts
             ' from a fresh state.
             TempByt = DirectCast(Me.Tag, Byte())
