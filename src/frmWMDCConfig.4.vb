@@ -477,15 +477,15 @@ Partial Public Class frmWMDCConfig
         ' XML.
         If ExcelFlag = True Then
             dialogfile = ExportToExcelFile("Save Formatted Excel")
-            tmpabc.SaveExcel(dialogfile)
+            If dialogfile <> "" Then tmpabc.SaveExcel(dialogfile)
 
         ElseIf ExcelWithHDFlag = True Then
             dialogfile = ExportToExcelFile("Save Formatted Excel")
-            tmpabc.SaveExcel(dialogfile, FarPoint.Excel.ExcelSaveFlags.NoFormulas)
+            If dialogfile <> "" Then tmpabc.SaveExcel(dialogfile, FarPoint.Excel.ExcelSaveFlags.NoFormulas)
 
         ElseIf XMLFlag = True Then
             dialogfile = ExportToFile("Save Formatted XML")
-            fileXMLExport.ExportToXML(tmpabc.Sheets(0), dialogfile, elementName, rowName, fileXMLExport.Flags.Formatted)
+            If dialogfile <> "" Then fileXMLExport.ExportToXML(tmpabc.Sheets(0), dialogfile, elementName, rowName, fileXMLExport.Flags.Formatted)
         End If
         NewExpGrid.Refresh()
         Return ExportGrid
@@ -493,19 +493,22 @@ Partial Public Class frmWMDCConfig
 
     Private Function ExportToFile(ByVal title As String) As String
         Dim dlg As New System.Windows.Forms.SaveFileDialog
-        ' If the dialog is cancelled, FileName is empty and test.xml in the startup folder is
-        ' returned, so the export still writes a file there.
+        ' If the dialog is cancelled, an empty string is returned and nothing is exported.
         ExportToFile = System.Windows.Forms.Application.StartupPath + "\" + "test.xml"
         dlg.DefaultExt = "xml"
         dlg.CheckFileExists = False
         dlg.InitialDirectory = System.Windows.Forms.Application.StartupPath
         dlg.Filter = "XML files (*.xml)|*.xml|All files (*.*)|*.*"
         dlg.Title = title
-        dlg.ShowDialog()
+        If dlg.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then
+            dlg.Dispose()
+            Return ""
+        End If
         ' Comparing a String with Nothing in VB tests for an empty string.
         If dlg.FileName <> Nothing Then
             ExportToFile = dlg.FileName
         End If
+        dlg.Dispose()
     End Function    'ExportToFile
 
     ' **************************************************************************
@@ -516,18 +519,21 @@ Partial Public Class frmWMDCConfig
     ' Returns:     <the new file name> 
     Private Function ExportToExcelFile(ByVal title As String) As String
         Dim dlg As New System.Windows.Forms.SaveFileDialog
-        ' If the dialog is cancelled, test.xls in the startup folder is returned and the export
-        ' still writes a file there.
+        ' If the dialog is cancelled, an empty string is returned and nothing is exported.
         ExportToExcelFile = System.Windows.Forms.Application.StartupPath + "\" + "test.xls"
         dlg.DefaultExt = "xls"
         dlg.CheckFileExists = False
         dlg.InitialDirectory = System.Windows.Forms.Application.StartupPath
         dlg.Filter = "Excel files (*.xls)|*.xls|All files (*.*)|*.*"
         dlg.Title = title
-        dlg.ShowDialog()
+        If dlg.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then
+            dlg.Dispose()
+            Return ""
+        End If
         If dlg.FileName <> Nothing Then
             ExportToExcelFile = dlg.FileName
         End If
+        dlg.Dispose()
     End Function    'ExportToExcelFile
 
 End Class
