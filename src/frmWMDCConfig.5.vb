@@ -382,7 +382,7 @@ Partial Public Class frmWMDCConfig
             .Columns(11).VerticalAlignment = CellVerticalAlignment.Center
             .ColumnHeader.Cells(2, 11).Text = " "
             .Columns(11).CellType = utChkBox
-            .Models.ColumnHeaderSpan.Add(1, 11, 2, 11)
+            .Models.ColumnHeaderSpan.Add(1, 11, 2, 1)
 
             .RowHeader.ColumnCount = 1
             ' Row i is the rule for MWDCColArr(i), so MWDCColArr must have at least as many
