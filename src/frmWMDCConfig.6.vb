@@ -84,7 +84,7 @@ Partial Public Class frmWMDCConfig
             End If
             If FindStr.Length <> 0 Then
                 i = cmbvalue.FindString(FindStr)
-                If i = 0 Then
+                If i = -1 Then
                 Else
                     cmbvalue.SelectedIndex = i
                 End If
