@@ -90,6 +90,8 @@ Public Class MsgBridge
 
     Public Function ConnectTCP(ByVal ConnIP As String, ByVal ConnPort As Integer) As Boolean
         If TCPConnected Then TCPObj.DisConnect()
+        ' Disposing the replaced component closes its socket.
+        If TCPObj IsNot Nothing Then TCPObj.Dispose()
         TCPObj = New compTCP
         RecvQueue = New CirQueue(20000)
         FirstPacketFlag = False
