@@ -110,8 +110,8 @@ Public Class SettingsTests
         Assert.Equal(1, Shown)
     End Sub
 
-    ' Save Layout on Exit keeps the tickers switched on for the next logon after the program starts
-    ' again; unchecked, the next logon leaves it unchecked.
+    ' Save Layout on Exit keeps the tickers switched on and the delivery market watch open for the
+    ' next logon after the program starts again; unchecked, the next logon leaves it unchecked.
     <Fact>
     Public Sub SavedLayoutKeepsTheTickersForTheNextStart()
         Try
@@ -119,6 +119,7 @@ Public Class SettingsTests
             If Not Main.SaveLayoutOnExitToolStripMenuItem.Checked Then Main.SaveLayoutOnExitToolStripMenuItem.PerformClick()
             Main.MarketTradesTickerToolStripMenuItem.PerformClick()
             Assert.True(Main.panTicker_F.Visible)
+            Main.ToolStripDropDownButtonDC.DropDownItems.Cast(Of ToolStripItem).First(Function(I) I.Text = "IIBX Default").PerformClick()
             Exchange.CloseMainWindow()
 
             Main = Exchange.LogOn()
@@ -126,6 +127,7 @@ Public Class SettingsTests
             Assert.True(Main.MarketTradesTickerToolStripMenuItem.Checked)
             Assert.True(Main.panTicker_F.Visible)
             Assert.False(Main.SelfTickerToolStripMenuItem.Checked)
+            Assert.True(Exchange.WaitFor(Function() Application.OpenForms.OfType(Of frmMarketwatchDC).Any(Function(F) F.Text = "Market Watch (DC)[ IIBX Default ]")), "delivery market watch reopened")
             Main.SaveLayoutOnExitToolStripMenuItem.PerformClick()
             Exchange.CloseMainWindow()
 
