@@ -328,11 +328,19 @@ Partial Public Class frmDownload
             ' for the reply.
             If (l = SendArr.Length) Then
                 ' The reply arrives while DoEvents pumps messages. The loop exits once Tag holds a
-                ' byte array, and that array is the reply. Tag starts as a Button so that the type
-                ' test fails until then.
-                While Not (Me.Tag.GetType.IsArray)
+                ' byte array, and that array is the reply, or when BBOTimer sets ExitFlag with no
+                ' reply, which returns False. Tag starts as a Button so that the type test fails
+                ' until then.
+                ExitFlag = False
+                Me.BBOTimer.Start()
+                While Not (Me.Tag.GetType.IsArray) AndAlso Not ExitFlag
                     System.Windows.Forms.Application.DoEvents()
                 End While
+                Me.BBOTimer.Stop()
+                If Not Me.Tag.GetType.IsArray Then
+                    MITAREN_MsgBridge.RemoveMsgNode(1552)
+                    Return False
+                End If
                 ReplyArr = Me.Tag
                 Me.Tag = Nothing
 
