@@ -19,6 +19,7 @@ Partial Module Utility
             ' When the file is missing, MWDet is left exactly as it was, not cleared.
             If System.IO.File.Exists(FileNameStr) Then
                 Reader = Xml.XmlReader.Create(FileNameStr, ReaderSettings)
+                Try
                 ' The list is cleared only once the file has been opened. A read therefore
                 ' replaces the list and never appends to it.
                 MWDet.Clear()
@@ -144,7 +145,9 @@ Partial Module Utility
                     End Select
                 End While
 
-                Reader.Close()
+                Finally
+                    Reader.Close()
+                End Try
 
             End If
         End Function
