@@ -278,6 +278,7 @@ Partial Module Utility
             objSetting.IgnoreComments = True
             If File.Exists(FNameStr) Then
                 Dim objReader As XmlReader = XmlReader.Create(FNameStr, objSetting)
+                Try
 
                 ' The three reads step over the XML declaration and the line break that indented
                 ' writing puts after it, landing on the Default_Set root. A file laid out any
@@ -316,7 +317,9 @@ Partial Module Utility
                         End If
                     End If
                 End While
-                objReader.Close()
+                Finally
+                    objReader.Close()
+                End Try
             End If
         End Function
 
@@ -451,6 +454,7 @@ Partial Module Utility
             objSetting.IgnoreComments = True
             If File.Exists(FNameStr) Then
                 Dim objReader As XmlReader = XmlReader.Create(FNameStr, objSetting)
+                Try
 
                 ' There is no Environment attribute in this file, so reading starts straight from
                 ' the top.
@@ -484,7 +488,9 @@ Partial Module Utility
                         End If
                     End If
                 End While
-                objReader.Close()
+                Finally
+                    objReader.Close()
+                End Try
             End If
         End Function
 
@@ -624,6 +630,7 @@ Partial Module Utility
             objSetting.IgnoreComments = True
             If File.Exists(FileNameStr) Then
                 Dim objReader As XmlReader = XmlReader.Create(FileNameStr, objSetting)
+                Try
                 ' Clearing happens only when the file exists; otherwise AltDet keeps whatever it
                 ' already held.
                 AltDet.Clear()
@@ -652,7 +659,9 @@ Partial Module Utility
                         End If
                     End If
                 End While
-                objReader.Close()
+                Finally
+                    objReader.Close()
+                End Try
             End If
         End Function
         Public Function WriteSettings()
