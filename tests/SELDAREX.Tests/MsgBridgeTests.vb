@@ -202,6 +202,11 @@ Public Class MsgBridgeTests
         Assert.Equal(-40, Utility.GetNumberBothLE(SignedArr, 0, 4))
         Array.Reverse(SignedArr)
         Assert.Equal(-40, Utility.GetNumberBoth(SignedArr, 0, 4))
+        ' A magnitude whose low byte is 0 carries into the next byte, and a negative number sent
+        ' through the plain encoder keeps its sign.
+        Assert.Equal(-256, Utility.GetNumberBothLE(Utility.GetSignInt2ByteArr(-256), 0, 4))
+        Assert.Equal(-70000, Utility.GetNumberBothLE(Utility.GetSignInt2ByteArr(-70000), 0, 4))
+        Assert.Equal(-2, Utility.GetNumberBoth(Utility.GetInt2ByteArr(-2), 0, 4))
         Assert.Equal(&H1234, Utility.GetNumberLE(Utility.GetShort2ByteArr(&H1234), 0, 2))
         Assert.Equal(65534, Utility.GetNumber(Utility.GetShort2ByteArrBE(65534), 0, 2))
         Assert.Equal(-2, Utility.GetNumberBoth(Utility.GetShort2ByteArrBE(65534), 0, 2))
