@@ -423,6 +423,12 @@ Public Class QueryTests
             Assert.Equal(Rows(F) + 1, Cells.Count)
             Assert.Equal("3", Cells.First(Function(C) C(frmQR_MarketSummary.cMainGrid.SeriesCode) = Code)(frmQR_MarketSummary.cMainGrid.Volume))
 
+            ' Cancel in the save dialog writes nothing, neither under the suggested name nor the fallback.
+            WhenTitled("Save Formatted Excel with Headers", Sub(Dlg) All(Of Button)(Dlg).First(Function(B) B.Text.Replace("&", "") = "Cancel").PerformClick())
+            Exchange.WhenShown(Of frmExport)(Function(E) True, Sub(E) E.btnExport.PerformClick())
+            F.MnuExpToxlswithHD.PerformClick()
+            Assert.False({"Market Summary", "Market Summary.xls", IO.Path.Combine(Application.StartupPath, "test.xls")}.Any(Function(N) IO.File.Exists(N)))
+
             Export(F.ExportToXmlToolStripMenuItem, "Save Formatted XML", IO.Path.Combine(Dir, "summary.xml"))
             Dim Xml As XElement = XElement.Load(IO.Path.Combine(Dir, "summary.xml"))
             Assert.Equal(Rows(F), Xml.Elements("fpRow").Count)
