@@ -34,12 +34,12 @@ Partial Public Class frmMarketwatch
         Dim NewStr As String
 
         ' The ticker sits after a 14-character title prefix. For a 24-character title, the last 10
-        ' characters are trimmed, then the final 2 are dropped. The trimmed remainder needs at
-        ' least 2 characters, because Left rejects a negative length.
+        ' characters are trimmed, then the final 2 are dropped. A trimmed remainder under 2
+        ' characters leaves an empty ticker, since Left rejects a negative length.
         If Len(WinText) > 14 Then
 
             NewStr = Trim(Microsoft.VisualBasic.Right(WinText, Len(WinText) - 14))
-            Ticker = Trim(Microsoft.VisualBasic.Left(NewStr, Len(NewStr) - 2))
+            Ticker = Trim(Microsoft.VisualBasic.Left(NewStr, Math.Max(Len(NewStr) - 2, 0)))
 
             ' The last four drop-down items are never compared, and every item scanned must be a
             ' ToolStripMenuItem for the assignment below to succeed.
