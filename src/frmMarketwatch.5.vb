@@ -359,10 +359,8 @@ Partial Public Class frmMarketwatch
 
                             .Cells(i, 10).ForeColor = System.Drawing.Color.FromArgb(Val(tmpArr(8)), Val(tmpArr(9)), Val(tmpArr(10)))
 
-                            ' These fields are converted straight from string rather than through
-                            ' Val, so a non-numeric value throws instead of becoming 0. Any
-                            ' component outside 0 to 255 makes FromArgb throw.
-                            .Cells(i, 4).BackColor = System.Drawing.Color.FromArgb(tmpArr(11), tmpArr(12), tmpArr(13))
+                            ' Any component outside 0 to 255 makes FromArgb throw.
+                            .Cells(i, 4).BackColor = System.Drawing.Color.FromArgb(Val(tmpArr(11)), Val(tmpArr(12)), Val(tmpArr(13)))
                             .Cells(i, 7).BackColor = System.Drawing.Color.FromArgb(Val(tmpArr(14)), Val(tmpArr(15)), Val(tmpArr(16)))
                             .Cells(i, 10).BackColor = System.Drawing.Color.FromArgb(Val(tmpArr(17)), Val(tmpArr(18)), Val(tmpArr(19)))
 
