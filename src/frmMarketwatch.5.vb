@@ -408,6 +408,7 @@ Partial Public Class frmMarketwatch
                 MsgBox(IXTAVELDfltMsg, MsgBoxStyle.Critical)
             End If
         End If
+        frmWMConf.Dispose()
 
     End Sub
 
