@@ -378,6 +378,7 @@ Partial Public Class frmMarketwatchDC
             .tmpfrmMW.SaveFrom = Me
         End With
         frmMW.ShowDialog()
+        frmMW.Dispose()
     End Sub
 
     Private Sub SaveSettingsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles SaveSettingsToolStripMenuItem.Click
