@@ -263,6 +263,36 @@ Public Class MarketWatchTests
     End Sub
 
     <Fact>
+    Public Sub ExportLeavesOutTheRowsDeletedFromEitherMarketWatch()
+        Dim Main As Start = Exchange.LogOn()
+        Dim Exported As New List(Of String)
+        Dim Mw As frmMarketwatch = OpenMarketWatch(Main)
+        Mw.MainGrid.Sheets(0).ActiveRowIndex = Row(Mw.MainGrid.Sheets(0), Col("ContractCode"), "GOLDMFEB27")
+        Press(Mw.MainGrid, Keys.Delete)
+        Exchange.WhenShown(Of frmExport)(Function(E) True,
+                                         Sub(E)
+                                             Exported.AddRange(E.tmpPassTbl.Rows.Cast(Of DataRow).Select(Function(R) CStr(R("ContractCode"))))
+                                             E.btnCancel.PerformClick()
+                                         End Sub)
+        Mw.ExportToCSVToolStripMenuItem.PerformClick()
+        Assert.Equal(7, Exported.Count)
+        Assert.DoesNotContain("GOLDMFEB27", Exported)
+
+        Exported.Clear()
+        Dim Dc As frmMarketwatchDC = OpenDeliveryWatch(Main)
+        Dc.MainGrid.Sheets(0).ActiveRowIndex = Row(Dc.MainGrid.Sheets(0), DCCol("ContractCode"), "GOLDDLVJAN27")
+        Press(Dc.MainGrid, Keys.Delete)
+        Exchange.WhenShown(Of frmExport)(Function(E) True,
+                                         Sub(E)
+                                             Exported.AddRange(E.tmpPassTbl.Rows.Cast(Of DataRow).Select(Function(R) CStr(R("ContractCode"))))
+                                             E.btnCancel.PerformClick()
+                                         End Sub)
+        Dc.ExportToCSVToolStripMenuItem.PerformClick()
+        Assert.Equal(1, Exported.Count)
+        Assert.DoesNotContain("GOLDDLVJAN27", Exported)
+    End Sub
+
+    <Fact>
     Public Sub DeliveryMarketWatchShowsTheDeliveryContractsAndFollowsTheBroadcast()
         Dim Main As Start = Exchange.LogOn()
         Exchange.Reset()
