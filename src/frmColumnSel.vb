@@ -134,14 +134,14 @@ Public Class frmColumnSel
         ' none set, nothing is written, but the binding is still cleared.
         If ExcelFlag = True Then
             ExpFileName = ExportToExcelFile("Save Formatted Excel")
-            tmpabc.SaveExcel(ExpFileName)
+            If ExpFileName <> "" Then tmpabc.SaveExcel(ExpFileName)
         ElseIf ExcelWithHDFlag = True Then
             ExpFileName = ExportToExcelFile("Save Formatted Excel")
-            tmpabc.SaveExcel(ExpFileName, CType(4, ExcelSaveFlags))
+            If ExpFileName <> "" Then tmpabc.SaveExcel(ExpFileName, CType(4, ExcelSaveFlags))
 
         ElseIf XMLFlag = True Then
             ExpXMLFileName = ExportToFile("Save Formatted XML")
-            fileXMLExport.ExportToXML(tmpabc.Sheets(0), ExpXMLFileName, fpRoot, fpRow, fileXMLExport.Flags.Formatted)
+            If ExpXMLFileName <> "" Then fileXMLExport.ExportToXML(tmpabc.Sheets(0), ExpXMLFileName, fpRoot, fpRow, fileXMLExport.Flags.Formatted)
         End If
 
         NewExpGrid.DataSource = Nothing
@@ -161,10 +161,10 @@ Public Class frmColumnSel
         sfdDialog.InitialDirectory = Application.StartupPath
         sfdDialog.Filter = "XML files (*.xml)|*.xml|All files (*.*)|*.*"
         sfdDialog.Title = title
-        sfdDialog.ShowDialog()
-        ' If the dialog closes without a name, FileName is empty, which Visual Basic treats as
-        ' equal to Nothing. The default path under the startup folder is then returned, and the
-        ' export is written there.
+        ' A cancelled dialog returns an empty string, and nothing is exported. An empty FileName,
+        ' which Visual Basic treats as equal to Nothing, keeps the default path under the startup
+        ' folder.
+        If sfdDialog.ShowDialog() <> DialogResult.OK Then Return ""
         If sfdDialog.FileName <> Nothing Then
             strDestPath = sfdDialog.FileName
         End If
@@ -184,8 +184,8 @@ Public Class frmColumnSel
         sfdDialog.InitialDirectory = Application.StartupPath
         sfdDialog.Filter = "Excel files (*.xls)|*.xls|All files (*.*)|*.*"
         sfdDialog.Title = title
-        sfdDialog.ShowDialog()
-        ' Same fallback as ExportToFile, here to test.xls.
+        ' Same as ExportToFile, here with test.xls.
+        If sfdDialog.ShowDialog() <> DialogResult.OK Then Return ""
         If sfdDialog.FileName <> Nothing Then
             strDestPath = sfdDialog.FileName
         End If
