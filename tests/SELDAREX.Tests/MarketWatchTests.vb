@@ -465,14 +465,30 @@ Public Class MarketWatchTests
     Public Sub AlertSetOnAPriceFiresAndIsListed()
         Dim Main As Start = Exchange.LogOn()
         Exchange.Reset()
+        Dim Failure As Exception = Nothing
         Exchange.WhenShown(Of frmAlert)(Function(F) F.MainGrid.Sheets(0).RowCount > 0,
                                         Sub(F)
+                                            ' Client type I for a member without institutional clients (inst.mas holds
+                                            ' only its version line and the two closing ones), then back to O.
+                                            Dim Held As Init.InstClientDet() = Init.InstClientArr
+                                            Try
+                                                ReDim Init.InstClientArr(2)
+                                                For Each Type As Integer In {2, 0}
+                                                    F.cmbClientType.SelectedIndex = Type
+                                                    GetType(Control).GetMethod("OnLostFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F.cmbClientType, {EventArgs.Empty})
+                                                Next
+                                            Catch Ex As Exception
+                                                Failure = Ex
+                                            Finally
+                                                Init.InstClientArr = Held
+                                            End Try
                                             Dim Gold As Integer = Row(F.MainGrid.Sheets(0), frmAlert.cMainGrid.ProductName, "GOLDM")
                                             F.MainGrid.Sheets(0).Cells(Gold, frmAlert.cMainGrid.chkLTPM).Value = True
                                             F.MainGrid.Sheets(0).Cells(Gold, frmAlert.cMainGrid.LTPM).Text = "60100"
                                             F.btnConfirm.PerformClick()
                                         End Sub)
         Main.SettingsToolStripMenuItem.PerformClick()
+        Assert.Null(Failure)
         Trade(1001, 6020000)
         Assert.True(Exchange.WaitFor(Function() IO.File.Exists(InBin("FiredAlert.txt")) AndAlso IO.File.ReadAllText(InBin("FiredAlert.txt")).Contains("GOLDM Last Trade Price 60200.00")))
 
