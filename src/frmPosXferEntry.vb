@@ -14,6 +14,8 @@ Public Class frmPosXferEntry
     Private Sub frmPosXferEntry_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Load runs before the form is first shown.
         Call setFormPosition(Me)
+        ' The form sees Escape first, whichever of its controls has focus.
+        Me.KeyPreview = True
         ' The series downloaded at logon and the institutional clients replace the designer's items.
         cmbSeriesCode.Items.Clear()
         For i As Integer = 1 To SeriesArr.GetLength(0) - 1
