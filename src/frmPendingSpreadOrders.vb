@@ -575,7 +575,7 @@ Public Class frmPendingSpreadOrders
         KeyMap.Put(New FarPoint.Win.Spread.Keystroke(Keys.Escape, Keys.None), FarPoint.Win.Spread.SpreadActions.None)
 
         DateCell.DateTimeFormat = CellType.DateTimeFormat.UserDefined
-        DateCell.UserDefinedFormat = "dd/MM/yyyy hh:mm:ss"
+        DateCell.UserDefinedFormat = "dd/MM/yyyy HH:mm:ss"
 
         NumCell.DecimalPlaces = 2
         NumCell.MaximumValue = 999999999999.99
@@ -1524,6 +1524,7 @@ Public Class frmPendingSpreadOrders
                 TmpLine = tmpSr.ReadLine
                 ArrayInx = ArrayInx + 1
             Loop
+            tmpSr.Close()
             For i = 0 To tmpAL.Count - 1
                 tmpRow = tmpAL.Item(i).ToString
                 parts = tmpRow.Split("|")
@@ -1556,7 +1557,6 @@ Public Class frmPendingSpreadOrders
                 tmpTable.Rows.Add(dr)
             Next
             Call ConfMainGrid()
-            tmpSr.Close()
         End If
     End Function
 
