@@ -183,8 +183,7 @@ Public Class frmTradeSpreadBook
         DateCell1.DateTimeFormat = CellType.DateTimeFormat.UserDefined
         DateCell1.UserDefinedFormat = "dd MMM"
         DateCell.DateTimeFormat = CellType.DateTimeFormat.UserDefined
-        ' hh is the 12-hour clock with no AM/PM marker, so 14:05:09 displays as 02:05:09.
-        DateCell.UserDefinedFormat = "dd/MM/yyyy hh:mm:ss"
+        DateCell.UserDefinedFormat = "dd/MM/yyyy HH:mm:ss"
         numTradePrice.DecimalPlaces = 2
         ' This allows twelve integer digits and two decimals.
         numTradePrice.MaximumValue = 999999999999.99
@@ -343,7 +342,7 @@ Public Class frmTradeSpreadBook
         inputmap.Put(New Keystroke(Keys.Escape, Keys.None), FarPoint.Win.Spread.SpreadActions.None)
 
         DateCell.DateTimeFormat = CellType.DateTimeFormat.UserDefined
-        DateCell.UserDefinedFormat = "dd/MM/yyyy hh:mm:ss"
+        DateCell.UserDefinedFormat = "dd/MM/yyyy HH:mm:ss"
 
         numCell.DecimalPlaces = 2
         numCell.MaximumValue = 999999999999.99
