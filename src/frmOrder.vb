@@ -195,7 +195,7 @@ Partial Public Class frmOrder
 
         If frmMWW IsNot Nothing Then
             ' Centred across the market watch and bottom-aligned with it.
-            Me.Left = (frmMWW.Width - Me.Width) / 2
+            Me.Left = frmMWW.Left + (frmMWW.Width - Me.Width) / 2
             Me.Top = frmMWW.Bottom - Me.Height
         End If
 
