@@ -267,7 +267,7 @@ Public Class frmOrderDCMod
             Else
                 ComboIndex = SearchCombo.FindString(FindStr)
             End If
-            If (ComboIndex <> 0) Then
+            If (ComboIndex <> -1) Then
                 SearchCombo.SelectedIndex = ComboIndex
             End If
             If FindStr.Length = 0 Then
