@@ -1390,8 +1390,8 @@ Public Class frmReturnedOrders
         End If
 
         For lRowCnt = 0 To MainGrid.Sheets(0).RowCount - 1
-            ' This assumes grid row n shows tmpTable row n.
-            MainGrid.Sheets(0).Rows(lRowCnt).ForeColor = IIf(tmpTable.Rows(lRowCnt)("BuySell") = ("Sell"), Color.Red, Color.Blue)
+            ' Each grid row is coloured from its own Buy/Sell cell, whatever the sort.
+            MainGrid.Sheets(0).Rows(lRowCnt).ForeColor = IIf(MainGrid.Sheets(0).Cells(lRowCnt, cMainGrid.BuySale).Text = ("Sell"), Color.Red, Color.Blue)
         Next
 
     End Sub
@@ -2018,6 +2018,7 @@ Public Class frmReturnedOrders
                 tempstring = myreader.ReadLine()
                 linecount = linecount + 1
             End While
+            myreader.Close()
 
             ' The table is cleared only once the normal-order file is found. Stop-loss rows are
             ' appended after the normal rows.
@@ -2080,7 +2081,6 @@ Public Class frmReturnedOrders
                 tmpTable.Rows.Add(newrow)
             Next
             ConfMainGrid()
-            myreader.Close()
         End If
 
         FileName = "DL_RET_SL_ORD.dat"
@@ -2098,6 +2098,7 @@ Public Class frmReturnedOrders
                 tempstring = myreader.ReadLine()
                 linecount = linecount + 1
             End While
+            myreader.Close()
 
             For linecount = 0 To mainlinearray.Count - 1
                 SumStr = mainlinearray(linecount).ToString
@@ -2158,12 +2159,11 @@ Public Class frmReturnedOrders
                 tmpTable.Rows.Add(newrow)
             Next
             ConfMainGrid()
-            myreader.Close()
         End If
 
-        ' As in FillGridData, grid row n is taken to show tmpTable row n.
+        ' As in FillGridData, each grid row is coloured from its own Buy/Sell cell.
         For linecount = 0 To MainGrid.Sheets(0).RowCount - 1
-            MainGrid.Sheets(0).Rows(linecount).ForeColor = IIf(tmpTable.Rows(linecount)("BuySell") = ("Sell"), Color.Red, Color.Blue)
+            MainGrid.Sheets(0).Rows(linecount).ForeColor = IIf(MainGrid.Sheets(0).Cells(linecount, cMainGrid.BuySale).Text = ("Sell"), Color.Red, Color.Blue)
         Next
 
     End Function
