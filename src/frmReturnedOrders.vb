@@ -706,10 +706,11 @@ Public Class frmReturnedOrders
 
                     If tmpTable.Columns(sSearchCol).DataType.Name = "String" Then
 
-                        ' Quotes are doubled so an apostrophe typed by the user stays inside the
-                        ' filter literal. The filter finds the first value, in ascending order,
-                        ' that starts with the typed text, and the grid then moves to that value.
-                        foundRows = tmpTable.Select(sSearchCol & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", sSearchCol & " Asc")
+                        ' Quotes are doubled and wildcards bracketed so the typed text stays a
+                        ' literal inside the filter. The filter finds the first value, in
+                        ' ascending order, that starts with the typed text, and the grid then
+                        ' moves to that value.
+                        foundRows = tmpTable.Select(sSearchCol & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", sSearchCol & " Asc")
 
                         If foundRows.Length > 0 Then
                             MainGrid.Search(0, foundRows(0)(sSearchCol), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, lRow, lCol)
@@ -726,7 +727,7 @@ Public Class frmReturnedOrders
                 lblSearch.Text = lblSearch.Text & e.KeyChar
                 If tmpTable.Columns(sSearchCol).DataType.Name = "String" Then
 
-                    foundRows = tmpTable.Select(sSearchCol & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", sSearchCol & " Asc")
+                    foundRows = tmpTable.Select(sSearchCol & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", sSearchCol & " Asc")
 
                     If foundRows.Length > 0 Then
                         MainGrid.Search(0, foundRows(0)(sSearchCol), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, lRow, lCol)
@@ -750,6 +751,26 @@ Public Class frmReturnedOrders
         End Select
 
     End Sub
+
+    ''' <summary>
+    ''' Makes a value literal inside a DataTable LIKE pattern. [, ], * and % are wrapped in
+    ''' brackets, and a single quote is doubled because the pattern sits inside quotes. Example:
+    ''' "50%" becomes "50[%]" and "A'B" becomes "A''B".
+    ''' </summary>
+    Private Function EscapeLikeValue(ByVal value As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each ch As Char In value
+            Select Case ch
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(ch).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(ch)
+            End Select
+        Next
+        Return sb.ToString
+    End Function
 
     ''' <summary>
     ''' The typed search text resets whenever the active column changes.
