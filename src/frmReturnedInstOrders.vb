@@ -507,10 +507,11 @@ Public Class frmReturnedInstOrders
                 If lblSearch.Text.Length > 0 Then
                     lblSearch.Text = Microsoft.VisualBasic.Left(lblSearch.Text, lblSearch.Text.Length - 1)
                     If tmpTable.Columns(tmpColName).DataType.Name = "String" Then
-                        ' Single quotes are doubled so typed text cannot end the DataTable filter
-                        ' literal. The trailing * makes this a prefix match, and sorting ascending
-                        ' makes the first hit the smallest matching value.
-                        foundRows = tmpTable.Select(tmpColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", tmpColName & " Asc")
+                        ' Single quotes are doubled and wildcards bracketed so typed text stays a
+                        ' literal in the DataTable filter. The trailing * makes this a prefix
+                        ' match, and sorting ascending makes the first hit the smallest matching
+                        ' value.
+                        foundRows = tmpTable.Select(tmpColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", tmpColName & " Asc")
                         If foundRows.Length > 0 Then
                             MainGrid.Search(0, foundRows(0)(tmpColName), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, tmpRowId, tmpColID)
                             MainGrid.Sheets(0).ActiveRowIndex = tmpRowId
@@ -530,7 +531,7 @@ Public Class frmReturnedInstOrders
         ' lblSearch only ever holds a prefix that matched a row.
         Me.lblSearch.Text = Me.lblSearch.Text + e.KeyChar
         If tmpTable.Columns(tmpColName).DataType.Name = "String" Then
-            foundRows = tmpTable.Select(tmpColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", tmpColName & " Asc")
+            foundRows = tmpTable.Select(tmpColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", tmpColName & " Asc")
             If foundRows.Length > 0 Then
                 MainGrid.Search(0, foundRows(0)(tmpColName), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, tmpRowId, tmpColID)
                 MainGrid.Sheets(0).ActiveRowIndex = tmpRowId
@@ -547,6 +548,26 @@ Public Class frmReturnedInstOrders
         End If
         Exit Sub
     End Sub
+
+    ''' <summary>
+    ''' Makes a value literal inside a DataTable LIKE pattern. [, ], * and % are wrapped in
+    ''' brackets, and a single quote is doubled because the pattern sits inside quotes. Example:
+    ''' "50%" becomes "50[%]" and "A'B" becomes "A''B".
+    ''' </summary>
+    Private Function EscapeLikeValue(ByVal value As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each ch As Char In value
+            Select Case ch
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(ch).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(ch)
+            End Select
+        Next
+        Return sb.ToString
+    End Function
 
     Private Sub MainGrid_LeaveCell(ByVal sender As System.Object, ByVal e As FarPoint.Win.Spread.LeaveCellEventArgs) Handles MainGrid.LeaveCell
         ' Moving to another column starts a new search, because the typed prefix only applies to
