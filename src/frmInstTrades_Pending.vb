@@ -831,7 +831,7 @@ Public Class frmInstTrades_Pending
         Next
 
         For RecCnt = 0 To MainGrid.Sheets(0).RowCount - 1
-            MainGrid.Sheets(0).Rows(RecCnt).ForeColor = IIf(tmpTable.Rows(RecCnt).Item("BuySell") = "Sell", Color.Red, Color.Blue)
+            MainGrid.Sheets(0).Rows(RecCnt).ForeColor = IIf(MainGrid.Sheets(0).Cells(RecCnt, cMainGrid.BuySale).Text = "Sell", Color.Red, Color.Blue)
         Next
 
 
@@ -1058,6 +1058,7 @@ Public Class frmInstTrades_Pending
                 m_streamLine = m_readFile.ReadLine()
                 cnt += 1
             End While
+            m_readFile.Close()
             tmpTable.Rows.Clear()
 
             For i = 0 To m_ArrListFile.Count - 1
@@ -1096,12 +1097,11 @@ Public Class frmInstTrades_Pending
             Next
 
             ConfMainGrid()
-            m_readFile.Close()
         End If
-        ' Sell rows are drawn red and Buy rows blue. Grid row i takes its colour from tmpTable row
-        ' i.
+        ' Sell rows are drawn red and Buy rows blue. Grid row i takes its colour from its own
+        ' Buy/Sell cell.
         For i = 0 To MainGrid.Sheets(0).RowCount - 1
-            MainGrid.Sheets(0).Rows(i).ForeColor = IIf(tmpTable.Rows(i).Item("BuySell") = "Sell", Color.Red, Color.Blue)
+            MainGrid.Sheets(0).Rows(i).ForeColor = IIf(MainGrid.Sheets(0).Cells(i, cMainGrid.BuySale).Text = "Sell", Color.Red, Color.Blue)
         Next
     End Function
 
