@@ -35,6 +35,7 @@ Public Class frmTradeBookDC
     Dim FormName_Report As String = "Trade Book For Delivery Contract"
     Dim tmpChange As Boolean
     Dim ExitFlag As Boolean
+    Dim FormClosingFlag As Boolean
 
     ''' <summary>
     ''' Request and reply packet ids for the trade book query. The reply id is also what
@@ -51,6 +52,9 @@ Public Class frmTradeBookDC
     ''' </summary>
     Private Sub frmTradeBook_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         getFormPosition(Me)
+        FormClosingFlag = True
+        ExitFlag = True
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
     Private Sub frmTradeBook_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
@@ -526,8 +530,8 @@ Public Class frmTradeBookDC
 
         If retVal = TempSendByteArr.Length Then
             Utility.UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get Trade Book (DC) Query Sent, Waiting for Reply !")
-            ' ExitFlag is set by UMSRouteObj_UMSArrived when the matching reply arrives, or by the
-            ' Close button. Until then the loop spins with DoEvents.
+            ' ExitFlag is set by UMSRouteObj_UMSArrived when the matching reply arrives, or when
+            ' the form closes. Until then the loop spins with DoEvents.
             ExitFlag = False
             Dim tmpFlag1 As Boolean = False
             While Not ExitFlag
@@ -547,6 +551,10 @@ Public Class frmTradeBookDC
                 End If
                 System.Windows.Forms.Application.DoEvents()
             End While
+            If FormClosingFlag Then
+                MITAREN_MsgBridge.RemoveMsgNode(PacketReplyId)
+                Exit Sub
+            End If
             ' The reply that gets parsed is taken from SocketRcvArr.
             ReplyArr = SocketRcvArr
             ' An empty reply is treated as a completed download with no trades.
