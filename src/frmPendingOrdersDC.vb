@@ -16,6 +16,7 @@ Public Class frmPendingOrdersDC
     Dim FormName_Report As String = "Pending Orders For Delivery Contract"
     Dim tmpChange As Boolean
     Dim ExitFlag As Boolean
+    Dim FormClosingFlag As Boolean
     Public Clientwise As Boolean
     Public Serieswise As Boolean
     ''' <summary>
@@ -242,6 +243,9 @@ Public Class frmPendingOrdersDC
     Private Sub frmPendingOrders_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         frmOrderDCMod.Close()
         getFormPosition(Me)
+        FormClosingFlag = True
+        ExitFlag = True
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
     ''' <summary>
     ''' KeyPreview is on, so these shortcuts reach the form before the grid handles the key.
@@ -643,8 +647,8 @@ Public Class frmPendingOrdersDC
             UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Pending Order (DC) Query Sent, Waiting for Reply !")
             ExitFlag = False
             ClickFlag = False
-            ' The loop ends only when UMSRouteObj_UMSArrived sees message 5501 and sets ExitFlag.
-            ' DoEvents keeps that handler and the UI running meanwhile.
+            ' The loop ends when UMSRouteObj_UMSArrived sees message 5501 and sets ExitFlag, or
+            ' when the form closes. DoEvents keeps that handler and the UI running meanwhile.
             Do Until ExitFlag = True
                 If Me.Tag.GetType.IsArray = True Then
                     tmpByteArr = Me.Tag
@@ -662,6 +666,10 @@ Public Class frmPendingOrdersDC
                 End If
                 System.Windows.Forms.Application.DoEvents()
             Loop
+            If FormClosingFlag Then
+                MITAREN_MsgBridge.RemoveMsgNode(5501)
+                Exit Sub
+            End If
             ' The final reply is taken from SocketRcvArr and replaces the chunks gathered above.
             RcvArr = SocketRcvArr
             ClickFlag = IIf(SocketRcvArr.Length = 0, False, True)
