@@ -15,11 +15,15 @@ Public Class frmReturnedOrdersDC
     Public Serieswise As Boolean
 
     Dim ExitFlag As Boolean
+    Dim FormClosingFlag As Boolean
     Dim PacketRequestId As Integer = 5002
     Dim PacketReplyId As Integer = 5502
 
     Private Sub frmReturnedOrdersDC_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         getFormPosition(Me)
+        FormClosingFlag = True
+        ExitFlag = True
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
     Private Sub frmReturnedOrdersDC_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
@@ -718,10 +722,10 @@ Public Class frmReturnedOrdersDC
 
             ExitFlag = False
             Dim TotLen As Boolean = False
-            ' Polls until ExitFlag is set, either by UMSRouteObj_UMSArrived seeing the reply id or
-            ' by the gathered bytes reaching FldReply.TotSize. Me.Tag works as a mailbox: an array
-            ' is a newly arrived chunk, and the Button put back after reading is only a non-array
-            ' placeholder meaning nothing new.
+            ' Polls until ExitFlag is set, by UMSRouteObj_UMSArrived seeing the reply id, by the
+            ' gathered bytes reaching FldReply.TotSize or by the form closing. Me.Tag works as a
+            ' mailbox: an array is a newly arrived chunk, and the Button put back after reading is
+            ' only a non-array placeholder meaning nothing new.
             While ExitFlag = False
                 If Me.Tag.GetType.IsArray Then
                     TmpSockRcvArr = Me.Tag
@@ -751,6 +755,10 @@ Public Class frmReturnedOrdersDC
                 ' events of this form, button clicks included, can also run here.
                 System.Windows.Forms.Application.DoEvents()
             End While
+            If FormClosingFlag Then
+                MITAREN_MsgBridge.RemoveMsgNode(PacketReplyId)
+                Exit Sub
+            End If
 
             ' The bytes checked and saved below come from SocketRcvArr, not from the chunks
             ' gathered in the loop.
