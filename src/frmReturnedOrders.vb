@@ -233,6 +233,7 @@ Public Class frmReturnedOrders
     Public Clientwise As Boolean
     Public Serieswise As Boolean
     Private ExitFlag As Boolean
+    Private FormClosingFlag As Boolean
     ''' <summary>
     ''' Each reply id is its request id plus 500: 3002 gives 3502 and 3010 gives 3510.
     ''' </summary>
@@ -254,6 +255,9 @@ Public Class frmReturnedOrders
 
         ' Saves the window position, which setFormPosition restores on the next load.
         Call getFormPosition(Me)
+        FormClosingFlag = True
+        ExitFlag = True
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
     Private Sub frmReturnedOrders_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
@@ -1686,8 +1690,8 @@ Public Class frmReturnedOrders
             ' Waits for the returned-orders reply while pumping messages. Each incoming chunk is
             ' placed in Tag as a byte array, and Tag is then reset to a Button placeholder, so a
             ' non-array Tag means nothing new has arrived. The loop ends only when
-            ' UMSRouteObj_UMSArrived sets ExitFlag or the gathered bytes total exactly 72, which
-            ' is a header with no order records. The wait has no time limit.
+            ' UMSRouteObj_UMSArrived sets ExitFlag, the form closes or the gathered bytes total
+            ' exactly 72, which is a header with no order records. The wait has no time limit.
             While Not ExitFlag
                 If Tag.GetType.IsArray Then
                     tmpSocketRcvArr = Tag
@@ -1709,6 +1713,10 @@ Public Class frmReturnedOrders
 
                 Application.DoEvents()
             End While
+            If FormClosingFlag Then
+                MITAREN_MsgBridge.RemoveMsgNode(PacketReplyId)
+                Exit Sub
+            End If
 
             ' What gets parsed is SocketRcvArr, which was emptied just before dispatch. The chunks
             ' gathered in FinalArr above are used only for the 72-byte test, and this line
@@ -1781,6 +1789,10 @@ Public Class frmReturnedOrders
 
                 Application.DoEvents()
             End While
+            If FormClosingFlag Then
+                MITAREN_MsgBridge.RemoveMsgNode(SLPacketReplyId)
+                Exit Sub
+            End If
 
             ' As above, the stop-loss reply comes from SocketRcvArr, not from the gathered chunks.
             FinalArr = SocketRcvArr
