@@ -77,6 +77,24 @@ Public Class LocalStoreTests
     End Sub
 
     <Fact>
+    Public Sub AChangeIsSavedToTheOrderItWasBegunOnWhenAnotherRowIsClickedBeforeSubmit()
+        PlaceSpreadOrder(5, 2.5D, "GFD")
+        PlaceSpreadOrder(6, 3D, "GTC")
+        Using Frm As New frmPendingSpreadOrders
+            Frm.Show()
+            Frm.nFillGridData()
+            Dim Sheet As FarPoint.Win.Spread.SheetView = Frm.MainGrid.Sheets(0)
+            Dim First As Integer = If(Sheet.Cells(0, frmPendingSpreadOrders.cMainGrid.OrderId).Text = "000000000000001", 0, 1)
+            Sheet.SetActiveCell(First, 0)
+            Frm.btnChange.PerformClick()
+            Sheet.Cells(First, frmPendingSpreadOrders.cMainGrid.RemQty).Value = 7
+            Sheet.SetActiveCell(1 - First, 0)
+            Frm.btnChange.PerformClick()
+        End Using
+        Assert.Equal({"000000000000001 7 2.50 GFD 1", "000000000000002 6 3.00 GTC 0"}, PendingSpreadOrders())
+    End Sub
+
+    <Fact>
     Public Sub DayChangeKeepsOnlyLiveOrdersAndTheirCounters()
         PlaceSpreadOrder(5, 2.5D, "GFD")
         PlaceSpreadOrder(6, 3D, "GTC")
