@@ -86,6 +86,7 @@ Public Class frmReturnedInstOrders
     Public Clientwise As Boolean
     Public Serieswise As Boolean
     Private ExitFlag As Boolean
+    Private FormClosingFlag As Boolean
     ''' <summary>
     ''' Request id sent by Refresh. PacketReplyId is the reply id given to DispatchMsg and
     ''' RemoveMsgNode, and it is also the value UMSArrived compares at byte 24 to end the Refresh
@@ -98,6 +99,9 @@ Public Class frmReturnedInstOrders
 #Region "Windows Event Handlers"
     Private Sub frmReturnedInstOrders_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Utility.getFormPosition(Me)
+        FormClosingFlag = True
+        ExitFlag = True
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
     Private Sub frmReturnedInstOrders_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Escape Then
@@ -1227,8 +1231,8 @@ Public Class frmReturnedInstOrders
             Utility.UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Warning, "Get Returned Institutional Orders Query Sent, Waiting for Reply !")
             ExitFlag = False
             Dim First As Boolean = False
-            ' The loop ends when UMSArrived sets ExitFlag, or when the bytes gathered so far are
-            ' exactly one 72-byte header with no records.
+            ' The loop ends when UMSArrived sets ExitFlag, when the form closes, or when the bytes
+            ' gathered so far are exactly one 72-byte header with no records.
             While Not ExitFlag
 
                 If Me.Tag.GetType.IsArray Then
@@ -1249,6 +1253,10 @@ Public Class frmReturnedInstOrders
                 End If
                 Application.DoEvents()
             End While
+            If FormClosingFlag Then
+                Init.MITAREN_MsgBridge.RemoveMsgNode(PacketReplyId)
+                Exit Sub
+            End If
             ReplyByteArr = Init.SocketRcvArr
             ' First is reused here to mean that some reply bytes were received.
             First = IIf(ReplyByteArr.Length = 0, False, True)
