@@ -67,6 +67,7 @@ Public Class frmQR_MarketSummary
 
     Dim FormName As String = "Market Summary"
     Dim ExitFlag As Boolean
+    Dim FormClosingFlag As Boolean
     Dim PacketRequestId As Integer = eReqType.RQT_MKT_SUMM
     Dim PacketReplyId As Integer = eRepType.RESP_MKT_SUMM
 
@@ -78,6 +79,8 @@ Public Class frmQR_MarketSummary
 
     Private Sub frmQR_MarketSummary_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ExitFlag = True
+        FormClosingFlag = True
+        NIML_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         Call getFormPosition(Me)
     End Sub
 
@@ -168,6 +171,10 @@ Public Class frmQR_MarketSummary
                 If Me.Tag.GetType().IsArray Then Me.Tag = New Button
                 Application.DoEvents()
             End While
+            If FormClosingFlag Then
+                NIML_MsgBridge.RemoveMsgNode(PacketReplyId)
+                Exit Sub
+            End If
             ReplyArr = SocketRcvArr
             NIML_MsgBridge.RemoveMsgNode(PacketReplyId)
             If ReplyArr.Length > 0 Then
