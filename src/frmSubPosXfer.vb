@@ -23,6 +23,7 @@ Public Class frmSubPosXfer
     ''' This flag is shared by the refresh wait loop and the UMSArrived handler.
     ''' </summary>
     Dim ExitFlag As Boolean
+    Dim FormClosingFlag As Boolean
     Dim PacketRequestId As Int32 = 1416
     Dim PacketReplyId As Int32 = 1516
 
@@ -81,6 +82,9 @@ Public Class frmSubPosXfer
                                           Handles Me.FormClosing
         ' The window position is saved on close and restored by setFormPosition in Load.
         Call getFormPosition(Me)
+        FormClosingFlag = True
+        ExitFlag = True
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
     Private Sub frmSubPosXfer_KeyDown(ByVal sender As System.Object, _
@@ -744,7 +748,8 @@ Public Class frmSubPosXfer
             ExitFlag = False
             Dim RcvArrFlg As Boolean = False
             ' The loop ends only when ExitFlag is set. That happens when exactly one 72-byte
-            ' header has been gathered here, or when UMSRouteObj_UMSArrived sees the reply id.
+            ' header has been gathered here, when UMSRouteObj_UMSArrived sees the reply id, or
+            ' when the form closes.
             ' Application.DoEvents keeps the message pump running so that either can happen.
             While Not ExitFlag
                 ' Me.Tag is the mailbox the message bridge fills, since the form is passed to
@@ -771,6 +776,10 @@ Public Class frmSubPosXfer
                 End If
                 Application.DoEvents()
             End While
+            If FormClosingFlag Then
+                MITAREN_MsgBridge.RemoveMsgNode(PacketReplyId)
+                Exit Sub
+            End If
 
             ' The grid is filled from SocketRcvArr, not from the chunks gathered above; those
             ' chunks only decide when the wait ends.
