@@ -1201,6 +1201,7 @@ Public Class frmInstTrades_Pending
         Dim ok As Boolean = False
 
         With MainGrid.Sheets(0)
+            If .RowCount = 0 Then Exit Sub
             RowIndex = .ActiveRowIndex
 
             SendArr = Utility.GetSendArr(1251)
@@ -1222,7 +1223,7 @@ Public Class frmInstTrades_Pending
             ValArr = System.Text.Encoding.UTF8.GetBytes(.Cells(RowIndex, cMainGrid.MemberCode).Text.PadRight(7).Replace(" ", Chr(0)))
             Array.Copy(ValArr, 0, SendArr, Init.cSendArrOffset + 32, 7)
 
-            ValArr = System.Text.Encoding.UTF8.GetBytes(.Cells(RowIndex, cMainGrid.TradeType).Text)
+            ValArr = System.Text.Encoding.UTF8.GetBytes(.Cells(RowIndex, cMainGrid.TradeType).Text.PadRight(1).Replace(" ", Chr(0)))
             Array.Copy(ValArr, 0, SendArr, Init.cSendArrOffset + 39, 1)
 
             ValArr = System.Text.Encoding.UTF8.GetBytes(.Cells(RowIndex, cMainGrid.BuySale).Text.Substring(0, 1))
