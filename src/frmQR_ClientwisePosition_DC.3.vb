@@ -104,6 +104,12 @@ Partial Public Class frmQR_ClientwisePosition_DC
         Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Success, "Press Query Button !")
 
     End Sub
+
+    Private Sub frmQR_ClientwisePosition_DC_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' Ends a query wait that may still be running and stops message delivery to this form.
+        ExitFlag = True
+        NIML_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
+    End Sub
     ''' <summary>
     ''' Reads DL_GROUPS.dat under PathStr only when the trade id equals the trading member id for
     ''' the current server type, test or live. A missing file or any other id means nothing is read,
@@ -138,7 +144,6 @@ Partial Public Class frmQR_ClientwisePosition_DC
                         sLine = objReader.ReadLine()
                     Loop
                     objReader.Close()
-                    Console.ReadLine()
                 End If
 
             Case Else
@@ -686,6 +691,7 @@ Partial Public Class frmQR_ClientwisePosition_DC
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
         btnQuery.Enabled = True
+        btnQrySel.Enabled = True
         btnClose.Enabled = True
         GridFillFlag = False
     End Sub
