@@ -53,6 +53,7 @@ Partial Public Class frmQR_ClientwisePosition
         ExitFlag = True
         Timer1.Stop()
         RefreshTimer.Stop()
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
 
         ' The window position is recorded on every close path.
         Utility.getFormPosition(Me)
