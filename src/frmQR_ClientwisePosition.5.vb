@@ -523,7 +523,7 @@ Partial Public Class frmQR_ClientwisePosition
         End If
 
         If SpreadSeriesIdx <> -1 Then
-            SpreadGrid.Sheets(0).Cells(CurrRow, 7).Value = CurrStkQty
+            SpreadGrid.Sheets(0).Cells(CurrRow, 7).Value = Math.Min(CurrStkQty, CInt(SpreadGrid.Sheets(0).Cells(CurrRow, 5).Value))
             SpreadGrid.Sheets(0).Cells(CurrRow, 8).Value = PriceDiff
             SpreadGrid.Sheets(0).Cells(CurrRow, 15).Value = Init.SpreadSeriesArr(SpreadSeriesIdx).SeriesId
             If CurrStkQty > 0 Then
