@@ -734,10 +734,14 @@ Partial Public Class frmQR_ClientwisePosition
         If UpdateFlag = True And SpreadGrid.Visible = True Then
             RefreshTimer.Stop()
             Dim rno As Integer
+            Dim SidhaFlag As Boolean
             With SpreadGrid.Sheets(0)
                 For rno = 0 To .RowCount - 1
-                    Call GetAvaQty_AvaPrice(.Cells(rno, cSpreadGrid.NrMthSeriesId).Value, .Cells(rno, cSpreadGrid.FrMthSeriesId).Value, rno, IIf(.Cells(rno, cSpreadGrid.AvaPrice).Value > 0, True, False))
-                    Call GetMaxQty_MaxPrice(.Cells(rno, cSpreadGrid.NrMthSeriesId).Value, .Cells(rno, cSpreadGrid.FrMthSeriesId).Value, rno, IIf(.Cells(rno, cSpreadGrid.AvaPrice).Value > 0, True, False))
+                    ' The side is read once, before the first call rewrites the best price, so
+                    ' both calls work on the same side.
+                    SidhaFlag = IIf(.Cells(rno, cSpreadGrid.AvaPrice).Value > 0, True, False)
+                    Call GetAvaQty_AvaPrice(.Cells(rno, cSpreadGrid.NrMthSeriesId).Value, .Cells(rno, cSpreadGrid.FrMthSeriesId).Value, rno, SidhaFlag)
+                    Call GetMaxQty_MaxPrice(.Cells(rno, cSpreadGrid.NrMthSeriesId).Value, .Cells(rno, cSpreadGrid.FrMthSeriesId).Value, rno, SidhaFlag)
                 Next
             End With
             RefreshTimer.Start()
