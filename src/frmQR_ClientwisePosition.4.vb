@@ -697,9 +697,10 @@ Partial Public Class frmQR_ClientwisePosition
                 If lblSearch.Text.Length > 0 Then
                     lblSearch.Text = Strings.Left(lblSearch.Text, lblSearch.Text.Length - 1)
                     If tmpTable.Columns(ColName).DataType.Name = "String" Then
-                        ' Quotes are doubled so that a typed ' stays inside the LIKE literal. The
-                        ' first match in ascending order is then located in the grid.
-                        dRows = tmpTable.Select(ColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", ColName & " Asc")
+                        ' Quotes are doubled and wildcards and brackets wrapped in [] so that typed
+                        ' text stays a literal prefix. The first match in ascending order is then
+                        ' located in the grid.
+                        dRows = tmpTable.Select(ColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", ColName & " Asc")
                         If dRows.Length > 0 Then
                             Me.MainGrid.Search(0, CStr(dRows(0).Item(ColName)), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, ActRow, ActCol)
                             MainGrid.Sheets(0).ActiveRowIndex = ActRow
@@ -714,7 +715,7 @@ Partial Public Class frmQR_ClientwisePosition
             Case Else
                 lblSearch.Text = lblSearch.Text & e.KeyChar
                 If tmpTable.Columns(ColName).DataType.Name = "String" Then
-                    dRows = tmpTable.Select(ColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", ColName & " Asc")
+                    dRows = tmpTable.Select(ColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", ColName & " Asc")
                     If dRows.Length > 0 Then
                         Me.MainGrid.Search(0, CStr(dRows(0).Item(ColName)), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, ActRow, ActCol)
                         MainGrid.Sheets(0).ActiveRowIndex = ActRow
@@ -729,6 +730,22 @@ Partial Public Class frmQR_ClientwisePosition
                 End If
         End Select
     End Sub
+
+    ' Doubles single quotes and wraps LIKE wildcard and bracket characters so they match literally.
+    Private Function EscapeLikeValue(ByVal value As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each c As Char In value
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
     ''' <summary>
     ''' Moving to another column clears the typed prefix, so a search never carries over text from a
