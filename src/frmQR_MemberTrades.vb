@@ -344,11 +344,11 @@ Public Class frmQR_MemberTrades
                     If lblSearch.Text.Length > 0 Then
                         lblSearch.Text = Strings.Left(lblSearch.Text, lblSearch.Text.Length - 1)
                         If tmpTable.Columns(tmpColName).DataType.Name = "String" Then
-                            ' String columns are prefix-matched on tmpTable with LIKE. Quotes are
-                            ' doubled so a typed ' does not end the literal. The smallest matching
-                            ' value in ascending order is then located in the grid to find its
-                            ' row.
-                            tmpRow = tmpTable.Select(tmpColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", tmpColName & " Asc")
+                            ' String columns are prefix-matched on tmpTable with LIKE. The typed
+                            ' text is escaped so quotes, wildcards and brackets match literally. The
+                            ' smallest matching value in ascending order is then located in the
+                            ' grid to find its row.
+                            tmpRow = tmpTable.Select(tmpColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", tmpColName & " Asc")
                             If tmpRow.Length > 0 Then
                                 MainGrid.Search(0, tmpRow(0)(tmpColName), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, tmpLastRow, tmpLastCol)
                                 MainGrid.Sheets(0).ActiveRowIndex = tmpLastRow
@@ -368,7 +368,7 @@ Public Class frmQR_MemberTrades
                     lblSearch.Text = lblSearch.Text & e.KeyChar
                     If tmpTable.Columns(tmpColName).DataType.Name = "String" Then
                         ' Same prefix match as the Backspace branch, but on the lengthened text.
-                        tmpRow = tmpTable.Select(tmpColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' ", tmpColName & " Asc")
+                        tmpRow = tmpTable.Select(tmpColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' ", tmpColName & " Asc")
                         If tmpRow.Length > 0 Then
                             MainGrid.Search(0, tmpRow(0)(tmpColName), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, tmpLastRow, tmpLastCol)
                             MainGrid.Sheets(0).ActiveRowIndex = tmpLastRow
@@ -386,6 +386,22 @@ Public Class frmQR_MemberTrades
             End Select
         End With
     End Sub
+
+    ' Doubles single quotes and wraps LIKE wildcard and bracket characters so they match literally.
+    Private Function EscapeLikeValue(ByVal value As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each c As Char In value
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
     ''' <summary>
     ''' The typed prefix belongs to one column. It is cleared when the active column changes and
