@@ -80,6 +80,8 @@ Public Class frmQR_MemberTrades
     Private Sub frmQR_MemberTrades_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' The window position is saved on close and restored at load.
         GetFormPosition(Me)
+        ' Ends a refresh wait that may still be running.
+        ExitFlag = True
         NIML_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
@@ -674,8 +676,8 @@ Public Class frmQR_MemberTrades
             UpdateFBStatus(Me.lblReplyImage, Me.lblReplyText, eFBStatus.eFBStatus_Warning, "Get Member's Trade Query Sent, Waiting for Reply !")
             ExitFlag = False
             ReplyFlag = False
-            ' ExitFlag is set only by UMSRouteObj_UMSArrived on a matching reply or by
-            ' btnCancel_Click. Application.DoEvents below is what lets those handlers run while
+            ' ExitFlag is set only by UMSRouteObj_UMSArrived on a matching reply, by
+            ' btnCancel_Click or on closing. Application.DoEvents below is what lets those handlers run while
             ' this loop spins.
             While Not ExitFlag
                 If Me.Tag.GetType().IsArray Then
