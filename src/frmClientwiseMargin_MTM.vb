@@ -113,6 +113,7 @@ Public Class frmClientwiseMargin_MTM
 
     Private Sub frmClientwiseMargin_MTM_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Utility.getFormPosition(Me)
+        ExitFlag = True
         Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
@@ -1091,7 +1092,7 @@ Public Class frmClientwiseMargin_MTM
             ExitFlag = False
             Dim ReplayComing As Boolean = False
             ' The loop ends only when ExitFlag becomes True. That happens in
-            ' UMSRouteObj_UMSArrived on the matching reply id, or in btnClose_Click.
+            ' UMSRouteObj_UMSArrived on the matching reply id, in btnClose_Click or on closing.
             While Not ExitFlag
                 If Me.Tag.GetType.IsArray Then
                     tmparray = CType(Me.Tag, Byte())
