@@ -70,6 +70,7 @@ Public Class frmQR_MemberOrders
     Private Sub frmQR_MemberOrders_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Ends a refresh wait loop that may still be running.
         ExitFlag = True
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         ' Saves the window position on close; Load restores it with setFormPosition.
         Call Utility.getFormPosition(Me)
     End Sub
