@@ -92,6 +92,9 @@ Public Class QueryTests
         SyncLock TradingServer.Data
             TradingServer.Data.Orders.Add(New ExOrder With {.Id = "ORD900003", .Trader = "TM02", .Side = "S", .OrderType = "L", .Duration = "GFD", .ClientType = "O",
                                           .ClientCode = "OWN", .Status = "P", .ContractId = 1002, .OrgQty = 2, .PendQty = 2, .Price = 6040000, .Time = Date.Now})
+            ' One more on offer than CLI1 holds: the best price quantity stays at the 2 held.
+            TradingServer.Data.Orders.Add(New ExOrder With {.Id = "ORD900004", .Trader = "TM02", .Side = "S", .OrderType = "L", .Duration = "GFD", .ClientType = "O",
+                                          .ClientCode = "OWN", .Status = "P", .ContractId = 1002, .OrgQty = 1, .PendQty = 1, .Price = 6040000, .Time = Date.Now})
         End SyncLock
         Assert.True(Exchange.WaitFor(Function() Init.SpreadSeriesArr(Idx).SpreadPriceArr(0).BQty > 0), "far month offer")
         Main.ClientwisePositionToolStripMenuItem.PerformClick()
