@@ -208,6 +208,13 @@ Public Class QueryTests
             Dim R As Integer = Row(F, frmQR_MemberOrders.cMainGrid.OrderID, "ORD000004")
             Assert.Equal({"TM01", "Sell", "2", "60040"}, {Cell(F, R, frmQR_MemberOrders.cMainGrid.Trader), Cell(F, R, frmQR_MemberOrders.cMainGrid.BuySell),
                                                      Cell(F, R, frmQR_MemberOrders.cMainGrid.Quantity), Cell(F, R, frmQR_MemberOrders.cMainGrid.Price)}.Select(Function(V) CStr(V)).ToArray)
+            ' The grid is sorted by dealer; each row is drawn in its own side's colour, Sell red.
+            Assert.All(Enumerable.Range(0, Rows(F)), Sub(I) Assert.Equal(If(CStr(Cell(F, I, frmQR_MemberOrders.cMainGrid.BuySell)) = "Sell", Color.Red, Color.Blue),
+                                                                      F.MainGrid.Sheets(0).Rows(I).ForeColor))
+            ' A bracket typed into the search on the dealer column matches no dealer and is dropped.
+            F.MainGrid.Sheets(0).SetActiveCell(0, frmQR_MemberOrders.cMainGrid.Trader)
+            GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F.MainGrid, {New KeyPressEventArgs("["c)})
+            Assert.Equal("", F.lblSearch.Text)
         Finally
             F.Close()
         End Try
