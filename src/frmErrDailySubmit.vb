@@ -772,8 +772,8 @@ Public Class frmErrDailySubmit
     End Sub
 
     ''' <summary>
-    ''' Rewrites today's batch file, keeping only lines whose order id does not belong to an
-    ''' accepted grid row, then hides the accepted rows. The new content goes to tmp.seldarex first and
+    ''' Rewrites today's batch file, keeping only lines whose order id and trade id do not belong
+    ''' to an accepted grid row, then hides the accepted rows. The new content goes to tmp.seldarex first and
     ''' is copied over the batch file only after it is complete.
     ''' </summary>
     Public Function SaveToFile()
@@ -796,14 +796,14 @@ Public Class frmErrDailySubmit
             While Not line Is Nothing
                 Rec = line.Split("|")
                 Flag = False
-                ' Field 6 is the order id, the same value FillGridData stored in OrderId. It is
-                ' the key that ties a file line to a grid row.
+                ' Field 6 is the order id and field 5 the trade id, the values FillGridData
+                ' stored in OrderId and TradeId. Together they tie a file line to a grid row.
                 Tseriescode = Rec(6)
                 With MainGrid.Sheets(0)
                     For ind = 0 To .Rows.Count - 1
-                        If Tseriescode = .Cells(ind, CInt(cMainGrid.OrderId)).Text Then
+                        If Tseriescode = .Cells(ind, CInt(cMainGrid.OrderId)).Text AndAlso Rec(5).Trim = .Cells(ind, CInt(cMainGrid.TradeId)).Text.Trim Then
                             ' Val of an empty cell is 0, so a row with blank StatusId text also
-                            ' counts as accepted. Every line matching an accepted order id is
+                            ' counts as accepted. Every line matching an accepted trade is
                             ' dropped, duplicates included.
                             If Val(.Cells(ind, CInt(cMainGrid.StatusId)).Text) = 0 Then
                                 Flag = True
