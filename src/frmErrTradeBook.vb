@@ -601,11 +601,11 @@ Public Class frmErrTradeBook
     dt.Rows.Add(row)
 
     row = dt.NewRow
-    row("ColName") = "Order Time"
+    row("ColName") = "Order Type"
     dt.Rows.Add(row)
 
     row = dt.NewRow
-    row("ColName") = "Order Type"
+    row("ColName") = "Order Time"
     dt.Rows.Add(row)
 
     row = dt.NewRow
