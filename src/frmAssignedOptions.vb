@@ -71,6 +71,7 @@ Public Class frmAssignedOptions
     Private Sub frmAssignedOptions_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' Saves the window position so the next Load can restore it.
         ExitFlag = True
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         Call getFormPosition(Me)
     End Sub
 
