@@ -94,6 +94,8 @@ Public Class frmErrTradeBook
         Call btnSubmit_Click(Nothing, Nothing)
       End If
     End If
+    ExitFlag = True
+    MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     Call Utility.getFormPosition(Me)
   End Sub
   Private Sub frmErrTradeBook_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
