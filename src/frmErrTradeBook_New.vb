@@ -99,6 +99,8 @@ Public Class frmErrTradeBook_New
                 btnSubmit_Click(Nothing, Nothing)
             End If
         End If
+        ExitFlag = True
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         getFormPosition(Me)
 
     End Sub
