@@ -102,6 +102,7 @@ Public Class frmMemberTurnOver
         ' This saves the window position, which Load restores.
         Call getFormPosition(Me)
         ExitFlag = True
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
 
     Private Sub frmMemberTurnOver_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
