@@ -141,6 +141,8 @@ Public Class frmNErrClientwisePosition_New
                 btnSubToBatch_Click(Nothing, Nothing)
             End If
         End If
+        ExitFlag = True
+        Init.NIML_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         getFormPosition(Me)
     End Sub
 
