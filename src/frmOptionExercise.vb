@@ -78,6 +78,7 @@ Public Class frmOptionExercise
 
     Private Sub frmOptionExercise_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ExitFlag = True
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         getFormPosition(Me)
     End Sub
 
