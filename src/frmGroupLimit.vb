@@ -117,6 +117,7 @@ Public Class frmGroupLimit
     End Sub
 
     Private Sub frmGroupLimit_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ExitFlag = True
         SetExitFlag = True
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         Call Utility.getFormPosition(Me)
