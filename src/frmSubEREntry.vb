@@ -91,6 +91,7 @@ Public Class frmSubEREntry
     ''' The window position saved here is restored in Load.
     ''' </summary>
     Private Sub frmSubEREntry_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ExitFlag = True
         Utility.getFormPosition(Me)
         Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
