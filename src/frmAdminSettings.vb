@@ -119,6 +119,12 @@ Public Class frmAdminSettings
         Me.Close()
     End Sub
 
+    Private Sub frmAdminSettings_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ExitFlag = True
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(SetUMSRouteObj)
+    End Sub
+
 
     ''' <summary>
     ''' KeyPreview is set on the form, so these keys arrive here before the focused control. When
