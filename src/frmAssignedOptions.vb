@@ -283,11 +283,11 @@ Public Class frmAssignedOptions
                 If Me.lblSearch.Text.Length > 0 Then
                     Me.lblSearch.Text = Strings.Left(Me.lblSearch.Text, Me.lblSearch.Text.Length - 1)
                     If tmpTable.Columns(tmpcol).DataType.Name = "String" Then
-                        ' For string columns the typed text is a prefix filter, with single quotes
-                        ' doubled so an apostrophe does not break the Select expression. The first
+                        ' For string columns the typed text is a prefix filter, escaped so an
+                        ' apostrophe or wildcard does not break the Select expression. The first
                         ' match in ascending order supplies the exact cell text to search for in
                         ' the active column.
-                        dr = tmpTable.Select(tmpcol & " LIKE '" & Me.lblSearch.Text.Replace("'", "''") & "*' ", tmpcol & " Asc")
+                        dr = tmpTable.Select(tmpcol & " LIKE '" & EscapeLikeValue(Me.lblSearch.Text) & "*' ", tmpcol & " Asc")
                         If dr.Length > 0 Then
                             MainGrid.Search(0, CStr(dr(0).Item(tmpcol)), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, ActRow, ActCol)
                             MainGrid.Sheets(0).ActiveRowIndex = ActRow
@@ -304,7 +304,7 @@ Public Class frmAssignedOptions
             Case Else
                 Me.lblSearch.Text = Me.lblSearch.Text & e.KeyChar
                 If tmpTable.Columns(tmpcol).DataType.Name = "String" Then
-                    dr = tmpTable.Select(tmpcol & " LIKE '" & Me.lblSearch.Text.Replace("'", "''") & "*' ", tmpcol & " Asc")
+                    dr = tmpTable.Select(tmpcol & " LIKE '" & EscapeLikeValue(Me.lblSearch.Text) & "*' ", tmpcol & " Asc")
                     If dr.Length > 0 Then
                         MainGrid.Search(0, CStr(dr(0).Item(tmpcol)), False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, ActRow, ActCol)
                         MainGrid.Sheets(0).ActiveRowIndex = ActRow
@@ -330,6 +330,25 @@ Public Class frmAssignedOptions
         End Select
 
     End Sub
+
+    ''' <summary>
+    ''' Escapes typed text for a DataTable LIKE pattern: wildcard and bracket characters are wrapped
+    ''' in brackets and a single quote is doubled, so A*B' becomes A[*]B''.
+    ''' </summary>
+    Private Function EscapeLikeValue(ByVal Value As String) As String
+        Dim Result As New System.Text.StringBuilder
+        For Each Ch As Char In Value
+            Select Case Ch
+                Case "["c, "]"c, "*"c, "%"c
+                    Result.Append("[").Append(Ch).Append("]")
+                Case "'"c
+                    Result.Append("''")
+                Case Else
+                    Result.Append(Ch)
+            End Select
+        Next
+        Return Result.ToString
+    End Function
     Private Sub MainGrid_LeaveCell(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.LeaveCellEventArgs) Handles MainGrid.LeaveCell
         ' Clearing the search text when the column changes keeps a prefix typed for one column
         ' from being applied to another.
