@@ -341,11 +341,11 @@ Public Class frmSubEREntry
                 If lblSearch.Text.Length > 0 Then
                     lblSearch.Text = Strings.Left(lblSearch.Text, lblSearch.Text.Length - 1)
                     If tmpTable.Columns.Item(str).DataType.Name = "String" Then
-                        ' Quotes are doubled so the typed prefix stays inside the Select filter
+                        ' The typed prefix is escaped so it stays inside the Select filter
                         ' literal, and "*" makes it a prefix match. The first row in ascending
                         ' order gives the full cell value, which is then searched for in the
                         ' active column.
-                        IRow = tmpTable.Select(str + " LIKE '" + lblSearch.Text.Replace("'", "''") + "*' ", str + " Asc")
+                        IRow = tmpTable.Select(str + " LIKE '" + EscapeLikeValue(lblSearch.Text) + "*' ", str + " Asc")
                         If IRow.Length > 0 Then
                             tmpstr = IRow(0)(str)
                             MainGrid.Search(0, tmpstr, False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, fRow, fCol)
@@ -366,7 +366,7 @@ Public Class frmSubEREntry
         lblSearch.Text = lblSearch.Text & e.KeyChar
 
         If tmpTable.Columns.Item(str).DataType.Name = "String" Then
-            IRow = tmpTable.Select(str + " LIKE '" + lblSearch.Text.Replace("'", "''") + "*' ", str + " Asc")
+            IRow = tmpTable.Select(str + " LIKE '" + EscapeLikeValue(lblSearch.Text) + "*' ", str + " Asc")
             If IRow.Length > 0 Then
                 tmpstr = IRow(0)(str)
                 MainGrid.Search(0, tmpstr, False, True, False, False, 0, MainGrid.Sheets(0).ActiveColumnIndex, MainGrid.Sheets(0).Rows.Count, MainGrid.Sheets(0).ActiveColumnIndex, fRow, fCol)
@@ -386,6 +386,25 @@ Public Class frmSubEREntry
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' Escapes typed text for a DataTable LIKE pattern: wildcard and bracket characters are wrapped
+    ''' in brackets and a single quote is doubled, so A*B' becomes A[*]B''.
+    ''' </summary>
+    Private Function EscapeLikeValue(ByVal Value As String) As String
+        Dim Result As New System.Text.StringBuilder
+        For Each Ch As Char In Value
+            Select Case Ch
+                Case "["c, "]"c, "*"c, "%"c
+                    Result.Append("[").Append(Ch).Append("]")
+                Case "'"c
+                    Result.Append("''")
+                Case Else
+                    Result.Append(Ch)
+            End Select
+        Next
+        Return Result.ToString
+    End Function
 
     Private Sub MainGrid_LeaveCell(sender As Object, e As FarPoint.Win.Spread.LeaveCellEventArgs) Handles MainGrid.LeaveCell
         ' The prefix is cleared when the active column changes, so text typed for one column is
