@@ -216,6 +216,9 @@ Public Class BackOfficeTests
         Dim R As Integer = Array.IndexOf(Column(F.MainGrid, frmMemberTurnOver.cMainGrid.ClientCode), "INST01")
         Assert.Equal({"1", "15.00", "6.00"}, {frmMemberTurnOver.cMainGrid.UnConfQty, frmMemberTurnOver.cMainGrid.TradingFees, frmMemberTurnOver.cMainGrid.ClearingFees}.
                      Select(Function(C) F.MainGrid.Sheets(0).GetText(R, C)).ToArray)
+        ' Refreshed, the member's totals are listed once.
+        NextAnswer(F, Sub() F.btnRefresh.PerformClick())
+        Assert.Equal({"TM01"}, Column(F.SubGrid, frmMemberTurnOver.cSubGrid.MemberCode))
         Close(F)
     End Sub
 
