@@ -337,6 +337,9 @@ Public Class BackOfficeTests
         F.MainGrid.Sheets(0).SetActiveCell(0, frmErrTradeBook_New.cMainGrid.NewClient)
         TypeIn(F.MainGrid, "C009")
         Assert.Equal("Error Rectification ER000001 Accepted", NextAnswer(F, Sub() F.BtnSubmitAll.PerformClick()))
+        ' Submitted to the batch afterwards, the accepted correction is not put back for sending again.
+        F.btnSubmit.PerformClick()
+        Assert.Equal("", IO.File.ReadAllText(BatchFile("Daily")).Trim)
         Close(F)
         Main.SubmittedErrorRectificationToolStripMenuItem.PerformClick()
         Dim S As frmSubEREntry = Application.OpenForms.OfType(Of frmSubEREntry).First
