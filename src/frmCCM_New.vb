@@ -137,6 +137,8 @@ Public Class frmCCM_New
                 btnSubmit_Click(Nothing, Nothing)
             End If
         End If
+        ExitFlag = True
+        Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         getFormPosition(Me)
     End Sub
 
