@@ -56,13 +56,7 @@ Public Class compTCP
 
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         SocketName = "NoName"
-        tcpSock = New System.Net.Sockets.Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
-        tcpSock.ExclusiveAddressUse = False
-        tcpSock.Blocking = True
-        tcpSock.ReceiveTimeout = 500
-        tcpSock.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
-        tcpSock.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.KeepAlive, True)
-        tcpSock.ReceiveBufferSize = 100000
+        tcpSock = CreateSocket()
     End Sub
 
 
