@@ -265,31 +265,30 @@ Public Class MarketWatchTests
     <Fact>
     Public Sub ExportLeavesOutTheRowsDeletedFromEitherMarketWatch()
         Dim Main As Start = Exchange.LogOn()
-        Dim Exported As New List(Of String)
+        Dim ExportedContracts As Func(Of ToolStripMenuItem, List(Of String)) =
+            Function(Item)
+                Dim Exported As New List(Of String)
+                Exchange.WhenShown(Of frmExport)(Function(E) True,
+                                                 Sub(E)
+                                                     Exported.AddRange(E.tmpPassTbl.Rows.Cast(Of DataRow).Select(Function(R) CStr(R("ContractCode"))))
+                                                     E.btnCancel.PerformClick()
+                                                 End Sub)
+                Item.PerformClick()
+                Return Exported
+            End Function
         Dim Mw As frmMarketwatch = OpenMarketWatch(Main)
         Mw.MainGrid.Sheets(0).ActiveRowIndex = Row(Mw.MainGrid.Sheets(0), Col("ContractCode"), "GOLDMFEB27")
         Press(Mw.MainGrid, Keys.Delete)
-        Exchange.WhenShown(Of frmExport)(Function(E) True,
-                                         Sub(E)
-                                             Exported.AddRange(E.tmpPassTbl.Rows.Cast(Of DataRow).Select(Function(R) CStr(R("ContractCode"))))
-                                             E.btnCancel.PerformClick()
-                                         End Sub)
-        Mw.ExportToCSVToolStripMenuItem.PerformClick()
-        Assert.Equal(7, Exported.Count)
-        Assert.DoesNotContain("GOLDMFEB27", Exported)
+        Dim Futures As List(Of String) = ExportedContracts(Mw.ExportToCSVToolStripMenuItem)
+        Assert.Equal(7, Futures.Count)
+        Assert.DoesNotContain("GOLDMFEB27", Futures)
 
-        Exported.Clear()
         Dim Dc As frmMarketwatchDC = OpenDeliveryWatch(Main)
         Dc.MainGrid.Sheets(0).ActiveRowIndex = Row(Dc.MainGrid.Sheets(0), DCCol("ContractCode"), "GOLDDLVJAN27")
         Press(Dc.MainGrid, Keys.Delete)
-        Exchange.WhenShown(Of frmExport)(Function(E) True,
-                                         Sub(E)
-                                             Exported.AddRange(E.tmpPassTbl.Rows.Cast(Of DataRow).Select(Function(R) CStr(R("ContractCode"))))
-                                             E.btnCancel.PerformClick()
-                                         End Sub)
-        Dc.ExportToCSVToolStripMenuItem.PerformClick()
-        Assert.Equal(1, Exported.Count)
-        Assert.DoesNotContain("GOLDDLVJAN27", Exported)
+        Dim Delivery As List(Of String) = ExportedContracts(Dc.ExportToCSVToolStripMenuItem)
+        Assert.Equal(1, Delivery.Count)
+        Assert.DoesNotContain("GOLDDLVJAN27", Delivery)
     End Sub
 
     <Fact>
