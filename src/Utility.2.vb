@@ -116,7 +116,6 @@ Partial Module Utility
             End If
         Loop Until sLine Is Nothing
         objReader.Close()
-        Console.ReadLine()
     End Function
 
     ''' <summary>
@@ -589,7 +588,6 @@ Partial Module Utility
 
                 MWArr(Ind).ClosePrice = Val(SplitArr(2) * 100)
             Next Cnt1
-            Console.ReadLine()
         End If
     End Sub
 End Module
