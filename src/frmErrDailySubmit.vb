@@ -118,7 +118,6 @@ Public Class frmErrDailySubmit
             ConfMainGrid()
             Fs1.Close()
 
-            Console.ReadLine()
         End If
 
     End Function
