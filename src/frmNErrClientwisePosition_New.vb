@@ -337,7 +337,6 @@ Public Class frmNErrClientwisePosition_New
         Next
         ConfMainGrid()
         objReader.Close()
-        Console.ReadLine()
     End Function
     Public Function GetData()
 
@@ -1728,7 +1727,6 @@ Public Class frmNErrClientwisePosition_New
             Next
             Me.ConfSubmitGrid()
             tmpStreamReader.Close()
-            Console.ReadLine()
         End If
     End Function
 
