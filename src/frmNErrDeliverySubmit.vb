@@ -108,7 +108,6 @@ Public Class frmNErrDeliverySubmit
             Next i
             ConfMainGrid()
             objReader.Close()
-            Console.ReadLine()
         End If
     End Function
 
