@@ -557,7 +557,6 @@ Public Class frmNewsHeadLines
             Finally
                 sr.Close()
             End Try
-            Console.ReadLine()
 
         End If
         UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Success, "Get News Headlines Query Successfuly !")
