@@ -156,7 +156,6 @@ Public Class frmTraderGroup
                 Tempstr = sr.ReadLine
             Loop
             sr.Close()
-            Console.ReadLine()
         End If
     End Function
 
@@ -200,7 +199,6 @@ Public Class frmTraderGroup
 
             UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Success, "Query Successful  ")
             sr.Close()
-            Console.ReadLine()
         End If
 
     End Function
@@ -544,7 +542,6 @@ Public Class frmTraderGroup
                 Tempstr = sr.ReadLine
             Loop
             sr.Close()
-            Console.ReadLine()
         End If
     End Sub
 
