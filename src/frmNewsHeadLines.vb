@@ -240,9 +240,9 @@ Public Class frmNewsHeadLines
                     If tmpTable.Columns(ColName).DataType.Name = "String" Then
                         Dim tmpArr() As DataRow
 
-                        ' Quotes are doubled so the typed text stays inside the LIKE literal. The
-                        ' trailing * makes this a prefix match.
-                        tmpFilter = ColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' "
+                        ' Quotes, wildcards and brackets are escaped so the typed text stays a
+                        ' literal inside the LIKE pattern. The trailing * makes this a prefix match.
+                        tmpFilter = ColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' "
 
                         ' The first prefix match in ascending order gives a full cell value, which
                         ' is then searched for in the active column to find its row.
@@ -267,7 +267,7 @@ Public Class frmNewsHeadLines
 
                     Dim tmpArr() As DataRow
 
-                    tmpFilter = ColName & " LIKE '" & lblSearch.Text.Replace("'", "''") & "*' "
+                    tmpFilter = ColName & " LIKE '" & EscapeLikeValue(lblSearch.Text) & "*' "
 
                     tmpArr = tmpTable.Select(tmpFilter, ColName & " Asc")
                     If tmpArr.Length > 0 Then
@@ -758,5 +758,24 @@ Public Class frmNewsHeadLines
         clsCustColor.SetGridSkin(MainGrid)
 
         Return True
+    End Function
+
+    ''' <summary>
+    ''' Makes typed text literal inside a quoted LIKE pattern: [, ], * and % are wrapped in
+    ''' brackets and a single quote is doubled.
+    ''' </summary>
+    Private Function EscapeLikeValue(ByVal value As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each ch As Char In value
+            Select Case ch
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(ch).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(ch)
+            End Select
+        Next
+        Return sb.ToString()
     End Function
 End Class
