@@ -187,8 +187,9 @@ Partial Public Class frmMTM
     End Sub
 
     Private Sub frmMTM_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Ends a wait that is still pending before the form goes.
+        ' Ends a wait that is still pending before the form goes, and stops its messages.
         ExitFlag = True
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         Call getFormPosition(Me)
     End Sub
 
