@@ -36,7 +36,7 @@ Partial Module Utility
             MWArr(Indx).Trend = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 64, 1))
             MWArr(Indx).BuyInd = IIf(GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 65, 1)) = "Y", "#", "")
             MWArr(Indx).SellInd = IIf(GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 66, 1)) = "Y", "#", "")
-            MWArr(Indx).Trend = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 67, 13))
+            MWArr(Indx).LastTrdTime = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 67, 13))
             MWArr(Indx).PrevOpenInt = Val(GetZTString(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 80, 10)))
             MWArr(Indx).OpenInt = Val(GetZTString(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 90, 10)))
 
@@ -148,7 +148,7 @@ Partial Module Utility
             MWDCArr(Indx).Trend = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 64, 1))
             MWDCArr(Indx).BuyInd = IIf(GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 65, 1)) = "Y", "#", "")
             MWDCArr(Indx).SellInd = IIf(GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 66, 1)) = "Y", "#", "")
-            MWDCArr(Indx).Trend = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 67, 13))
+            MWDCArr(Indx).LastTrdTime = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 67, 13))
             MWDCArr(Indx).PrevOpenInt = Val(GetZTString(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 80, 10)))
             MWDCArr(Indx).OpenInt = Val(GetZTString(System.Text.Encoding.UTF8.GetString(ByteArr, Fld1 + 90, 10)))
 

@@ -137,7 +137,7 @@ Public Module Broadcast
         PutText(Msg, 76, M.Trend, 1)
         PutText(Msg, 77, If(M.Bids.Count > 1 AndAlso M.Bids(1).Price = M.Bids(0).Price, "Y", "N"), 1)
         PutText(Msg, 78, If(M.Offers.Count > 1 AndAlso M.Offers(1).Price = M.Offers(0).Price, "Y", "N"), 1)
-        PutText(Msg, 79, M.Trend, 13)
+        PutText(Msg, 79, If(M.NoOfTrades > 0, M.LastTime.ToString("HH:mm:ss"), ""), 13)
         PutText(Msg, 92, "0", 10)
         PutText(Msg, 102, "0", 10)
         PutNumLE(Msg, 128, Math.Min(5, Math.Max(M.BidLevels.Count, M.OfferLevels.Count)))

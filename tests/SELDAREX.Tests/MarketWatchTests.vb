@@ -140,6 +140,7 @@ Public Class MarketWatchTests
         Trade(1001, 6050000)
         Assert.True(Exchange.WaitFor(Function() Sheet.Cells(Gold, Col("LastTrdPrice")).Text = "60500.0000"), "last price from the broadcast")
         Assert.Equal("0.83", Sheet.Cells(Gold, Col("DeviationPerc")).Text)
+        Assert.Equal("U", Init.MWArr(Utility.FindSeriesId(1001)).Trend)
     End Sub
 
     <Fact>
@@ -302,6 +303,7 @@ Public Class MarketWatchTests
         Assert.Equal("GOLDMJAN27", Sheet.Cells(Gold, DCCol("FContractCode")).Text)
         Trade(2001, 6025000)
         Assert.True(Exchange.WaitFor(Function() Sheet.Cells(Gold, DCCol("LastTrdPrice")).Text = "60250.0000"), "last price from the broadcast")
+        Assert.Equal("U", Init.MWDCArr(Utility.FindSeriesDCId(2001)).Trend)
     End Sub
 
     <Fact>
