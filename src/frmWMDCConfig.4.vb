@@ -152,7 +152,7 @@ Partial Public Class frmWMDCConfig
         HeaderString = HeaderString & Trim(SelRow_BG_r) & "," & Trim(SelRow_BG_g) & "," & Trim(SelRow_BG_b)
         MWDCObj.SEL_ROW_FG_BG = HeaderString
         ' The font is stored as "name,style,size", for example "Arial,Bold,9".
-        HeaderString = Trim(Init.DefFont.Name) & "," & Trim(Init.DefFont.Style.ToString) & "," & Trim(Init.DefFont.Size)
+        HeaderString = Trim(Init.DefFont.Name) & "," & Trim(Replace(Init.DefFont.Style.ToString, ", ", "")) & "," & Trim(Init.DefFont.Size)
         MWDCObj.FONT = HeaderString
         If ChkSetDef.Checked Then
             HeaderString = "Y"

@@ -325,6 +325,7 @@ Public Class MarketWatchTests
         Exchange.WhenShown(Of frmWMDCConfig)(Function(F) F.SeriesGrid.Sheets(0).RowCount > 0,
                                              Sub(F)
                                                  F.txtMWName.Text = "Delivery Gold"
+                                                 F.TmpFont = New Font("Arial", 9, FontStyle.Bold Or FontStyle.Italic)
                                                  Exchange.AnswerMessageBox(DialogResult.OK)
                                                  F.btnConfirm.PerformClick()
                                              End Sub)
@@ -332,6 +333,8 @@ Public Class MarketWatchTests
 
         Assert.NotNull(New Utility.MarketWatchDCSettings().GetElementByName("Delivery Gold"))
         Assert.Contains("Delivery Gold", Items(Main.ToolStripDropDownButtonDC))
+        Main.ToolStripDropDownButtonDC.DropDownItems.Cast(Of ToolStripItem).First(Function(I) I.Text = "Delivery Gold").PerformClick()
+        Assert.Equal(FontStyle.Bold Or FontStyle.Italic, Shown(Of frmMarketwatchDC)("Market Watch (DC)[ Delivery Gold ]").MainGrid.Sheets(0).DefaultStyle.Font.Style)
     End Sub
 
     <Fact>
