@@ -439,7 +439,7 @@ Public Class frmWMConfig
         MWObj.NOR_ROW_FG_BG_EVEN = RGBStr(lblERowFG.BackColor) & "," & RGBStr(lblERBG.BackColor)
         MWObj.SEL_ROW_FG_BG = RGBStr(lblSRowFG.BackColor) & "," & RGBStr(lblSRowBG.BackColor)
         ' "name,style,size", as the market watch reads it back.
-        MWObj.FONT = Trim(TmpFont.Name) & "," & Trim(TmpFont.Style.ToString) & "," & Trim(TmpFont.Size)
+        MWObj.FONT = Trim(TmpFont.Name) & "," & Trim(Replace(TmpFont.Style.ToString, ", ", "")) & "," & Trim(TmpFont.Size)
         MWObj.IS_DEFAULT = IIf(SetDef, "Y", "N")
         MWObj.BLANK_LINE_PRODUCT = IIf(Bline, "Y", "N")
         MWObj.SortStr1 = SortStr1

@@ -146,7 +146,7 @@ Public Class MarketWatchTests
     <Fact>
     Public Sub CreatedMarketWatchIsSavedListedAndReopensWithItsContractsAndColumns()
         Dim Main As Start = Exchange.LogOn()
-        CreateMarketWatch(Main, "Gold")
+        CreateMarketWatch(Main, "Gold", Sub(F) F.TmpFont = New Font("Arial", 9, FontStyle.Bold Or FontStyle.Italic))
 
         Assert.Contains("ContractName_0", New Utility.MarketWatchSettings().GetElementByName("Gold").SEL_COLUMNS)
         Main.ToolStripDropDownButton1.DropDownItems.Cast(Of ToolStripItem).First(Function(I) I.Text = "Gold").PerformClick()
@@ -154,6 +154,7 @@ Public Class MarketWatchTests
         Dim Shows As List(Of String) = Enumerable.Range(0, Sheet.RowCount).Where(Function(i) Sheet.Rows(i).Visible).Select(Function(i) Sheet.Cells(i, Col("ContractCode")).Text).ToList
         Assert.Equal({"GOLDMJAN27", "GOLDMFEB27", "GOLDMJAN27-FEB27"}, Shows)
         Assert.False(Sheet.Columns(Col("ContractName")).Visible)
+        Assert.Equal(FontStyle.Bold Or FontStyle.Italic, Sheet.DefaultStyle.Font.Style)
     End Sub
 
     <Fact>
