@@ -184,10 +184,12 @@ Partial Public Class Start
                 Next
             Next
 
+            ' The saved rule of the first column: its first two entries are the texts of the two
+            ' column-name cells, the rest its colours, width and trade flag.
             Dim ContrTypeList() As String = xMW.ContractType.Split(",")
             For col = 0 To UBound(ContrTypeList)
                 For i = 0 To .ColorGrid.Sheets(0).Columns.Count - 1
-                    .ColorGrid.Sheets(0).Cells(0, i).Text = ContrTypeList(col)
+                    If i = col And i <= frmWMConfig.cColorGrid.ClUComp Then .ColorGrid.Sheets(0).Cells(0, i).Text = ContrTypeList(col)
                 Next
             Next
 
