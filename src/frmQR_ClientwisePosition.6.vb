@@ -361,6 +361,8 @@ Partial Public Class frmQR_ClientwisePosition
         End If
 
 
+        ' The client type goes at +4: "O" for the member's own account, "N" for any other client.
+        ClientType = IIf(Trim(Series).ToUpper = "OWN", "O", "N")
         SenderArr(Init.cSendArrOffset + 4) = Asc(Trim(ClientType))
 
         tempArr = System.Text.Encoding.UTF8.GetBytes(Init.MemberCd)
