@@ -405,6 +405,8 @@ Partial Public Class frmQR_ClientwisePosition_DC
             System.Array.Copy(tmpArr, 0, SenderArr, cSendArrOffset + 0, 4)
         End If
 
+        ' The client type goes at +4: "O" for the member's own account, "N" for any other client.
+        GroupType = IIf(Trim(ClientCd).ToUpper = "OWN", "O", "N")
         SenderArr(cSendArrOffset + 4) = Asc(Trim(GroupType))
 
         tmpArr = System.Text.Encoding.UTF8.GetBytes(MemberCd)
