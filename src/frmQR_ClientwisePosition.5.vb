@@ -737,9 +737,9 @@ Partial Public Class frmQR_ClientwisePosition
             Dim SidhaFlag As Boolean
             With SpreadGrid.Sheets(0)
                 For rno = 0 To .RowCount - 1
-                    ' The side is read once, before the first call rewrites the best price, so
-                    ' both calls work on the same side.
-                    SidhaFlag = IIf(.Cells(rno, cSpreadGrid.AvaPrice).Value > 0, True, False)
+                    ' The side is the row's badla type, as FillSpreadGrid chose it from the sign
+                    ' of the position; both calls work on that side.
+                    SidhaFlag = IIf(.Cells(rno, cSpreadGrid.BadlaType).Text = "Sidha", True, False)
                     Call GetAvaQty_AvaPrice(.Cells(rno, cSpreadGrid.NrMthSeriesId).Value, .Cells(rno, cSpreadGrid.FrMthSeriesId).Value, rno, SidhaFlag)
                     Call GetMaxQty_MaxPrice(.Cells(rno, cSpreadGrid.NrMthSeriesId).Value, .Cells(rno, cSpreadGrid.FrMthSeriesId).Value, rno, SidhaFlag)
                 Next
