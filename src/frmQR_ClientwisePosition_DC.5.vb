@@ -299,9 +299,9 @@ Partial Public Class frmQR_ClientwisePosition_DC
         Dim CellIdx As Integer
         With SpreadGrid.Sheets(0)
             CellIdx = .ActiveRowIndex
-            ' Column 0 text must be at least six characters long. Val returns 0 for a non-numeric
-            ' remainder, which matches no group unless GroupId is 0.
-            grp_Id = Val(.Cells(CellIdx, 0).Text.Substring(6))
+            ' Column 0 names the group as "Group01". The position reply carries no group
+            ' (FillGridData leaves it empty), so an empty one is taken as the trader's own.
+            grp_Id = If(.Cells(CellIdx, 0).Text = "", GroupId, Val(.Cells(CellIdx, 0).Text.Substring(6)))
             If grp_Id = GroupId Then
                 ' A zero best-price profit places no order and shows no message.
                 If .Cells(CellIdx, 9).Value <> 0 Then
@@ -325,7 +325,7 @@ Partial Public Class frmQR_ClientwisePosition_DC
         Dim CellIdx As Integer
         With SpreadGrid.Sheets(0)
             CellIdx = .ActiveRowIndex
-            grp_Id = Val(.Cells(CellIdx, 0).Text.Substring(6))
+            grp_Id = If(.Cells(CellIdx, 0).Text = "", GroupId, Val(.Cells(CellIdx, 0).Text.Substring(6)))
             If grp_Id = GroupId Then
                 ' A zero max-quantity profit places no order and shows no message.
                 If .Cells(CellIdx, 12).Value <> 0 Then
@@ -471,12 +471,11 @@ Partial Public Class frmQR_ClientwisePosition_DC
             Dim SidhaFlag As Boolean
             With SpreadGrid.Sheets(0)
                 For rno = 0 To .RowCount - 1
-                    ' The side is read from column 8 before this call rewrites it, so each pass
-                    ' uses the best price written by the previous pass.
-                    SidhaFlag = IIf(.Cells(rno, 8).Value > 0, True, False)
+                    ' The side is the row's badla type in column 2, as FillSpreadGrid chose it
+                    ' from the sign of the position.
+                    SidhaFlag = IIf(.Cells(rno, 2).Text = "Sidha", True, False)
                     Call GetAvaQty_AvaPrice(.Cells(rno, 13).Value, .Cells(rno, 14).Value, rno, SidhaFlag)
-                    ' Column 8 has just been rewritten by the call above, but this call uses the
-                    ' same side as it.
+                    ' This call uses the same side as the call above.
                     Call GetMaxQty_MaxPrice(.Cells(rno, 13).Value, .Cells(rno, 14).Value, rno, SidhaFlag)
                 Next
             End With
