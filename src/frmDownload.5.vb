@@ -432,7 +432,7 @@ Partial Public Class frmDownload
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
     ''' <summary>
-    ''' Writes the returned institutional orders file from the older 72-byte record layout.
+    ''' Writes the returned institutional orders file from the 68-byte records of the reply.
     ''' </summary>
     Private Sub saveRetInstOrd(ByRef ReplyArr() As Byte)
         Dim DLRows As Integer
@@ -465,9 +465,9 @@ Partial Public Class frmDownload
             Pkt2Rt = Pkt2Rt & Mid(GetTimeStr(System.Text.Encoding.UTF8.GetString(ReplyArr, RepStartLoc + 60, 8), False), 12, 8) 'order process time
 
             Pkt2Rt = Pkt2Rt & vbCrLf
-            ' The stride is 68 + 4 = 72 bytes, the same record size saveTrades uses.
-            RepStartLoc = RepStartLoc + 68 + 4
-            ' Same packet jump as in saveTrades. Six 72-byte records fill a packet, and the next
+            ' The stride is the 68-byte record of frmReturnedInstOrders.FldReplyDet.
+            RepStartLoc = RepStartLoc + 68
+            ' Same packet jump as in saveTrades. Six 68-byte records fill a packet, and the next
             ' record starts 72 bytes into the following packet.
             If (MyCounter Mod 6) = 0 Then
                 RepStartLoc = (MyCounter / 6) * RepPacketSize + 72

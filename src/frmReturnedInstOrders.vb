@@ -1351,10 +1351,10 @@ Public Class frmReturnedInstOrders
             TempStr = TempStr & Mid(Utility.GetTimeStr(System.Text.Encoding.UTF8.GetString(ReplyArr, LastCol + frmReturnedInstOrders.FldReplyDet.TimeStamp, 8), False), 12, 8)  '"TimeStamp" 'Time
             TempStr = TempStr & vbNewLine
 
-            ' Here records are stepped 72 bytes apart (68 + 4). After each sixth record the offset
-            ' jumps to the first record of the next packet: irow / 6 * Init.RepPacketSize + 72.
+            ' Records are stepped 68 bytes apart. After each sixth record the offset jumps to the
+            ' first record of the next packet: irow / 6 * Init.RepPacketSize + 72.
             ' For example, irow 6 gives RepPacketSize + 72.
-            LastCol = LastCol + frmReturnedInstOrders.FldReplyDet.TotSize + 4
+            LastCol = LastCol + frmReturnedInstOrders.FldReplyDet.TotSize
             If irow Mod 6 = 0 Then LastCol = irow / 6 * Init.RepPacketSize + 72
         Next
         ' The log file is overwritten each time, not appended to.

@@ -452,7 +452,7 @@ Public Class DownloadHandlers
     <Answers(1419, 1519)>
     Public Shared Sub ReturnedInstOrders(ByVal R As Request)
         If R.NotLoggedOn Then Exit Sub
-        R.AnswerRows(InstOrders(R, "R"), 6, 72,
+        R.AnswerRows(InstOrders(R, "R"), 6, 68,
                      Sub(P, B, O)
                          B += 72
                          PutNum(P, B + 0, O.ContractId)

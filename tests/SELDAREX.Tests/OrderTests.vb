@@ -321,11 +321,19 @@ Public Class OrderTests
         Book.btnRefresh.PerformClick()
         Assert.DoesNotContain(Id, Column(Book.MainGrid, frmPendingInstOrders.cMainGrid.OrderId))
         Book.Close()
+        ' A second returned order of INST02, so that the reply carries two records.
+        SyncLock ExchangeServer.TradingServer.Data
+            ExchangeServer.TradingServer.Data.Orders.Add(New ExchangeServer.ExOrder With {.Id = "INS000002", .Trader = "TM01", .ContractId = 1005, .Side = "B", .OrgQty = 1,
+                         .Price = 650000, .OrderType = "L", .Duration = "GFD", .ClientCode = "INST02", .ClientType = "I", .Status = "R", .ReasonId = Init.eReturnReason.SMTP_FullyReturned, .Time = Now})
+        End SyncLock
         Exchange.MainWindow().tsRetInstOrd.PerformClick()
         Dim Returned As frmReturnedInstOrders = Global.SELDAREX.My.MyProject.Forms.frmReturnedInstOrders
         Returned.btnRefresh.PerformClick()
         Dim Row As Integer = Column(Returned.MainGrid, frmReturnedInstOrders.cMainGrid.OrderId).IndexOf(Id)
         Assert.True(Row >= 0, "order in the returned book")
+        Dim Second As Integer = Column(Returned.MainGrid, frmReturnedInstOrders.cMainGrid.OrderId).IndexOf("INS000002")
+        Assert.True(Second >= 0, "second order in the returned book")
+        Assert.Equal("INST02", Returned.MainGrid.Sheets(0).Cells(Second, frmReturnedInstOrders.cMainGrid.ClientCode).Text)
         ' The window cuts the reason to the 40 characters its column holds.
         Assert.Equal("Order Fully rejected due to Self Match T", Returned.MainGrid.Sheets(0).Cells(Row, frmReturnedInstOrders.cMainGrid.ReasonId).Text)
         Returned.Close()
