@@ -1245,7 +1245,7 @@ Public Class frmPendingOrdersDC
                     If UpdateFBStatus(lblReplyImage, lblReplyText, ReplyArr) = eFBStatus.eFBStatus_Success Then
                         UpdateFBStatus(frmOrderDCMod.lblReplyImage, frmOrderDCMod.lblReplyText, ReplyArr)
 
-                        MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.ReplyCode).Text = GetNumber(ReplyArr, 59, 59)
+                        MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.ReplyCode).Text = GetNumber(ReplyArr, 59, 4)
                         SaveRetCode = Val(MainGrid.Sheets(0).Cells(CurrRow, cMainGrid.ReplyCode).Text)
                     Else
                         UpdateFBStatus(frmOrderDCMod.lblReplyImage, frmOrderDCMod.lblReplyText, ReplyArr)

@@ -387,14 +387,21 @@ Public Class OrderTests
     End Sub
 
     ''' <summary>
-    ''' TM01's buy of gold for delivery (ORD000008, 1 at 60050.00) changed to the price of TM02's
-    ''' sell (1 at 60150.00).
+    ''' TM01's buy of gold for delivery (ORD000008, 1 at 60050.00) changed to 60100.00, and then to
+    ''' the price of TM02's sell (1 at 60150.00).
     ''' </summary>
     <Fact>
     Public Sub ADeliveryOrderChangedToCrossAnotherTradersShowsInTheDeliveryTradeBook()
         Dim Book As frmPendingOrdersDC = DeliveryBook("ORD000008")
         Book.btnChange.PerformClick()
         Dim Change As frmOrderDCMod = Global.SELDAREX.My.MyProject.Forms.frmOrderDCMod
+        Change.ipOrdPrice.Value = 60100D
+        Change.btnLimit.PerformClick()
+        ' The accepted change stays in the book, and its window closes.
+        Assert.Equal(60100.0, Val(Book.MainGrid.Sheets(0).Cells(Book.MainGrid.Sheets(0).ActiveRowIndex, frmPendingOrdersDC.cMainGrid.Price).Text))
+        Assert.False(Change.Visible)
+        Book.btnChange.PerformClick()
+        Change = Global.SELDAREX.My.MyProject.Forms.frmOrderDCMod
         Change.ipOrdPrice.Value = 60150D
         Change.btnLimit.PerformClick()
         Book.Close()
