@@ -658,12 +658,14 @@ Public Class frmErrDailySubmit
             Price = CInt(rowArr(i).Item("Price") * 100)
             TmpArr = Utility.GetInt2ByteArr(Price)
             Array.Copy(TmpArr, 0, arrSend, 20, 4)
-            arrSend(24) = Asc(Mid(rowArr(i).Item("BuyClientType").ToString, 1, 1))
+            ' The fields follow the grid handlers' layout, 12 bytes on: codes at 24 and 36, their
+            ' types at 48 and 49.
+            arrSend(48) = Asc(Mid(rowArr(i).Item("BuyClientType").ToString, 1, 1))
             TmpArr = System.Text.Encoding.UTF8.GetBytes(rowArr(i).Item("BuyClientCode").ToString.PadRight(12).Replace(" ", ChrW(0)))
-            Array.Copy(TmpArr, 0, arrSend, 25, 12)
-            arrSend(37) = Asc(Mid(rowArr(i).Item("SellClientType").ToString, 1, 1))
+            Array.Copy(TmpArr, 0, arrSend, 24, 12)
+            arrSend(49) = Asc(Mid(rowArr(i).Item("SellClientType").ToString, 1, 1))
             TmpArr = System.Text.Encoding.UTF8.GetBytes(rowArr(i).Item("SellClientCode").ToString.PadRight(12).Replace(" ", ChrW(0)))
-            Array.Copy(TmpArr, 0, arrSend, 38, 12)
+            Array.Copy(TmpArr, 0, arrSend, 36, 12)
             arrSend(50) = Asc("n")
             arrSend(51) = Asc("n")
             Start.PostUMSFetchArr.CQ_Append(arrSend, arrSend.GetLength(0))
