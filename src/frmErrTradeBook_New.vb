@@ -82,6 +82,7 @@ Public Class frmErrTradeBook_New
         TotSize = 72
     End Enum
     Dim ExitFlag As Boolean
+    Dim FormClosingFlag As Boolean
     ''' <summary>
     ''' Request id sent by btnRefresh_Click. PacketReplyId is the reply it waits for and the id
     ''' UMSRouteObj_UMSArrived compares.
@@ -100,6 +101,7 @@ Public Class frmErrTradeBook_New
             End If
         End If
         ExitFlag = True
+        FormClosingFlag = True
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         getFormPosition(Me)
 
@@ -1306,11 +1308,16 @@ Public Class frmErrTradeBook_New
                     If DispatchedBytes = SendArr.Length Then
                         BtnSubmitAll.Enabled = False
                         UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Add Error Rectification Request Sent!, Waiting for Reply ....")
-                        ' Waits until Me.Tag holds the reply array. BtnSubmitAll stays disabled
-                        ' during the wait, so it cannot be clicked again.
-                        While Me.Tag.GetType().IsArray = False
+                        ' Waits until Me.Tag holds the reply array, or until the form closes.
+                        ' BtnSubmitAll stays disabled during the wait, so it cannot be clicked
+                        ' again.
+                        While Me.Tag.GetType().IsArray = False And FormClosingFlag = False
                             Application.DoEvents()
                         End While
+                        If FormClosingFlag Then
+                            MITAREN_MsgBridge.RemoveMsgNode(1325)
+                            Exit For
+                        End If
                         RcvArr = Me.Tag
                         Me.Tag = Nothing
 
