@@ -18,6 +18,7 @@ Public Class frmNErrClientwisePosition_New
     Private FormName As String = "Clientwise Position"
     Private tmpChange As Boolean
     Private ExitFlag As Boolean
+    Private FormClosingFlag As Boolean
     Private PacketRequestId As Integer = 1461
     Private PacketReplyId As Integer = 1561
     Dim ModiRowIndex As Integer
@@ -142,6 +143,7 @@ Public Class frmNErrClientwisePosition_New
             End If
         End If
         ExitFlag = True
+        FormClosingFlag = True
         Init.NIML_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         getFormPosition(Me)
     End Sub
@@ -1791,11 +1793,15 @@ Public Class frmNErrClientwisePosition_New
                         BtnSubmitAll.Enabled = False
                         btnSubmit.Enabled = False
                         UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Add Error Rectification Request Sent!, Waiting for Reply ....")
-                        ' Nothing else ends this wait: it lasts until a byte array is placed in
-                        ' Me.Tag.
-                        Do While Not (Me.Tag.GetType.IsArray)    ' make sure tag has been set otherwise looping will happen 
+                        ' The wait lasts until a byte array is placed in Me.Tag, or until the
+                        ' form closes.
+                        Do While Not (Me.Tag.GetType.IsArray) And Not FormClosingFlag    ' make sure tag has been set otherwise looping will happen 
                             Application.DoEvents()
                         Loop
+                        If FormClosingFlag Then
+                            Init.NIML_MsgBridge.RemoveMsgNode(1325)
+                            Exit For
+                        End If
                         tmpRcvArr = Me.Tag
                         Me.Tag = Nothing
                         Start.PostUMSFetchArr.CQ_Append(tmpRcvArr, tmpRcvArr.GetLength(0))
@@ -1908,9 +1914,13 @@ Public Class frmNErrClientwisePosition_New
                         BtnSubmitAll.Enabled = False
                         btnSubmit.Enabled = False
                         UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Add Error Rectification Request Sent!, Waiting for Reply ....")
-                        Do While Not (Me.Tag.GetType.IsArray)    ' make sure tag has been set otherwise looping will happen 
+                        Do While Not (Me.Tag.GetType.IsArray) And Not FormClosingFlag    ' make sure tag has been set otherwise looping will happen 
                             Application.DoEvents()
                         Loop
+                        If FormClosingFlag Then
+                            Init.NIML_MsgBridge.RemoveMsgNode(1325)
+                            Exit For
+                        End If
                         tmpRcvArr = Me.Tag
                         Me.Tag = Nothing
                         Start.PostUMSFetchArr.CQ_Append(tmpRcvArr, tmpRcvArr.GetLength(0))
