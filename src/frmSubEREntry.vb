@@ -79,6 +79,7 @@ Public Class frmSubEREntry
     Dim FormName As String = "Submitted Error Rectification"
 
     Dim ExitFlag As Boolean
+    Dim FormClosingFlag As Boolean
     ''' <summary>
     ''' The request and reply ids are paired in DispatchMsg. The reply id is also what UMSArrived
     ''' compares and what RemoveMsgNode releases.
@@ -92,6 +93,7 @@ Public Class frmSubEREntry
     ''' </summary>
     Private Sub frmSubEREntry_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ExitFlag = True
+        FormClosingFlag = True
         Utility.getFormPosition(Me)
         Init.MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
     End Sub
@@ -810,8 +812,8 @@ Public Class frmSubEREntry
             UpdateFBStatus(lblReplyImage, lblReplyText, Init.eFBStatus.eFBStatus_Warning, "Get Submitted Error Rectification Query Sent, Waiting for Reply !")
             ExitFlag = False
             Dim stopWaiting As Boolean = False
-            ' Ends only when UMSArrived sees the matching reply id, or when the bytes gathered
-            ' equal the 72-byte header alone, which is a reply with no records.
+            ' Ends when UMSArrived sees the matching reply id, when the bytes gathered equal the
+            ' 72-byte header alone, which is a reply with no records, or when the form closes.
             Do While ExitFlag = False
                 If Me.Tag.GetType.IsArray Then
                     ReplyArr = DirectCast(Me.Tag, Byte())
@@ -830,6 +832,11 @@ Public Class frmSubEREntry
                 End If
                 Application.DoEvents()
             Loop
+            ' A wait ended by closing the form leaves the cache file as it was.
+            If FormClosingFlag Then
+                Init.MITAREN_MsgBridge.RemoveMsgNode(PacketReplyId)
+                Exit Sub
+            End If
 
             ' Records are parsed from Init.SocketRcvArr, not from llBytes; llBytes only serves the
             ' header-size check above.
