@@ -76,9 +76,10 @@ Public Class frmNewsHeadLines
     End Sub
 
     ''' <summary>
-    ''' Pairs with setFormPosition in Load.
+    ''' Pairs with setFormPosition in Load. ExitFlag ends a news details wait still running.
     ''' </summary>
     Private Sub frmNewsHeadLines_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        ExitFlag = True
         getFormPosition(Me)
     End Sub
 
@@ -622,11 +623,19 @@ Public Class frmNewsHeadLines
             If (OutLen = PHSndArr.Length) Then
                 UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get News Details Query Sent, Waiting for Reply !")
 
-                ' Waits with DoEvents until something stores an array in Me.Tag. The loop has no
-                ' other exit, and DoEvents lets other events on this form run while it waits.
-                Do While (Not Me.Tag.GetType().IsArray)
+                ' Waits with DoEvents until something stores an array in Me.Tag, or until closing
+                ' the form sets ExitFlag. DoEvents lets other events on this form run while it
+                ' waits, so the grid is disabled and a second double-click cannot start a
+                ' request inside this one.
+                MainGrid.Enabled = False
+                Do While (Not Me.Tag.GetType().IsArray) And Not ExitFlag
                     System.Windows.Forms.Application.DoEvents()
                 Loop
+                If ExitFlag Then
+                    MITAREN_MsgBridge.RemoveMsgNode(NewsPacketReplyId)
+                    Exit Sub
+                End If
+                MainGrid.Enabled = True
 
                 Dim ReplyArr() As Byte
                 ReplyArr = CType(Me.Tag, Byte())
