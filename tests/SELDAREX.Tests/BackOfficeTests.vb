@@ -60,6 +60,34 @@ Public Class BackOfficeTests
         Return StatusLine(F).Text
     End Function
 
+    ''' <summary>
+    ''' Runs the action while the stand-in holds back its answers, and closes the window once the
+    ''' action waits; True when the action ended before the stand-in answered again.
+    ''' </summary>
+    Friend Shared Function EndsOnClose(ByVal F As Form, ByVal Action As Action) As Boolean
+        Dim Answered As Boolean = False
+        Dim Closer As New Timer With {.Interval = 200}
+        Dim Release As New Timer With {.Interval = 5000}
+        AddHandler Closer.Tick, Sub()
+                                    Closer.Stop()
+                                    F.Close()
+                                End Sub
+        AddHandler Release.Tick, Sub()
+                                     Release.Stop()
+                                     Answered = True
+                                     Threading.Monitor.Exit(ExchangeServer.TradingServer.Data)
+                                 End Sub
+        Threading.Monitor.Enter(ExchangeServer.TradingServer.Data)
+        Closer.Start()
+        Release.Start()
+        Action()
+        Release.Stop()
+        If Not Answered Then Threading.Monitor.Exit(ExchangeServer.TradingServer.Data)
+        Closer.Dispose()
+        Release.Dispose()
+        Return Not Answered
+    End Function
+
     ''' <summary>Types into the grid's active cell and presses Enter, as the trader does.</summary>
     Private Shared Sub TypeIn(ByVal Grid As FarPoint.Win.Spread.FpSpread, ByVal Text As String)
         Dim Raise As Action(Of String, EventArgs) =
@@ -346,7 +374,19 @@ Public Class BackOfficeTests
         NextAnswer(S, Sub() S.btnRefresh.PerformClick())
         Assert.Equal({"ER000001"}, Column(S.MainGrid, frmSubEREntry.cMainGrid.RectificationId))
         Assert.Equal("C009", S.MainGrid.Sheets(0).GetText(0, frmSubEREntry.cMainGrid.BuyClient))
+        ' Closed while a refresh waits, the window keeps the list it had for its next opening.
+        Assert.True(EndsOnClose(S, Sub() S.btnRefresh.PerformClick()))
+        Main.SubmittedErrorRectificationToolStripMenuItem.PerformClick()
+        S = Application.OpenForms.OfType(Of frmSubEREntry).First
+        Assert.Equal({"ER000001"}, Column(S.MainGrid, frmSubEREntry.cMainGrid.RectificationId))
         Close(S)
+        ' Closed while Submit All waits for the exchange, the window waits no longer; the
+        ' correction stays in the batch.
+        F = Opened(Of frmErrTradeBook_New)(Main.PrepareSubmitToolStripMenuItem)
+        F.MainGrid.Sheets(0).SetActiveCell(0, frmErrTradeBook_New.cMainGrid.NewClient)
+        TypeIn(F.MainGrid, "C008")
+        Assert.True(EndsOnClose(F, Sub() F.BtnSubmitAll.PerformClick()))
+        Assert.StartsWith("1001|2|60010|C008|", IO.File.ReadAllText(BatchFile("Daily")))
     End Sub
 
     ''' <summary>Gives C001's position a new institutional client in the Modify panel and accepts it.</summary>
@@ -390,7 +430,12 @@ Public Class BackOfficeTests
         Assert.Equal("Err. Rect. Submitted to Batch Successfully !", NextAnswer(F, Sub() F.BtnSubmitAll.PerformClick()))
         Dim E As ExchangeServer.ErrRect = ExchangeServer.BackOfficeHandlers.BO().ErrRects.Single
         Assert.Equal({"INST01", "C001", "E"}, {E.BuyClient, E.SellClient, E.Kind})
-        Close(F)
+        ' Closed while Submit All waits for the exchange, the window waits no longer; the transfer
+        ' stays in the batch.
+        TransferTo(F, "INST02", 1)
+        F.btnSubToBatch.PerformClick()
+        Assert.True(EndsOnClose(F, Sub() F.BtnSubmitAll.PerformClick()))
+        Assert.StartsWith("1001|1|60000|INST02|", IO.File.ReadAllText(BatchFile("Deli")))
     End Sub
 
 #End Region

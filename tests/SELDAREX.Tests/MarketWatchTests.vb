@@ -440,9 +440,18 @@ Public Class MarketWatchTests
                                                   F.Close()
                                               End Sub)
         Sheet.ActiveRowIndex = Row(Sheet, frmNewsHeadLines.cMainGrid.NewsId, "2")
-        GetType(FpSpread).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(News.MainGrid, {New MouseEventArgs(MouseButtons.Left, 2, 5, 30, 0)})
+        Dim DoubleClick As Action = Sub() GetType(FpSpread).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(News.MainGrid, {New MouseEventArgs(MouseButtons.Left, 2, 5, 30, 0)})
+        DoubleClick()
 
         Assert.Equal("Delivery contracts of gold are open for trading this week.", Details)
+        ' Closed while it waits for the details, the window waits no longer (details that come too
+        ' late are closed).
+        Dim Late As New Timer With {.Interval = 50}
+        AddHandler Late.Tick, Sub() Application.OpenForms.OfType(Of frmNewsDetails)().ToList().ForEach(Sub(F) F.Close())
+        Late.Start()
+        Dim Ended As Boolean = BackOfficeTests.EndsOnClose(News, DoubleClick)
+        Late.Dispose()
+        Assert.True(Ended)
     End Sub
 
     <Fact>
