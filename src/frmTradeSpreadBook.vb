@@ -1719,6 +1719,7 @@ Public Class frmTradeSpreadBook
         Str = "SELECT * FROM OrderLog WHERE TradeQty > 0 ORDER BY ParTranId, GroupId, BuyORSell "
         sCmd = New OleDbCommand(Str, Init.Cn)
         sAdapt = New OleDbDataAdapter(sCmd)
+        tmpOrdTbl.Clear()
         sAdapt.Fill(tmpOrdTbl)
 
         For Each dr In tmpOrdTbl.Rows

@@ -469,6 +469,11 @@ Public Class OrderTests
                                          Book.nFillGridData()
                                          Return Column(Book.MainGrid, frmTradeSpreadBook.cMainGrid.RemQty).Contains("2")
                                      End Function), "spread trade")
+        ' Refreshed, the traded legs of the order log are held once.
+        Dim OrdTbl As DataTable = GetType(frmTradeSpreadBook).GetField("tmpOrdTbl", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Book)
+        Dim Legs As Integer = OrdTbl.Rows.Count
+        Book.nFillGridData()
+        Assert.Equal(Legs, OrdTbl.Rows.Count)
         Book.Close()
         CloseMessageBoxes()
     End Sub
