@@ -540,8 +540,9 @@ Public Class frmQuerySet
         End If
 
         BtnPendOrd.Enabled = True
-        ' Clearing the WithEvents field unhooks UMSRouteObj_UMSArrived, so 1605 messages that come
-        ' later no longer reach this form.
+        ' The route leaves the bridge's register, and clearing the WithEvents field unhooks
+        ' UMSRouteObj_UMSArrived, so 1605 messages that come later no longer reach this form.
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
     End Sub
     ''' <summary>
@@ -810,7 +811,6 @@ Public Class frmQuerySet
         UMSRouteObj = New UMSRoute
         ' Set before dispatch; the arrival handler ends the wait only for this reply id.
         PassPacketReplyId = TradePacketReplyId
-        AddHandler UMSRouteObj.UMSArrived, AddressOf UMSRouteObj_UMSArrived
         UMSRouteObj.RegisterUMSType(1605)
         MITAREN_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
         Ret = MakeTradeTbl()
@@ -870,6 +870,7 @@ Public Class frmQuerySet
         End If
 
         ' The route is cleared before the button is enabled again.
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
         BtnTrade.Enabled = True
     End Sub
@@ -966,7 +967,6 @@ Public Class frmQuerySet
         UMSRouteObj = New UMSRoute
         ' Set before dispatch so the arrival handler matches this reply.
         PassPacketReplyId = RetOrdPacketReplyId
-        AddHandler UMSRouteObj.UMSArrived, AddressOf UMSRouteObj_UMSArrived
         UMSRouteObj.RegisterUMSType(1605)
         MITAREN_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
         Ret = MakeRetOrdTbl()
@@ -1018,6 +1018,7 @@ Public Class frmQuerySet
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
 
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
         BtnRetOrd.Enabled = True
     End Sub
@@ -1228,7 +1229,6 @@ Public Class frmQuerySet
         BtnPOSXfer.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = PosXferPacketReplyId
-        AddHandler UMSRouteObj.UMSArrived, AddressOf UMSRouteObj_UMSArrived
         UMSRouteObj.RegisterUMSType(1605)
         MITAREN_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
         Ret = MakePosxferTbl()
@@ -1277,6 +1277,7 @@ Public Class frmQuerySet
         Else
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
         BtnPOSXfer.Enabled = True
     End Sub
@@ -1501,7 +1502,6 @@ Public Class frmQuerySet
         BtnERT.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = ERectPacketReplyId
-        AddHandler UMSRouteObj.UMSArrived, AddressOf UMSRouteObj_UMSArrived
         UMSRouteObj.RegisterUMSType(1605)
         MITAREN_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
         Ret = MakeERectTbl()
@@ -1553,6 +1553,7 @@ Public Class frmQuerySet
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
 
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
         BtnERT.Enabled = True
     End Sub
@@ -1577,7 +1578,6 @@ Public Class frmQuerySet
         BtnPendInstOrd.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = PendInstOrdPacketReplyId
-        AddHandler UMSRouteObj.UMSArrived, AddressOf UMSRouteObj_UMSArrived
         UMSRouteObj.RegisterUMSType(1605)
         MITAREN_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
         Ret = MakePendInstOrdTbl()
@@ -1628,6 +1628,7 @@ Public Class frmQuerySet
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
 
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
         BtnPendInstOrd.Enabled = True
     End Sub
@@ -1653,7 +1654,6 @@ Public Class frmQuerySet
         BtnRetInstOrd.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = RetInstOrdPacketReplyId
-        AddHandler UMSRouteObj.UMSArrived, AddressOf UMSRouteObj_UMSArrived
         UMSRouteObj.RegisterUMSType(1605)
         MITAREN_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
         Ret = MakeRetInstOrdTbl()
@@ -1704,6 +1704,7 @@ Public Class frmQuerySet
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
 
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
         BtnRetInstOrd.Enabled = True
 
@@ -2012,7 +2013,6 @@ Public Class frmQuerySet
         BtnPendStkLsOrd.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = PendSLPacketReplyId
-        AddHandler UMSRouteObj.UMSArrived, AddressOf UMSRouteObj_UMSArrived
         UMSRouteObj.RegisterUMSType(1605)
         MITAREN_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
         Ret = MakePendSLTbl()
@@ -2063,6 +2063,7 @@ Public Class frmQuerySet
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
 
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
         BtnPendStkLsOrd.Enabled = True
     End Sub
@@ -2089,7 +2090,6 @@ Public Class frmQuerySet
         BtnRetStkLsOrd.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = RetSLPacketReplyId
-        AddHandler UMSRouteObj.UMSArrived, AddressOf UMSRouteObj_UMSArrived
         UMSRouteObj.RegisterUMSType(1605)
         MITAREN_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
         Ret = MakeRetSLTbl()
@@ -2140,6 +2140,7 @@ Public Class frmQuerySet
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
 
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
         BtnRetStkLsOrd.Enabled = True
     End Sub
@@ -2471,7 +2472,6 @@ Public Class frmQuerySet
         BtnAdminSet.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = AdminPacketReplyId
-        AddHandler UMSRouteObj.UMSArrived, AddressOf UMSRouteObj_UMSArrived
         UMSRouteObj.RegisterUMSType(1605)
         MITAREN_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
         Ret = MakeAdminTbl()
@@ -2524,6 +2524,7 @@ Public Class frmQuerySet
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
 
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
         BtnAdminSet.Enabled = True
     End Sub
@@ -2729,7 +2730,6 @@ Public Class frmQuerySet
         BtnNEWSLn.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = NewsPacketReplyId
-        AddHandler UMSRouteObj.UMSArrived, AddressOf UMSRouteObj_UMSArrived
         UMSRouteObj.RegisterUMSType(1605)
         MITAREN_MsgBridge.UMSRouteRegister.Add(UMSRouteObj)
         Ret = MakeNEWSTbl()
@@ -2782,6 +2782,7 @@ Public Class frmQuerySet
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
 
+        MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
         BtnNEWSLn.Enabled = True
     End Sub
@@ -2789,7 +2790,7 @@ Public Class frmQuerySet
 
     ''' <summary>
     ''' Runs for each message routed to UMSRouteObj. It ends the wait only when a 1605 message
-    ''' carries, at offset 26, the reply id of the query now waiting.
+    ''' carries, at offset 24, the reply id of the query now waiting.
     ''' </summary>
     Private Sub UMSRouteObj_UMSArrived(ByVal UMSType As Integer) Handles UMSRouteObj.UMSArrived
         Dim MsgDetail As String = ""
@@ -2798,7 +2799,7 @@ Public Class frmQuerySet
         ' Fetch runs for every arrival, before the type and id check.
         ReadArr = UMSRouteObj.Fetch
         ' And evaluates both sides, so GetNumber reads ReadArr even when UMSType is not 1605.
-        If UMSType = 1605 And GetNumber(ReadArr, 26, 4) = PassPacketReplyId Then
+        If UMSType = 1605 And GetNumber(ReadArr, 24, 4) = PassPacketReplyId Then
             ExitFlag = True
         End If
     End Sub

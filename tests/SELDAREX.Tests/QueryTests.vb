@@ -318,6 +318,28 @@ Public Class QueryTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The query set's trade book query, asked twice: each time TM01's four trades are written to the
+    ''' trade file.
+    ''' </summary>
+    <Fact>
+    Public Sub QuerySetTradeBookWritesTheTradeFileEachTime()
+        Exchange.Reset()
+        Dim Main As Start = Exchange.LogOn()
+        Dim F As frmQuerySet = Global.SELDAREX.My.MyProject.Forms.frmQuerySet
+        F.MdiParent = Main
+        F.Show()
+        Try
+            For Each Ask As Integer In {1, 2}
+                IO.File.Delete(IO.Path.Combine(Init.PathStr, Init.TradeFileName))
+                F.BtnTrade.PerformClick()
+                Assert.Equal(4, IO.File.ReadAllLines(IO.Path.Combine(Init.PathStr, Init.TradeFileName)).Length)
+            Next
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub SingleQueryWritesTheFlatFilesInTheQuerySession()
         Exchange.Reset()
