@@ -327,16 +327,20 @@ Public Class QueryTests
         Exchange.Reset()
         Dim Main As Start = Exchange.LogOn()
         Dim F As frmQuerySet = Global.SELDAREX.My.MyProject.Forms.frmQuerySet
+        Dim TradeFile As String = IO.Path.Combine(Init.PathStr, Init.TradeFileName)
+        ' The download's trade file, which the query replaces in a layout of its own.
+        Dim Downloaded() As Byte = IO.File.ReadAllBytes(TradeFile)
         F.MdiParent = Main
         F.Show()
         Try
             For Each Ask As Integer In {1, 2}
-                IO.File.Delete(IO.Path.Combine(Init.PathStr, Init.TradeFileName))
+                IO.File.Delete(TradeFile)
                 F.BtnTrade.PerformClick()
-                Assert.Equal(4, IO.File.ReadAllLines(IO.Path.Combine(Init.PathStr, Init.TradeFileName)).Length)
+                Assert.Equal(4, IO.File.ReadAllLines(TradeFile).Length)
             Next
         Finally
             F.Close()
+            IO.File.WriteAllBytes(TradeFile, Downloaded)
         End Try
     End Sub
 
