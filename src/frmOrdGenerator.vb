@@ -114,13 +114,15 @@ Public Class frmOrdGenerator
     End Sub
 
     Private Sub btnGen_Click(sender As Object, e As EventArgs) Handles btnGen.Click
+        ' One generator for every draw: Random objects made in the same tick share their seed,
+        ' so separate ones would draw the same numbers.
         Dim rGen As New Random
-        Dim rBuySell As New Random
-        Dim rOrdType As New Random
-        Dim rClient As New Random
-        Dim r_Price As New Random
-        Dim r_Qty As New Random
-        Dim r_Ctrct As New Random
+        Dim rBuySell As Random = rGen
+        Dim rOrdType As Random = rGen
+        Dim rClient As Random = rGen
+        Dim r_Price As Random = rGen
+        Dim r_Qty As Random = rGen
+        Dim r_Ctrct As Random = rGen
 
         If txtClientList.Text = "" Then
             MsgBox("Please enter client code.")
