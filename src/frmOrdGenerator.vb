@@ -433,6 +433,8 @@ Public Class frmOrdGenerator
 
     Private Sub btnPushOrder_Click(sender As Object, e As EventArgs) Handles btnPushOrder.Click
         Me.Cursor = Cursors.WaitCursor
+        ' A push still running stops here, so that only this push's timer advances OrdIdx.
+        If Order_Push_Timer IsNot Nothing Then Order_Push_Timer.Dispose()
         OrdIdx = 0
         NoOrders = ipNoOrd.Value
 
@@ -454,13 +456,16 @@ Public Class frmOrdGenerator
     Private Sub Order_Push_Timer_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The timer is stopped before sending and restarted only after SendOrder returns. The
         ' interval is therefore the gap between one finished send and the next, not a fixed rate.
-        ' After the last order the timer stays stopped.
+        ' After the last order the timer stays stopped. A tick of a push since restarted, or one
+        ' that comes while an order still awaits its reply, sends nothing.
+        If sender IsNot Order_Push_Timer OrElse Me.Tag IsNot Nothing Then Exit Sub
         Order_Push_Timer.Stop()
 
         ' Push order
         SendOrder(OrdIdx)
 
-        OrdIdx += 1
+        ' Pressed during the send, Push Orders has started again from the first order.
+        If sender Is Order_Push_Timer Then OrdIdx += 1
         ' Completion is an exact match on NoOrders, which is taken from the No. of Orders box when
         ' Push Orders is pressed.
         If OrdIdx = NoOrders Then
@@ -575,6 +580,7 @@ Public Class frmOrdGenerator
                 MainGrid.Sheets(0).Cells(idx, cMainGrid.ReplyText).Text = System.Text.Encoding.UTF8.GetString(rx_MsgBuf, 63, 150)
             End If
         Else
+            Me.Tag = Nothing
             MainGrid.Sheets(0).Cells(idx, cMainGrid.ReplyCode).Text = 1
             MainGrid.Sheets(0).Cells(idx, cMainGrid.ReplyText).Text = "Transmission Error, Try Again !"
         End If

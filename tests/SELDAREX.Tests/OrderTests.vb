@@ -226,6 +226,44 @@ Public Class OrderTests
         AnswerMessageBox()
         Gen.btnPushOrder.PerformClick()
         Assert.True(Exchange.WaitFor(Function() Column(Gen.MainGrid, frmOrdGenerator.cMainGrid.ReplyText).All(Function(T) T.Contains("Accepted"))), "replies")
+
+        ' Pressed again between two sends, Push Orders stops the push before: 2 orders of the 3
+        ' rows, the first push waiting a second between its orders.
+        Dim Sent As Integer = ExchangeServer.TradingServer.Data.Orders.Count
+        Gen.ipNoOrd.Value = 2
+        Gen.ipOrdInt.Value = 1000
+        Gen.btnPushOrder.PerformClick()
+        Assert.True(Exchange.WaitFor(Function() ExchangeServer.TradingServer.Data.Orders.Count = Sent + 1), "first push")
+        Gen.ipOrdInt.Value = 10
+        AnswerMessageBox()
+        Gen.btnPushOrder.PerformClick()
+        Assert.False(Exchange.WaitFor(Function() ExchangeServer.TradingServer.Data.Orders.Count > Sent + 3, 3), "orders past the push")
+        Assert.Equal(Sent + 3, ExchangeServer.TradingServer.Data.Orders.Count)
+
+        ' Pressed again while an order awaits its reply, Push Orders pushes every order afresh,
+        ' the first one too.
+        Gen.ipNoOrd.Value = 5
+        Gen.btnGen.PerformClick()
+        Sent = ExchangeServer.TradingServer.Data.Orders.Count
+        Dim Poll As New Timer With {.Interval = 1}
+        Dim Pushed As Integer
+        Dim Pressed As Boolean
+        AddHandler Poll.Tick, Sub()
+                                  If Not TypeOf Gen.Tag Is Button Then Return
+                                  Poll.Stop()
+                                  Poll.Dispose()
+                                  Pushed = Column(Gen.MainGrid, frmOrdGenerator.cMainGrid.PushTime).FindAll(Function(T) T <> "").Count
+                                  For i As Integer = 0 To Gen.MainGrid.Sheets(0).RowCount - 1
+                                      Gen.MainGrid.Sheets(0).Cells(i, frmOrdGenerator.cMainGrid.PushTime).Text = ""
+                                  Next
+                                  AnswerMessageBox()
+                                  Pressed = True
+                                  Gen.btnPushOrder.PerformClick()
+                              End Sub
+        Poll.Start()
+        Gen.btnPushOrder.PerformClick()
+        Assert.True(Exchange.WaitFor(Function() Pressed AndAlso Column(Gen.MainGrid, frmOrdGenerator.cMainGrid.PushTime).All(Function(T) T <> "")), "every order pushed again")
+        Assert.Equal(Sent + Pushed + 5, ExchangeServer.TradingServer.Data.Orders.Count)
         Gen.Close()
     End Sub
 
