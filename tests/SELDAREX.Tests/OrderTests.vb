@@ -242,7 +242,6 @@ Public Class OrderTests
 
         ' Pressed again while an order awaits its reply, Push Orders pushes every order afresh,
         ' the first one too.
-        Gen.ipNoOrd.Value = 5
         Gen.btnGen.PerformClick()
         Sent = ExchangeServer.TradingServer.Data.Orders.Count
         Dim Poll As New Timer With {.Interval = 1}
@@ -263,8 +262,11 @@ Public Class OrderTests
         Poll.Start()
         Gen.btnPushOrder.PerformClick()
         Assert.True(Exchange.WaitFor(Function() Pressed AndAlso Column(Gen.MainGrid, frmOrdGenerator.cMainGrid.PushTime).All(Function(T) T <> "")), "every order pushed again")
-        Assert.Equal(Sent + Pushed + 5, ExchangeServer.TradingServer.Data.Orders.Count)
+        ' The orders placed since the press are the two rows', each row showing its own reply.
+        Assert.Equal(ExchangeServer.TradingServer.Data.Orders.Skip(Sent + Pushed).Select(Function(O) O.Id), Column(Gen.MainGrid, frmOrdGenerator.cMainGrid.ReplyText).Select(AddressOf OrderIdOf))
         Gen.Close()
+        ' The main window logs each order and reply, one a second: the next test starts after them.
+        Exchange.WaitFor(Function() Exchange.MainWindow().PostUMSFetchArr.CQ_Length = 0, 60)
     End Sub
 
     <Fact>
