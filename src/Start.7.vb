@@ -188,9 +188,7 @@ Partial Public Class Start
             ' column-name cells, the rest its colours, width and trade flag.
             Dim ContrTypeList() As String = xMW.ContractType.Split(",")
             For col = 0 To UBound(ContrTypeList)
-                For i = 0 To .ColorGrid.Sheets(0).Columns.Count - 1
-                    If i = col And i <= frmWMConfig.cColorGrid.ClUComp Then .ColorGrid.Sheets(0).Cells(0, i).Text = ContrTypeList(col)
-                Next
+                If col <= frmWMConfig.cColorGrid.ClUComp Then .ColorGrid.Sheets(0).Cells(0, col).Text = ContrTypeList(col)
             Next
 
 
