@@ -226,44 +226,47 @@ Public Class compUDP
         Dim NoRecvByte_T As Integer = 0
         Dim AryRecvByte2() As Byte = Nothing
         Dim dummy As IntPtr = Nothing
-        Try
-            Dim ctr As Integer
-            ' At most one datagram is taken per tick. Per interface the ConnPort socket is read
-            ' first, then _T, then _S. At a 100 ms interval that is roughly 10 datagrams per
-            ' second at most.
-            For ctr = 0 To udpSock.Length - 1
-                If BytesAvaliable(ctr) > 0 Then
-                    AryRecvByte = udpSock(ctr).Receive(RemoteEP(ctr))
-                    AryRecvByte2 = AryRecvByte
-                    NoRecvByte = AryRecvByte.GetLength(0)
-                Else
-                    If BytesAvaliable_T(ctr) > 0 Then
-                        AryRecvByte = udpSock_T(ctr).Receive(RemoteEP_T(ctr))
+        Do
+            NoRecvByte = 0
+            Try
+                Dim ctr As Integer
+                ' One datagram is taken per pass, and the passes go on while any socket has one, so
+                ' a tick empties them all. Per interface the ConnPort socket is read first, then _T,
+                ' then _S.
+                For ctr = 0 To udpSock.Length - 1
+                    If BytesAvaliable(ctr) > 0 Then
+                        AryRecvByte = udpSock(ctr).Receive(RemoteEP(ctr))
                         AryRecvByte2 = AryRecvByte
                         NoRecvByte = AryRecvByte.GetLength(0)
                     Else
-                        If BytesAvaliable_S(ctr) > 0 Then
-                            AryRecvByte = udpSock_S(ctr).Receive(RemoteEP_S(ctr))
+                        If BytesAvaliable_T(ctr) > 0 Then
+                            AryRecvByte = udpSock_T(ctr).Receive(RemoteEP_T(ctr))
                             AryRecvByte2 = AryRecvByte
                             NoRecvByte = AryRecvByte.GetLength(0)
+                        Else
+                            If BytesAvaliable_S(ctr) > 0 Then
+                                AryRecvByte = udpSock_S(ctr).Receive(RemoteEP_S(ctr))
+                                AryRecvByte2 = AryRecvByte
+                                NoRecvByte = AryRecvByte.GetLength(0)
+                            End If
                         End If
                     End If
-                End If
-                ' NoRecvByte stays 0 until a read succeeds, so the loop stops at the first
-                ' datagram.
-                If NoRecvByte > 0 Then Exit For
-            Next
+                    ' NoRecvByte stays 0 until a read succeeds, so the pass stops at the first
+                    ' datagram.
+                    If NoRecvByte > 0 Then Exit For
+                Next
 
-        Catch x As System.Net.Sockets.SocketException
-            Me.LastSockErr = x
-        End Try
-        If NoRecvByte > 0 Then
-            ' Each queue record is a 4-byte length from Utility.GetInt2ByteArrLE followed by the
-            ' payload. Example: a 120-byte datagram queues 124 bytes and the event reports 124.
-            RecQueue.CQ_Append(Utility.GetInt2ByteArrLE(AryRecvByte2.Length), 4) 'LetÔå≥u chi·ªâ s√¥Ãâ bytes c·ªßa tin nh·∫Øn, ƒëi·ªÅu n√†y ƒë·ªÉ bi·∫øt c√≥ th·ªÉ x√°c ƒë·ªãnh ƒë∆∞·ª£c  s·ª± kh√°c nhau gi·ªØa d·ªØ li·ªáu ƒë·∫øn m·ªói giao th·ª©c
-            RecQueue.CQ_Append(AryRecvByte2, AryRecvByte2.Length)
-            RaiseEvent OnDataArrival(AryRecvByte2.Length + 4, RecQueue.CQ_Length)
-        End If
+            Catch x As System.Net.Sockets.SocketException
+                Me.LastSockErr = x
+            End Try
+            If NoRecvByte > 0 Then
+                ' Each queue record is a 4-byte length from Utility.GetInt2ByteArrLE followed by the
+                ' payload. Example: a 120-byte datagram queues 124 bytes and the event reports 124.
+                RecQueue.CQ_Append(Utility.GetInt2ByteArrLE(AryRecvByte2.Length), 4) 'LetÔå≥u chi·ªâ s√¥Ãâ bytes c·ªßa tin nh·∫Øn, ƒëi·ªÅu n√†y ƒë·ªÉ bi·∫øt c√≥ th·ªÉ x√°c ƒë·ªãnh ƒë∆∞·ª£c  s·ª± kh√°c nhau gi·ªØa d·ªØ li·ªáu ƒë·∫øn m·ªói giao th·ª©c
+                RecQueue.CQ_Append(AryRecvByte2, AryRecvByte2.Length)
+                RaiseEvent OnDataArrival(AryRecvByte2.Length + 4, RecQueue.CQ_Length)
+            End If
+        Loop While NoRecvByte > 0
 
         ' Restarted even after a socket error so polling continues.
         sockTimer.Start()

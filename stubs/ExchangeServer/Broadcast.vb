@@ -58,11 +58,15 @@ Public Module Broadcast
         Round.Add(New KeyValuePair(Of Integer, Byte())(Port, Msg))
     End Sub
 
-    Private Sub SendNow(ByVal Port As Integer, ByVal Msg() As Byte)
-        For Each A As IPAddress In Interfaces
-            Sock.SetSocketOption(SocketOptionLevel.IP, SocketOptionName.MulticastInterface, A.GetAddressBytes)
-            Sock.SendTo(Msg, New IPEndPoint(Group, Port))
-        Next
+    ''' <summary>Sends a message at once, out of the round (the tests' bursts too).</summary>
+    Public Sub SendNow(ByVal Port As Integer, ByVal Msg() As Byte)
+        ' Locked, as the interface set is the socket's until its send.
+        SyncLock Sock
+            For Each A As IPAddress In Interfaces
+                Sock.SetSocketOption(SocketOptionLevel.IP, SocketOptionName.MulticastInterface, A.GetAddressBytes)
+                Sock.SendTo(Msg, New IPEndPoint(Group, Port))
+            Next
+        End SyncLock
     End Sub
 
     ''' <summary>

@@ -473,6 +473,15 @@ Public Class MarketWatchTests
 
         Assert.True(Exchange.WaitFor(Function() Sheet.RowCount >= 2))
         Assert.Matches("^\d\d:\d\d:\d\d$", Sheet.Cells(0, frmBroadcastTest.cMainGrid.Message).Text)
+
+        ' A burst of 20 server times sent at once is listed within a second, not one a 100 ms tick.
+        Dim Burst(15) As Byte
+        ExchangeServer.PutNumLE(Burst, 0, 1708)
+        ExchangeServer.PutTime(Burst, 8, Date.Today.Add(New TimeSpan(1, 2, 3)))
+        For i As Integer = 1 To 20
+            ExchangeServer.Broadcast.SendNow(ExchangeServer.TradingServer.Data.MarketPicturePort, Burst)
+        Next
+        Assert.True(Exchange.WaitFor(Function() Enumerable.Range(0, Sheet.RowCount).Count(Function(i) Sheet.Cells(i, frmBroadcastTest.cMainGrid.Message).Text = "01:02:03") >= 20, 1), "burst listed")
     End Sub
 
     <Fact>
