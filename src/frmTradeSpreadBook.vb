@@ -1661,7 +1661,7 @@ Public Class frmTradeSpreadBook
     ''' <summary>
     ''' This opens the history for the active row, the same as the menu item.
     ''' </summary>
-    Private Sub MainGrid_DoubleClick(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.CellClickEventArgs) Handles MainGrid.CellDoubleClick, MainGrid.CellDoubleClick
+    Private Sub MainGrid_DoubleClick(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.CellClickEventArgs) Handles MainGrid.CellDoubleClick
         If MainGrid.Sheets(0).RowCount > 0 Then
             ViewHistoryToolStripMenuItem_Click(ViewHistoryToolStripMenuItem, New System.EventArgs())
         End If

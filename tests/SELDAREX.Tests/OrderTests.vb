@@ -514,6 +514,24 @@ Public Class OrderTests
         Dim Legs As Integer = OrdTbl.Rows.Count
         Book.nFillGridData()
         Assert.Equal(Legs, OrdTbl.Rows.Count)
+        ' The spread trades again later as a second group of both legs: a double-click on that
+        ' row (the latest, below the first group's) shows that group's legs in the history.
+        Dim Sheet As FarPoint.Win.Spread.SheetView = Book.MainGrid.Sheets(0)
+        Dim TranId As Integer = CInt(Sheet.Cells(Sheet.RowCount - 1, frmTradeSpreadBook.cMainGrid.TranId).Text)
+        Dim GroupId As Integer = CInt(Sheet.Cells(Sheet.RowCount - 1, frmTradeSpreadBook.cMainGrid.GroupId).Text)
+        For Each Leg As DataRow In OrdTbl.Select("ParTranId = " & TranId & " AND GroupId = " & GroupId)
+            Dim LegId As Integer = Utility.AddtoOrderLog(TranId, Leg("OrderType"), Leg("SeriesId"), Leg("BuyORSell") = "B", Leg("OrdQty"), Leg("Price"), GroupId + 1)
+            Utility.UpdateOrderLogTradeQty(LegId, Leg("TradeQty"))
+            Utility.UpdateOrderLogOrderId(LegId, "ORD90001" & Leg("BuyORSell"))
+        Next
+        Book.nFillGridData()
+        Dim Row As Integer = Sheet.RowCount - 1
+        Assert.Equal(CStr(GroupId + 1), Sheet.Cells(Row, frmTradeSpreadBook.cMainGrid.GroupId).Text)
+        Dim Cell As Rectangle = GetType(FarPoint.Win.Spread.FpSpread).GetMethod("CellRect", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Book.MainGrid, {Sheet, Row, frmTradeSpreadBook.cMainGrid.OrderId})
+        Dim Click As New MouseEventArgs(MouseButtons.Left, 2, Cell.X + 2, Cell.Y + 2, 0)
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Book.MainGrid, {Click})
+        GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Book.MainGrid, {Click})
+        Assert.Equal({"ORD90001B", "ORD90001S"}, Column(Book.OrderHistoryGrid, frmTradeSpreadBook.cOrdLogGrid.OrderId).OrderBy(Function(Id) Id))
         Book.Close()
         CloseMessageBoxes()
     End Sub
