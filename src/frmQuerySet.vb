@@ -896,12 +896,13 @@ Public Class frmQuerySet
         Dim tmpFile As String
         Dim DetPacketSize As Integer
         DetPacketSize = 480
-        ' Int(length / 480) + 1 counts one 72-byte header per full packet plus one for the last
-        ' packet. Example: 8 trades arrive as 480 + 208 = 688 bytes, so Int(688 / 480) + 1 = 2
-        ' headers and (688 - 2 × 72) / 68 = 8 records. A header-only reply of 72 bytes gives (72 -
-        ' 72) / 68 = 0 records. The division yields a Double, which is rounded when it is stored
-        ' in the Integer; whole records divide exactly.
-        Total = Int(ReplyArr.GetLength(0) / DetPacketSize) + 1
+        ' Ceiling(length / 480) counts one 72-byte header per packet, the last one full or not.
+        ' Example: 8 trades arrive as 480 + 208 = 688 bytes, so Ceiling(688 / 480) = 2 headers and
+        ' (688 - 2 × 72) / 68 = 8 records; 6 trades fill one packet of 480 bytes, 1 header and 6
+        ' records. A header-only reply of 72 bytes gives (72 - 72) / 68 = 0 records. The division
+        ' yields a Double, which is rounded when it is stored in the Integer; whole records divide
+        ' exactly.
+        Total = Math.Ceiling(ReplyArr.GetLength(0) / DetPacketSize)
 
         'Reading Header and Detail Data from Start to End
         Total = (ReplyArr.GetLength(0) - Total * 72) / 68
@@ -1113,9 +1114,9 @@ Public Class frmQuerySet
         Dim tmpFile As String
         Dim DetPacketSize As Integer
         DetPacketSize = 462
-        ' Example: 7 returned orders arrive as 462 + 72 + 65 = 599 bytes. Int(599 / 462) + 1 = 2
+        ' Example: 7 returned orders arrive as 462 + 72 + 65 = 599 bytes. Ceiling(599 / 462) = 2
         ' headers, and (599 - 144) / 65 = 7 records.
-        Total = Int(ReplyArr.GetLength(0) / DetPacketSize) + 1
+        Total = Math.Ceiling(ReplyArr.GetLength(0) / DetPacketSize)
 
         'Reading Header and Detail Data from Start to End
         Total = (ReplyArr.GetLength(0) - Total * 72) / 65
@@ -1306,9 +1307,9 @@ Public Class frmQuerySet
         'No Of Rec
         Dim DetPacketSize As Integer
         DetPacketSize = 360
-        ' Example: 10 transfers arrive as 360 + 72 + 32 = 464 bytes. Int(464 / 360) + 1 = 2
+        ' Example: 10 transfers arrive as 360 + 72 + 32 = 464 bytes. Ceiling(464 / 360) = 2
         ' headers, and (464 - 144) / 32 = 10 records.
-        Total = Int(ReplyArr.GetLength(0) / DetPacketSize) + 1
+        Total = Math.Ceiling(ReplyArr.GetLength(0) / DetPacketSize)
 
         'Reading Header and Detail Data from Start to End
         Total = (ReplyArr.GetLength(0) - Total * 72) / 32
@@ -1426,9 +1427,9 @@ Public Class frmQuerySet
         Dim tmpFile As String
         Dim DetPacketSize As Integer
         DetPacketSize = 492
-        ' Example: 11 rectifications arrive as 492 + 72 + 42 = 606 bytes. Int(606 / 492) + 1 = 2
+        ' Example: 11 rectifications arrive as 492 + 72 + 42 = 606 bytes. Ceiling(606 / 492) = 2
         ' headers, and (606 - 144) / 42 = 11 records.
-        Total = Int(ReplyArr.GetLength(0) / DetPacketSize) + 1
+        Total = Math.Ceiling(ReplyArr.GetLength(0) / DetPacketSize)
 
         'Reading Header and Detail Data from Start to End
         Total = (ReplyArr.GetLength(0) - Total * 72) / 42
@@ -1802,9 +1803,9 @@ Public Class frmQuerySet
         Dim tmpFile As String
         Dim DetPacketSize As Integer
         DetPacketSize = 437
-        ' Example: 6 records arrive as 437 + 72 + 73 = 582 bytes. Int(582 / 437) + 1 = 2 headers,
+        ' Example: 6 records arrive as 437 + 72 + 73 = 582 bytes. Ceiling(582 / 437) = 2 headers,
         ' and (582 - 144) / 73 = 6 records.
-        Total = Int(ReplyArr.GetLength(0) / DetPacketSize) + 1
+        Total = Math.Ceiling(ReplyArr.GetLength(0) / DetPacketSize)
 
         'Reading Header and Detail Data from Start to End
         Total = (ReplyArr.GetLength(0) - Total * 72) / 73
@@ -1948,7 +1949,7 @@ Public Class frmQuerySet
         DetPacketSize = 462
         ' Example: 7 orders arrive as 462 + 137 = 599 bytes, giving 2 headers and (599 - 144) / 65
         ' = 7 records.
-        Total = Int(ReplyArr.GetLength(0) / DetPacketSize) + 1
+        Total = Math.Ceiling(ReplyArr.GetLength(0) / DetPacketSize)
         'No Of Rec
 
         'Reading Header and Detail Data from Start to End
@@ -2240,9 +2241,9 @@ Public Class frmQuerySet
         Dim tmpFile As String
         Dim DetPacketSize As Integer
         DetPacketSize = 486
-        ' Example: 7 orders arrive as 486 + 72 + 69 = 627 bytes. Int(627 / 486) + 1 = 2 headers,
+        ' Example: 7 orders arrive as 486 + 72 + 69 = 627 bytes. Ceiling(627 / 486) = 2 headers,
         ' and (627 - 144) / 69 = 7 records.
-        Total = Int(ReplyArr.GetLength(0) / DetPacketSize) + 1
+        Total = Math.Ceiling(ReplyArr.GetLength(0) / DetPacketSize)
 
         'Reading Header and Detail Data from Start to End
         Total = (ReplyArr.GetLength(0) - Total * 72) / 69
@@ -2403,9 +2404,9 @@ Public Class frmQuerySet
         Dim tmpFile As String
         Dim DetPacketSize As Integer
         DetPacketSize = 450
-        ' Example: 7 orders arrive as 450 + 72 + 63 = 585 bytes. Int(585 / 450) + 1 = 2 headers,
+        ' Example: 7 orders arrive as 450 + 72 + 63 = 585 bytes. Ceiling(585 / 450) = 2 headers,
         ' and (585 - 144) / 63 = 7 records.
-        Total = Int(ReplyArr.GetLength(0) / DetPacketSize) + 1
+        Total = Math.Ceiling(ReplyArr.GetLength(0) / DetPacketSize)
 
         'Reading Header and Detail Data from Start to End
         Total = (ReplyArr.GetLength(0) - Total * 72) / 63
@@ -2580,10 +2581,9 @@ Public Class frmQuerySet
 
         Dim DetPacketSize As Integer
         DetPacketSize = 510
-        ' Example: 30 rows arrive as 510 + (78 + 2 × 16) = 620 bytes. Int(620 / 510) + 1 = 2
-        ' headers, and (620 - 2 × 78) / 16 = 29. With 30 rows as 510 + 78 + 3 × 16 = 636 bytes,
-        ' (636 - 156) / 16 = 30.
-        Total = Int(ReplyArr.GetLength(0) / DetPacketSize) + 1
+        ' Example: 30 rows arrive as 510 + 78 + 3 × 16 = 636 bytes. Ceiling(636 / 510) = 2
+        ' headers, and (636 - 2 × 78) / 16 = 30.
+        Total = Math.Ceiling(ReplyArr.GetLength(0) / DetPacketSize)
 
         'Reading Header and Detail Data from Start to End
         Total = (ReplyArr.GetLength(0) - Total * 78) / 16
@@ -2672,9 +2672,9 @@ Public Class frmQuerySet
         Dim tmpFile As String
         Dim DetPacketSize As Integer
         DetPacketSize = 446
-        ' Example: 7 headlines arrive as 446 + 74 + 62 = 582 bytes. Int(582 / 446) + 1 = 2
+        ' Example: 7 headlines arrive as 446 + 74 + 62 = 582 bytes. Ceiling(582 / 446) = 2
         ' headers, and (582 - 2 × 74) / 62 = 7 records.
-        Total = Int(ReplyArr.GetLength(0) / DetPacketSize) + 1
+        Total = Math.Ceiling(ReplyArr.GetLength(0) / DetPacketSize)
 
         'Reading Header and Detail Data from Start to End
         Total = (ReplyArr.GetLength(0) - Total * 74) / 62

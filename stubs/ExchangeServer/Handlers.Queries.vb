@@ -284,12 +284,14 @@ Public Class QueryHandlers
     End Sub
 
     ''' <summary>
-    ''' The trader's own trades for the single query of flat files, six 72-byte rows.
+    ''' The trader's own trades for the single query of flat files, six 72-byte rows; for the query
+    ''' set's own-length request, six 68-byte rows (frmQuerySet.TradeFldReplyDet).
     ''' </summary>
     <Answers(1406, 1506)>
     Public Shared Sub TradesFile(ByVal R As Request)
         If R.NotLoggedOn Then Exit Sub
-        Answer(R, MemberSides(R).FindAll(Function(S) S.Trader = R.Client.Trader.Code), frmMELMEVIA.TradeFldReply.PacketRepCount, frmMELMEVIA.TradeFldReplyDet.TotSize,
+        Answer(R, MemberSides(R).FindAll(Function(S) S.Trader = R.Client.Trader.Code), frmMELMEVIA.TradeFldReply.PacketRepCount,
+               If(R.Kind = Request.Layout.OwnLength, frmQuerySet.TradeFldReplyDet.TotSize, frmMELMEVIA.TradeFldReplyDet.TotSize),
                Sub(P, B, S)
                    B += frmMELMEVIA.TradeFldReply.TotSize
                    PutNum(P, B + frmMELMEVIA.TradeFldReplyDet.SeriresId, S.Trade.ContractId)

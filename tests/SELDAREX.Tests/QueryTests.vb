@@ -320,7 +320,7 @@ Public Class QueryTests
 
     ''' <summary>
     ''' The query set's trade book query, asked twice: each time TM01's four trades are written to the
-    ''' trade file.
+    ''' trade file. Two more make six, one full packet: all six are written.
     ''' </summary>
     <Fact>
     Public Sub QuerySetTradeBookWritesTheTradeFileEachTime()
@@ -338,6 +338,12 @@ Public Class QueryTests
                 F.BtnTrade.PerformClick()
                 Assert.Equal(4, IO.File.ReadAllLines(TradeFile).Length)
             Next
+            AddTrade(1001, 1, 6001050, "TM01", "CLI1", "TM02", "OWN")
+            AddTrade(1001, 1, 6001000, "TM01", "CLI1", "TM02", "OWN")
+            IO.File.Delete(TradeFile)
+            F.BtnTrade.PerformClick()
+            Dim Lines() As String = IO.File.ReadAllLines(TradeFile)
+            Assert.Equal(6, Lines.Length)
         Finally
             F.Close()
             IO.File.WriteAllBytes(TradeFile, Downloaded)
