@@ -739,7 +739,7 @@ Public Class frmQuerySet
         tmpTradeTable.Columns.Add(DCol)
         DCol = New DataColumn
         DCol.ColumnName = "Price"
-        DCol.DataType = Type.GetType("System.Int32")
+        DCol.DataType = Type.GetType("System.Decimal")
         tmpTradeTable.Columns.Add(DCol)
         DCol = New DataColumn
         DCol.ColumnName = "ReasonId"

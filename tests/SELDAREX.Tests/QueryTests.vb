@@ -320,7 +320,8 @@ Public Class QueryTests
 
     ''' <summary>
     ''' The query set's trade book query, asked twice: each time TM01's four trades are written to the
-    ''' trade file. Two more make six, one full packet: all six are written.
+    ''' trade file. Two more make six, one full packet: all six are written, the price 60010.50
+    ''' with its decimals.
     ''' </summary>
     <Fact>
     Public Sub QuerySetTradeBookWritesTheTradeFileEachTime()
@@ -344,6 +345,7 @@ Public Class QueryTests
             F.BtnTrade.PerformClick()
             Dim Lines() As String = IO.File.ReadAllLines(TradeFile)
             Assert.Equal(6, Lines.Length)
+            Assert.Equal("60010.5", Lines(4).Split("|"c)(3))
         Finally
             F.Close()
             IO.File.WriteAllBytes(TradeFile, Downloaded)
