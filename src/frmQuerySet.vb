@@ -789,8 +789,9 @@ Public Class frmQuerySet
     End Function
 
     ''' <summary>
-    ''' Sends the trade book query, gathers every reply chunk, then parses them. The flow matches
-    ''' the other query buttons; the wait ends on the arrival event or on a header-only reply.
+    ''' Sends the trade book query, waits, then parses every reply packet, as the bridge gathers
+    ''' them in SocketRcvArr. The flow matches the other query buttons; the wait ends on the arrival
+    ''' event or on a header-only reply.
     ''' </summary>
     Private Sub BtnTrade_Click(ByVal sender As System.Object, _
                                ByVal e As System.EventArgs) _
@@ -827,6 +828,7 @@ Public Class frmQuerySet
         TempArr = GetInt2ByteArr(5000)
         Array.Copy(TempArr, 0, PacketArr, 8, 4)
         Me.Tag = New Button
+        SocketRcvArr = New Byte(-1) {}
         SendLength = MITAREN_MsgBridge.DispatchMsg(PacketArr, TradePacketRequestId, TradePacketReplyId, Me, False, True)
         ' Only a full 12-byte send starts the wait.
         If SendLength = PacketArr.Length Then
@@ -854,10 +856,12 @@ Public Class frmQuerySet
                 End If
                 System.Windows.Forms.Application.DoEvents()
             End While
+            TempArr2 = SocketRcvArr
+            ReadType = IIf(TempArr2.Length = 0, False, True)
             'Parse Auto Update Packet
             MITAREN_MsgBridge.RemoveMsgNode(TradePacketReplyId)
-            ' ReadType stays False if ExitFlag was set before any chunk arrived. That case is
-            ' reported as processed and no file is written.
+            ' ReadType is False when no packet came back, SocketRcvArr having been emptied before
+            ' dispatch. That case is reported as processed and no file is written.
             If ReadType Then
                 If UpdateFBStatus(lblReplyImage, lblReplyText, TempArr2) = eFBStatus.eFBStatus_Success Then
                     Call FillTradeQuery(TempArr2)
@@ -982,6 +986,7 @@ Public Class frmQuerySet
         TempArr = GetInt2ByteArr(5000)
         Array.Copy(TempArr, 0, PacketArr, 8, 4)
         Me.Tag = New Button
+        SocketRcvArr = New Byte(-1) {}
         SendLength = MITAREN_MsgBridge.DispatchMsg(PacketArr, RetOrdPacketRequestId, RetOrdPacketReplyId, Me, False, True)
         If SendLength = PacketArr.Length Then
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get Returned Order Query Sent, Waiting for Reply !")
@@ -1006,6 +1011,8 @@ Public Class frmQuerySet
                 End If
                 System.Windows.Forms.Application.DoEvents()
             End While
+            TempArr2 = SocketRcvArr
+            ReadType = IIf(TempArr2.Length = 0, False, True)
             'Parse Auto Update Packet
             MITAREN_MsgBridge.RemoveMsgNode(RetOrdPacketReplyId)
             If ReadType Then
@@ -1244,6 +1251,7 @@ Public Class frmQuerySet
         TempArr = GetInt2ByteArr(5000)
         Array.Copy(TempArr, 0, PacketArr, 8, 4)
         Me.Tag = New Button
+        SocketRcvArr = New Byte(-1) {}
         SendLength = MITAREN_MsgBridge.DispatchMsg(PacketArr, PosXferPacketRequestId, PosXferPacketReplyId, Me, False, True)
         If SendLength = PacketArr.Length Then
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get Submitted Position Transfer Query Sent, Waiting for Reply !")
@@ -1266,6 +1274,8 @@ Public Class frmQuerySet
                 End If
                 System.Windows.Forms.Application.DoEvents()
             End While
+            TempArr2 = SocketRcvArr
+            ReadType = IIf(TempArr2.Length = 0, False, True)
             'Parse Auto Update Packet
             MITAREN_MsgBridge.RemoveMsgNode(PosXferPacketReplyId)
             If ReadType Then
@@ -1517,6 +1527,7 @@ Public Class frmQuerySet
         TempArr = GetInt2ByteArr(5000)
         Array.Copy(TempArr, 0, PacketArr, 8, 4)
         Me.Tag = New Button
+        SocketRcvArr = New Byte(-1) {}
         SendLength = MITAREN_MsgBridge.DispatchMsg(PacketArr, ERectPacketRequestId, ERectPacketReplyId, Me, False, True)
         If SendLength = PacketArr.Length Then
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get Submitted Error Rectification Query Sent, Waiting for Reply !")
@@ -1541,6 +1552,8 @@ Public Class frmQuerySet
                 End If
                 System.Windows.Forms.Application.DoEvents()
             End While
+            TempArr2 = SocketRcvArr
+            ReadType = IIf(TempArr2.Length = 0, False, True)
             'Parse Auto Update Packet
             MITAREN_MsgBridge.RemoveMsgNode(ERectPacketReplyId)
             If ReadType Then
@@ -1593,6 +1606,7 @@ Public Class frmQuerySet
         TempArr = GetInt2ByteArr(5000)
         Array.Copy(TempArr, 0, PacketArr, 8, 4)
         Me.Tag = New Button
+        SocketRcvArr = New Byte(-1) {}
         SendLength = MITAREN_MsgBridge.DispatchMsg(PacketArr, PendInstOrdPacketRequestId, PendInstOrdPacketReplyId, Me, False, True)
         If SendLength = PacketArr.Length Then
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get Pending Institutional Order Query Sent, Waiting for Reply !")
@@ -1616,6 +1630,8 @@ Public Class frmQuerySet
                 End If
                 System.Windows.Forms.Application.DoEvents()
             End While
+            TempArr2 = SocketRcvArr
+            ReadType = IIf(TempArr2.Length = 0, False, True)
             'Parse Auto Update Packet
             MITAREN_MsgBridge.RemoveMsgNode(PendInstOrdPacketReplyId)
             If ReadType Then
@@ -1669,6 +1685,7 @@ Public Class frmQuerySet
         TempArr = GetInt2ByteArr(5000)
         Array.Copy(TempArr, 0, PacketArr, 8, 4)
         Me.Tag = New Button
+        SocketRcvArr = New Byte(-1) {}
         SendLength = MITAREN_MsgBridge.DispatchMsg(PacketArr, RetInstOrdPacketRequestId, RetInstOrdPacketReplyId, Me, False, True)
         If SendLength = PacketArr.Length Then
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get Returned Institutional Order Query Sent, Waiting for Reply !")
@@ -1692,6 +1709,8 @@ Public Class frmQuerySet
                 End If
                 System.Windows.Forms.Application.DoEvents()
             End While
+            TempArr2 = SocketRcvArr
+            ReadType = IIf(TempArr2.Length = 0, False, True)
             'Parse Auto Update Packet
             MITAREN_MsgBridge.RemoveMsgNode(RetInstOrdPacketReplyId)
             If ReadType Then
@@ -2028,6 +2047,7 @@ Public Class frmQuerySet
         TempArr = GetInt2ByteArr(5000)
         Array.Copy(TempArr, 0, PacketArr, 8, 4)
         Me.Tag = New Button
+        SocketRcvArr = New Byte(-1) {}
         SendLength = MITAREN_MsgBridge.DispatchMsg(PacketArr, PendSLPacketRequestId, PendSLPacketReplyId, Me, False, True)
         If SendLength = PacketArr.Length Then
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get Pending Stock Loss Order Query Sent, Waiting for Reply !")
@@ -2051,6 +2071,8 @@ Public Class frmQuerySet
                 End If
                 System.Windows.Forms.Application.DoEvents()
             End While
+            TempArr2 = SocketRcvArr
+            ReadType = IIf(TempArr2.Length = 0, False, True)
             'Parse Auto Update Packet
             MITAREN_MsgBridge.RemoveMsgNode(PendSLPacketReplyId)
             If ReadType Then
@@ -2105,6 +2127,7 @@ Public Class frmQuerySet
         TempArr = GetInt2ByteArr(5000)
         Array.Copy(TempArr, 0, PacketArr, 8, 4)
         Me.Tag = New Button
+        SocketRcvArr = New Byte(-1) {}
         SendLength = MITAREN_MsgBridge.DispatchMsg(PacketArr, RetSLPacketRequestId, RetSLPacketReplyId, Me, False, True)
         If SendLength = PacketArr.Length Then
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get Returned Stock Loss Order Query Sent, Waiting for Reply !")
@@ -2128,6 +2151,8 @@ Public Class frmQuerySet
                 End If
                 System.Windows.Forms.Application.DoEvents()
             End While
+            TempArr2 = SocketRcvArr
+            ReadType = IIf(TempArr2.Length = 0, False, True)
             'Parse Auto Update Packet
             MITAREN_MsgBridge.RemoveMsgNode(RetSLPacketReplyId)
             If ReadType Then
@@ -2487,6 +2512,7 @@ Public Class frmQuerySet
         TempArr = GetInt2ByteArr(5000)
         Array.Copy(TempArr, 0, PacketArr, 8, 4)
         Me.Tag = New Button
+        SocketRcvArr = New Byte(-1) {}
         SendLength = MITAREN_MsgBridge.DispatchMsg(PacketArr, AdminPacketRequestId, AdminPacketReplyId, Me, False, True)
         If SendLength = PacketArr.Length Then
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get Admin Settings Query Sent, Waiting for Reply !")
@@ -2512,6 +2538,8 @@ Public Class frmQuerySet
                 End If
                 System.Windows.Forms.Application.DoEvents()
             End While
+            TempArr2 = SocketRcvArr
+            ReadType = IIf(TempArr2.Length = 0, False, True)
             'Parse Auto Update Packet
             MITAREN_MsgBridge.RemoveMsgNode(AdminPacketReplyId)
             If ReadType Then
@@ -2744,6 +2772,7 @@ Public Class frmQuerySet
         TempArr = GetInt2ByteArr(5000)
         Array.Copy(TempArr, 0, PacketArr, 8, 4)
         Me.Tag = New Button
+        SocketRcvArr = New Byte(-1) {}
         SendLength = MITAREN_MsgBridge.DispatchMsg(PacketArr, NewsPacketRequestId, NewsPacketReplyId, Me, False, True)
         If SendLength = PacketArr.Length Then
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Warning, "Get News Headline Query Sent, Waiting for Reply !")
@@ -2769,6 +2798,8 @@ Public Class frmQuerySet
                 End If
                 System.Windows.Forms.Application.DoEvents()
             End While
+            TempArr2 = SocketRcvArr
+            ReadType = IIf(TempArr2.Length = 0, False, True)
             'Parse Auto Update Packet
             MITAREN_MsgBridge.RemoveMsgNode(NewsPacketReplyId)
             If ReadType Then

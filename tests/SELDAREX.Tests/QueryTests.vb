@@ -321,7 +321,7 @@ Public Class QueryTests
     ''' <summary>
     ''' The query set's trade book query, asked twice: each time TM01's four trades are written to the
     ''' trade file. Two more make six, one full packet: all six are written, the price 60010.50
-    ''' with its decimals.
+    ''' with its decimals. A seventh starts a second packet: all seven are written.
     ''' </summary>
     <Fact>
     Public Sub QuerySetTradeBookWritesTheTradeFileEachTime()
@@ -346,6 +346,9 @@ Public Class QueryTests
             Dim Lines() As String = IO.File.ReadAllLines(TradeFile)
             Assert.Equal(6, Lines.Length)
             Assert.Equal("60010.5", Lines(4).Split("|"c)(3))
+            AddTrade(1001, 1, 6001000, "TM01", "CLI1", "TM02", "OWN")
+            F.BtnTrade.PerformClick()
+            Assert.Equal(7, IO.File.ReadAllLines(TradeFile).Length)
         Finally
             F.Close()
             IO.File.WriteAllBytes(TradeFile, Downloaded)
