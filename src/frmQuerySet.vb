@@ -1191,7 +1191,7 @@ Public Class frmQuerySet
         tmpPosxferTable.Columns.Add(DCol)
         DCol = New DataColumn
         DCol.ColumnName = "Price"
-        DCol.DataType = Type.GetType("System.Int32")
+        DCol.DataType = Type.GetType("System.Decimal")
         tmpPosxferTable.Columns.Add(DCol)
         DCol = New DataColumn
         DCol.ColumnName = "RequestId"
