@@ -2194,7 +2194,7 @@ Public Class frmQuerySet
         tmpRetSLTable.Columns.Add(DCol)
         DCol = New DataColumn
         DCol.ColumnName = "Price"
-        DCol.DataType = Type.GetType("System.Int32")
+        DCol.DataType = Type.GetType("System.Decimal")
         tmpRetSLTable.Columns.Add(DCol)
         DCol = New DataColumn
         DCol.ColumnName = "ProtectVal"
