@@ -452,9 +452,9 @@ Public Class frmQuerySet
         Dim i As Integer
         Dim TempCap As String
 
-        ' The button stays disabled until the reply is handled, so this query cannot start a
-        ' second wait on top of its own.
-        BtnPendOrd.Enabled = False
+        ' Panel1, with every query button, stays disabled until the reply is handled, so no query
+        ' can start a second wait on top of this one.
+        Panel1.Enabled = False
         ' Assigning a fresh route hooks UMSRouteObj_UMSArrived through the WithEvents field before
         ' the route is registered with the bridge.
         UMSRouteObj = New UMSRoute
@@ -514,8 +514,8 @@ Public Class frmQuerySet
                     End If
                     ReadType = True
                 End If
-                ' DoEvents lets queued window messages run while waiting. These include clicks on
-                ' the other query buttons, which stay enabled during the wait.
+                ' DoEvents lets queued window messages run while waiting. The query buttons stay
+                ' disabled meanwhile, so none of them starts a query of its own.
                 System.Windows.Forms.Application.DoEvents()
             End While
             ' This query parses SocketRcvArr, not the chunks gathered in the loop above.
@@ -539,7 +539,7 @@ Public Class frmQuerySet
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
 
-        BtnPendOrd.Enabled = True
+        Panel1.Enabled = True
         ' The route leaves the bridge's register, and clearing the WithEvents field unhooks
         ' UMSRouteObj_UMSArrived, so 1605 messages that come later no longer reach this form.
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
@@ -808,7 +808,7 @@ Public Class frmQuerySet
         Dim i As Integer
         Dim TempCap As String
 
-        BtnTrade.Enabled = False
+        Panel1.Enabled = False
         UMSRouteObj = New UMSRoute
         ' Set before dispatch; the arrival handler ends the wait only for this reply id.
         PassPacketReplyId = TradePacketReplyId
@@ -873,10 +873,10 @@ Public Class frmQuerySet
             Call UpdateFBStatus(lblReplyImage, lblReplyText, eFBStatus.eFBStatus_Error, "Transmission Error, Try Again !")
         End If
 
-        ' The route is cleared before the button is enabled again.
+        ' The route is cleared before the buttons are enabled again.
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
-        BtnTrade.Enabled = True
+        Panel1.Enabled = True
     End Sub
     ''' <summary>
     ''' Parses trade records from the gathered packets and rewrites the trade file. A full packet is
@@ -968,7 +968,7 @@ Public Class frmQuerySet
         Dim i As Integer
         Dim TempCap As String
 
-        BtnRetOrd.Enabled = False
+        Panel1.Enabled = False
         UMSRouteObj = New UMSRoute
         ' Set before dispatch so the arrival handler matches this reply.
         PassPacketReplyId = RetOrdPacketReplyId
@@ -1028,7 +1028,7 @@ Public Class frmQuerySet
 
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
-        BtnRetOrd.Enabled = True
+        Panel1.Enabled = True
     End Sub
     Public Function MakeRetOrdTbl()
         Dim DCol As New DataColumn
@@ -1234,7 +1234,7 @@ Public Class frmQuerySet
         Dim i As Integer
         Dim TempCap As String
 
-        BtnPOSXfer.Enabled = False
+        Panel1.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = PosXferPacketReplyId
         UMSRouteObj.RegisterUMSType(1605)
@@ -1290,7 +1290,7 @@ Public Class frmQuerySet
         End If
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
-        BtnPOSXfer.Enabled = True
+        Panel1.Enabled = True
     End Sub
     ''' <summary>
     ''' Parses position transfer records; a full packet is 72 + 9 × 32 = 360 bytes.
@@ -1510,7 +1510,7 @@ Public Class frmQuerySet
         Dim i As Integer
         Dim TempCap As String
 
-        BtnERT.Enabled = False
+        Panel1.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = ERectPacketReplyId
         UMSRouteObj.RegisterUMSType(1605)
@@ -1569,7 +1569,7 @@ Public Class frmQuerySet
 
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
-        BtnERT.Enabled = True
+        Panel1.Enabled = True
     End Sub
     ''' <summary>
     ''' Pending institutional order query, with the same send and wait flow as BtnTrade_Click.
@@ -1589,7 +1589,7 @@ Public Class frmQuerySet
         Dim i As Integer
         Dim TempCap As String
 
-        BtnPendInstOrd.Enabled = False
+        Panel1.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = PendInstOrdPacketReplyId
         UMSRouteObj.RegisterUMSType(1605)
@@ -1647,7 +1647,7 @@ Public Class frmQuerySet
 
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
-        BtnPendInstOrd.Enabled = True
+        Panel1.Enabled = True
     End Sub
 
     ''' <summary>
@@ -1668,7 +1668,7 @@ Public Class frmQuerySet
         Dim i As Integer
         Dim TempCap As String
 
-        BtnRetInstOrd.Enabled = False
+        Panel1.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = RetInstOrdPacketReplyId
         UMSRouteObj.RegisterUMSType(1605)
@@ -1726,7 +1726,7 @@ Public Class frmQuerySet
 
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
-        BtnRetInstOrd.Enabled = True
+        Panel1.Enabled = True
 
     End Sub
     ''' <summary>
@@ -2030,7 +2030,7 @@ Public Class frmQuerySet
         Dim i As Integer
         Dim TempCap As String
 
-        BtnPendStkLsOrd.Enabled = False
+        Panel1.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = PendSLPacketReplyId
         UMSRouteObj.RegisterUMSType(1605)
@@ -2088,7 +2088,7 @@ Public Class frmQuerySet
 
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
-        BtnPendStkLsOrd.Enabled = True
+        Panel1.Enabled = True
     End Sub
 
     ''' <summary>
@@ -2110,7 +2110,7 @@ Public Class frmQuerySet
         Dim i As Integer
         Dim TempCap As String
 
-        BtnRetStkLsOrd.Enabled = False
+        Panel1.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = RetSLPacketReplyId
         UMSRouteObj.RegisterUMSType(1605)
@@ -2168,7 +2168,7 @@ Public Class frmQuerySet
 
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
-        BtnRetStkLsOrd.Enabled = True
+        Panel1.Enabled = True
     End Sub
     ''' <summary>
     ''' Builds the returned stop-loss columns, once per form.
@@ -2495,7 +2495,7 @@ Public Class frmQuerySet
         Dim i As Integer
         Dim TempCap As String
 
-        BtnAdminSet.Enabled = False
+        Panel1.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = AdminPacketReplyId
         UMSRouteObj.RegisterUMSType(1605)
@@ -2555,7 +2555,7 @@ Public Class frmQuerySet
 
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
-        BtnAdminSet.Enabled = True
+        Panel1.Enabled = True
     End Sub
     ''' <summary>
     ''' Builds the admin limit columns, once per form.
@@ -2755,7 +2755,7 @@ Public Class frmQuerySet
         Dim i As Integer
         Dim TempCap As String
 
-        BtnNEWSLn.Enabled = False
+        Panel1.Enabled = False
         UMSRouteObj = New UMSRoute
         PassPacketReplyId = NewsPacketReplyId
         UMSRouteObj.RegisterUMSType(1605)
@@ -2815,7 +2815,7 @@ Public Class frmQuerySet
 
         MITAREN_MsgBridge.UMSRouteRegister.Remove(UMSRouteObj)
         UMSRouteObj = Nothing
-        BtnNEWSLn.Enabled = True
+        Panel1.Enabled = True
     End Sub
 
 

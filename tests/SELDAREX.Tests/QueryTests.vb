@@ -321,7 +321,8 @@ Public Class QueryTests
     ''' <summary>
     ''' The query set's trade book query, asked twice: each time TM01's four trades are written to the
     ''' trade file. Two more make six, one full packet: all six are written, the price 60010.50
-    ''' with its decimals. A seventh starts a second packet: all seven are written.
+    ''' with its decimals. A seventh starts a second packet: all seven are written, though another
+    ''' query button is clicked while the query waits.
     ''' </summary>
     <Fact>
     Public Sub QuerySetTradeBookWritesTheTradeFileEachTime()
@@ -347,6 +348,12 @@ Public Class QueryTests
             Assert.Equal(6, Lines.Length)
             Assert.Equal("60010.5", Lines(4).Split("|"c)(3))
             AddTrade(1001, 1, 6001000, "TM01", "CLI1", "TM02", "OWN")
+            Dim Click As New Timer With {.Interval = 1}
+            AddHandler Click.Tick, Sub()
+                                       Click.Dispose()
+                                       F.BtnRetOrd.PerformClick()
+                                   End Sub
+            Click.Start()
             F.BtnTrade.PerformClick()
             Assert.Equal(7, IO.File.ReadAllLines(TradeFile).Length)
         Finally
