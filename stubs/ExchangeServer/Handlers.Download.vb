@@ -426,11 +426,31 @@ Public Class DownloadHandlers
 
     ''' <summary>
     ''' The trader's pending and returned orders for institutional clients (savePendInstOrd,
-    ''' saveRetInstOrd), in the GetSendArr layouts.
+    ''' saveRetInstOrd), in the GetSendArr layouts; the query set's own-length requests in its layouts.
     ''' </summary>
     <Answers(1414, 1514)>
     Public Shared Sub PendingInstOrders(ByVal R As Request)
         If R.NotLoggedOn Then Exit Sub
+        If R.Kind = Request.Layout.OwnLength Then
+            ' The query set's own-length request: its layout, six 63-byte records a packet.
+            R.AnswerRows(InstOrders(R, "P"), frmQuerySet.PendInstOrdFldReply.PacketRepCount, frmQuerySet.PendInstOrdFldReplyDet.TotSize,
+                         Sub(P, B, O)
+                             B += frmQuerySet.PendInstOrdFldReply.TotSize
+                             PutNum(P, B + frmQuerySet.PendInstOrdFldReplyDet.SeriesId, O.ContractId)
+                             PutNum(P, B + frmQuerySet.PendInstOrdFldReplyDet.Quantity, O.PendQty)
+                             PutNum(P, B + frmQuerySet.PendInstOrdFldReplyDet.Price, O.Price)
+                             PutNum(P, B + frmQuerySet.PendInstOrdFldReplyDet.Protection, O.Trigger)
+                             PutNum(P, B + frmQuerySet.PendInstOrdFldReplyDet.NoofDays, O.NoOfDays, 2)
+                             PutText(P, B + frmQuerySet.PendInstOrdFldReplyDet.TransType, O.OrderType, 1)
+                             PutText(P, B + frmQuerySet.PendInstOrdFldReplyDet.BuySellFlag, O.Side, 1)
+                             PutText(P, B + frmQuerySet.PendInstOrdFldReplyDet.RRFlag, "N", 1)
+                             PutText(P, B + frmQuerySet.PendInstOrdFldReplyDet.TransId, O.Id, 16)
+                             PutText(P, B + frmQuerySet.PendInstOrdFldReplyDet.Duration, O.Duration, 4)
+                             PutText(P, B + frmQuerySet.PendInstOrdFldReplyDet.InstClientCode, O.ClientCode, 12)
+                             PutTime(P, B + frmQuerySet.PendInstOrdFldReplyDet.TimeStamp, O.Time)
+                         End Sub)
+            Exit Sub
+        End If
         R.AnswerRows(InstOrders(R, "P"), 6, 68,
                      Sub(P, B, O)
                          B += 72
@@ -452,6 +472,27 @@ Public Class DownloadHandlers
     <Answers(1419, 1519)>
     Public Shared Sub ReturnedInstOrders(ByVal R As Request)
         If R.NotLoggedOn Then Exit Sub
+        If R.Kind = Request.Layout.OwnLength Then
+            ' The query set's own-length request: its layout, five 73-byte records a packet.
+            R.AnswerRows(InstOrders(R, "R"), frmQuerySet.RetInstOrdFldReply.PacketRepCount, frmQuerySet.RetInstOrdFldReplyDet.TotSize,
+                         Sub(P, B, O)
+                             B += frmQuerySet.RetInstOrdFldReply.TotSize
+                             PutNum(P, B + frmQuerySet.RetInstOrdFldReplyDet.SeriesId, O.ContractId)
+                             PutNum(P, B + frmQuerySet.RetInstOrdFldReplyDet.Quantity, O.OrgQty)
+                             PutNum(P, B + frmQuerySet.RetInstOrdFldReplyDet.Price, O.Price)
+                             PutNum(P, B + frmQuerySet.RetInstOrdFldReplyDet.Protection, O.Trigger)
+                             PutNum(P, B + frmQuerySet.RetInstOrdFldReplyDet.ReasonId, O.ReasonId)
+                             PutNum(P, B + frmQuerySet.RetInstOrdFldReplyDet.NoofDays, O.NoOfDays, 2)
+                             PutText(P, B + frmQuerySet.RetInstOrdFldReplyDet.TransactionId, O.Id, 16)
+                             PutText(P, B + frmQuerySet.RetInstOrdFldReplyDet.Transtype, O.OrderType, 1)
+                             PutText(P, B + frmQuerySet.RetInstOrdFldReplyDet.BuySellFlag, O.Side, 1)
+                             PutText(P, B + frmQuerySet.RetInstOrdFldReplyDet.Duration, O.Duration, 4)
+                             PutText(P, B + frmQuerySet.RetInstOrdFldReplyDet.InstClientCode, O.ClientCode, 12)
+                             PutTime(P, B + frmQuerySet.RetInstOrdFldReplyDet.TimeStamp, O.Time)
+                             PutText(P, B + frmQuerySet.RetInstOrdFldReplyDet.ClientType, O.ClientType, 1)
+                         End Sub)
+            Exit Sub
+        End If
         R.AnswerRows(InstOrders(R, "R"), 6, 68,
                      Sub(P, B, O)
                          B += 72
