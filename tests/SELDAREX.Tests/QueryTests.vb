@@ -362,6 +362,52 @@ Public Class QueryTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The query set's position transfer and institutional order queries write each record's own
+    ''' fields: the transfers' 16-character request ids, and the protection, reason and client type of
+    ''' orders for an institution whose code starts with another letter than its type. Four transfers
+    ''' and two orders of each kind, so that each reply comes in a read of its own.
+    ''' </summary>
+    <Fact>
+    Public Sub QuerySetTransferAndInstitutionalOrderFilesHoldEachField()
+        Exchange.Reset()
+        Dim Main As Start = Exchange.LogOn()
+        SyncLock TradingServer.Data
+            For N As Integer = 1 To 4
+                BackOfficeHandlers.BO().PosXfers.Add(New PosXfer With {.Id = "PT0000000000000" & N, .Member = "TM01", .Trader = "TM01", .Client = "INST01",
+                                                     .Side = "B", .Confirm = "N", .ContractId = 1001, .Qty = 3, .Price = 600100})
+            Next
+            For Each Id As String In {"P1", "P2", "R1", "R2"}
+                TradingServer.Data.Orders.Add(New ExOrder With {.Id = "INS0000" & Id, .Trader = "TM01", .ContractId = 1005, .Side = "S", .OrgQty = 2,
+                                              .PendQty = 2, .Price = 655000, .Trigger = 500, .ReasonId = 7, .OrderType = "L", .Duration = "GFD",
+                                              .ClientCode = "FUND01", .ClientType = "I", .Status = Left(Id, 1), .Time = Now})
+            Next
+        End SyncLock
+        Dim F As frmQuerySet = Global.SELDAREX.My.MyProject.Forms.frmQuerySet
+        Dim Files() As String = {Init.PositionTrasFileName, Init.RetInstOrdFileName, Init.PendInstOrdFileName}.Select(Function(N) IO.Path.Combine(Init.PathStr, N)).ToArray
+        ' The download's files, which the queries replace in layouts of their own.
+        Dim Kept()() As Byte = Files.Select(Function(P) If(IO.File.Exists(P), IO.File.ReadAllBytes(P), Nothing)).ToArray
+        F.MdiParent = Main
+        F.Show()
+        Try
+            F.BtnPOSXfer.PerformClick()
+            F.BtnRetInstOrd.PerformClick()
+            F.BtnPendInstOrd.PerformClick()
+            Dim Transfers() As String = IO.File.ReadAllLines(Files(0))
+            Assert.Equal({"PT00000000000001", "PT00000000000002", "PT00000000000003", "PT00000000000004"}, Transfers.Select(Function(L) L.Split("|"c)(3)))
+            ' Client code (the record's 2 bytes of it), confirmation and side.
+            Assert.Equal({"IN", "N", "B"}, Transfers(3).Split("|"c).Skip(4))
+            Dim Returned() As String = IO.File.ReadAllLines(Files(1))(1).Split("|"c)
+            Assert.Equal({"500", "7", "I"}, {Returned(3), Returned(4), Returned(12)})
+            Assert.Equal("500", IO.File.ReadAllLines(Files(2))(1).Split("|"c)(3))
+        Finally
+            F.Close()
+            For i As Integer = 0 To Files.Length - 1
+                If Kept(i) Is Nothing Then IO.File.Delete(Files(i)) Else IO.File.WriteAllBytes(Files(i), Kept(i))
+            Next
+        End Try
+    End Sub
+
     <Fact>
     Public Sub SingleQueryWritesTheFlatFilesInTheQuerySession()
         Exchange.Reset()
