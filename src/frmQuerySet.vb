@@ -1329,7 +1329,7 @@ Public Class frmQuerySet
             DRow("SeriesId") = GetNumber(ReplyArr, Start + PosXferFldReplyDet.SeriesId, 4)
             DRow("Quantity") = GetNumber(ReplyArr, Start + PosXferFldReplyDet.Quantity, 4)
             DRow("Price") = GetNumber(ReplyArr, Start + PosXferFldReplyDet.Price, 4) / 100
-            DRow("RequestId") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + PosXferFldReplyDet.RequestId, 12))
+            DRow("RequestId") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + PosXferFldReplyDet.RequestId, 16))
             DRow("ClientCode") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + PosXferFldReplyDet.ClientCode, 2))
             DRow("ConfirmFlag") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + PosXferFldReplyDet.ConfirmFlag, 1))
             DRow("BuySell") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + PosXferFldReplyDet.BuySell, 1))
