@@ -1838,7 +1838,7 @@ Public Class frmQuerySet
             DRow("Quantity") = GetNumber(ReplyArr, Start + RetInstOrdFldReplyDet.Quantity, 4)
             DRow("Price") = GetNumber(ReplyArr, Start + RetInstOrdFldReplyDet.Price, 4) / 100
             DRow("Protection") = GetNumber(ReplyArr, Start + RetInstOrdFldReplyDet.Protection, 4)
-            DRow("ReasonId") = GetNumber(ReplyArr, Start + RetInstOrdFldReplyDet.Protection, 4)
+            DRow("ReasonId") = GetNumber(ReplyArr, Start + RetInstOrdFldReplyDet.ReasonId, 4)
             ' Duration is read first because it decides whether NoOfDays is read.
             DRow("Duration") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + RetInstOrdFldReplyDet.Duration, 4))
             ' Only GTD orders get NoOfDays; for others the cell stays DBNull and the file gets an
