@@ -1847,7 +1847,7 @@ Public Class frmQuerySet
             DRow("TransId") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + RetInstOrdFldReplyDet.TransactionId, 16))
             DRow("TransType") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + RetInstOrdFldReplyDet.Transtype, 1))
             DRow("BuySell") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + RetInstOrdFldReplyDet.BuySellFlag, 1))
-            DRow("ClientType") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + RetInstOrdFldReplyDet.InstClientCode, 1))
+            DRow("ClientType") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + RetInstOrdFldReplyDet.ClientType, 1))
             DRow("ClientCode") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + RetInstOrdFldReplyDet.InstClientCode, 12))
             DRow("TimeStamp") = Mid(GetTimeStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + RetInstOrdFldReplyDet.TimeStamp, 8), False), 12, 8)
             tmpRetInstOrdTable.Rows.Add(DRow)
