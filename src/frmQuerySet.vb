@@ -2444,8 +2444,8 @@ Public Class frmQuerySet
             DRow("SeriesId") = GetNumber(ReplyArr, Start + PendInstOrdFldReplyDet.SeriesId, 4)
             DRow("Quantity") = GetNumber(ReplyArr, Start + PendInstOrdFldReplyDet.Quantity, 4)
             DRow("Price") = GetNumber(ReplyArr, Start + PendInstOrdFldReplyDet.Price, 4) / 100
-            ' Protection is kept as text from 10 bytes, matching its 10-character String column.
-            DRow("Protection") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + PendInstOrdFldReplyDet.Protection, 10))
+            ' Protection is the record's 4-byte number, kept as its text in the String column.
+            DRow("Protection") = GetNumber(ReplyArr, Start + PendInstOrdFldReplyDet.Protection, 4)
             DRow("Duration") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + PendInstOrdFldReplyDet.Duration, 4))
             ' Only GTD orders get Days; otherwise the cell stays DBNull.
             If DRow("Duration") = "GTD" Then DRow("Days") = GetNumber(ReplyArr, Start + PendInstOrdFldReplyDet.NoofDays, 2)
