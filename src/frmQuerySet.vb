@@ -2714,8 +2714,8 @@ Public Class frmQuerySet
             ' Priority is a 2-byte field.
             DRow("NewsPriority") = GetNumber(ReplyArr, Start + NewsFldReplyDet.NewsPriority, 2)
             DRow("NewsHeadLine") = GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + NewsFldReplyDet.NewsHeadline, 40))
-            DRow("StartTimeStamp") = Mid(GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + NewsFldReplyDet.StartTime, 8)), 12, 8)
-            DRow("EndTimeStamp") = Mid(GetTrimmedStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + NewsFldReplyDet.EndTime, 8)), 12, 8)
+            DRow("StartTimeStamp") = Mid(GetTimeStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + NewsFldReplyDet.StartTime, 8), False), 12, 8)
+            DRow("EndTimeStamp") = Mid(GetTimeStr(System.Text.Encoding.UTF8.GetString(ReplyArr, Start + NewsFldReplyDet.EndTime, 8), False), 12, 8)
             tmpNewsTable.Rows.Add(DRow)
             Start += 62
             ' The skip here is 74 bytes, the news header size, not 72.
