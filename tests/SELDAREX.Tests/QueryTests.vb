@@ -364,9 +364,10 @@ Public Class QueryTests
 
     ''' <summary>
     ''' The query set's position transfer and institutional order queries write each record's own
-    ''' fields: the transfers' 16-character request ids, and the protection, reason and client type of
-    ''' orders for an institution whose code starts with another letter than its type. Four transfers
-    ''' and two orders of each kind, so that each reply comes in a read of its own.
+    ''' fields: the transfers' 16-character request ids and prices with decimals, and the protection,
+    ''' reason and client type of orders for an institution whose code starts with another letter
+    ''' than its type. Four transfers and two orders of each kind, so that each reply comes in a read
+    ''' of its own.
     ''' </summary>
     <Fact>
     Public Sub QuerySetTransferAndInstitutionalOrderFilesHoldEachField()
@@ -375,7 +376,7 @@ Public Class QueryTests
         SyncLock TradingServer.Data
             For N As Integer = 1 To 4
                 BackOfficeHandlers.BO().PosXfers.Add(New PosXfer With {.Id = "PT0000000000000" & N, .Member = "TM01", .Trader = "TM01", .Client = "INST01",
-                                                     .Side = "B", .Confirm = "N", .ContractId = 1001, .Qty = 3, .Price = 600100})
+                                                     .Side = "B", .Confirm = "N", .ContractId = 1001, .Qty = 3, .Price = 600150})
             Next
             For Each Id As String In {"P1", "P2", "R1", "R2"}
                 TradingServer.Data.Orders.Add(New ExOrder With {.Id = "INS0000" & Id, .Trader = "TM01", .ContractId = 1005, .Side = "S", .OrgQty = 2,
@@ -395,7 +396,8 @@ Public Class QueryTests
             F.BtnPendInstOrd.PerformClick()
             Dim Transfers() As String = IO.File.ReadAllLines(Files(0))
             Assert.Equal({"PT00000000000001", "PT00000000000002", "PT00000000000003", "PT00000000000004"}, Transfers.Select(Function(L) L.Split("|"c)(3)))
-            ' Client code (the record's 2 bytes of it), confirmation and side.
+            ' Price with its decimals; client code (the record's 2 bytes of it), confirmation and side.
+            Assert.Equal("6001.5", Transfers(3).Split("|"c)(2))
             Assert.Equal({"IN", "N", "B"}, Transfers(3).Split("|"c).Skip(4))
             Dim Returned() As String = IO.File.ReadAllLines(Files(1))(1).Split("|"c)
             Assert.Equal({"500", "7", "I"}, {Returned(3), Returned(4), Returned(12)})
